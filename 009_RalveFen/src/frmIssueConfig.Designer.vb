@@ -1,0 +1,159 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmIssueConfig
+    Inherits GARVADOR.WindowsForms.GARVADORForm
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim DataGridViewCellStyle1 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
+        Dim DataGridViewCellStyle2 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
+        Me.pnlButtons = New System.Windows.Forms.Panel()
+        Me.btnExit = New System.Windows.Forms.Button()
+        Me.btnNew = New System.Windows.Forms.Button()
+        Me.btnDelete = New System.Windows.Forms.Button()
+        Me.pnlForm = New System.Windows.Forms.Panel()
+        Me.dgvData = New WinFormControls.CollectionDataGridView()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.pnlButtons.SuspendLayout()
+        Me.pnlForm.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'pnlButtons
+        '
+        Me.pnlButtons.BackColor = System.Drawing.SystemColors.Window
+        Me.pnlButtons.Controls.Add(Me.Label1)
+        Me.pnlButtons.Controls.Add(Me.btnExit)
+        Me.pnlButtons.Controls.Add(Me.btnNew)
+        Me.pnlButtons.Controls.Add(Me.btnDelete)
+        Me.pnlButtons.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.pnlButtons.Location = New System.Drawing.Point(0, 289)
+        Me.pnlButtons.Name = "pnlButtons"
+        Me.pnlButtons.Size = New System.Drawing.Size(674, 65)
+        Me.pnlButtons.TabIndex = 3
+        '
+        'btnExit
+        '
+        Me.btnExit.BackColor = System.Drawing.SystemColors.Control
+        Me.btnExit.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.btnExit.Font = New System.Drawing.Font("Arial", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btnExit.ForeColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
+        Me.btnExit.Location = New System.Drawing.Point(579, 6)
+        Me.btnExit.Name = "btnExit"
+        Me.btnExit.Size = New System.Drawing.Size(89, 52)
+        Me.btnExit.TabIndex = 2
+        Me.btnExit.Text = "E&xit"
+        Me.btnExit.UseVisualStyleBackColor = False
+        '
+        'btnNew
+        '
+        Me.btnNew.BackColor = System.Drawing.SystemColors.Control
+        Me.btnNew.Font = New System.Drawing.Font("Arial", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btnNew.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.btnNew.Location = New System.Drawing.Point(490, 6)
+        Me.btnNew.Name = "btnNew"
+        Me.btnNew.Size = New System.Drawing.Size(89, 52)
+        Me.btnNew.TabIndex = 1
+        Me.btnNew.Text = "&New"
+        Me.btnNew.UseVisualStyleBackColor = False
+        '
+        'btnDelete
+        '
+        Me.btnDelete.BackColor = System.Drawing.SystemColors.Control
+        Me.btnDelete.Font = New System.Drawing.Font("Arial", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btnDelete.ForeColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
+        Me.btnDelete.Location = New System.Drawing.Point(401, 6)
+        Me.btnDelete.Name = "btnDelete"
+        Me.btnDelete.Size = New System.Drawing.Size(89, 52)
+        Me.btnDelete.TabIndex = 6
+        Me.btnDelete.Text = "[F8] Delete"
+        Me.btnDelete.UseVisualStyleBackColor = False
+        '
+        'pnlForm
+        '
+        Me.pnlForm.Controls.Add(Me.dgvData)
+        Me.pnlForm.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.pnlForm.Location = New System.Drawing.Point(0, 0)
+        Me.pnlForm.Name = "pnlForm"
+        Me.pnlForm.Size = New System.Drawing.Size(674, 289)
+        Me.pnlForm.TabIndex = 4
+        '
+        'dgvData
+        '
+        Me.dgvData.AllowUserToAddRows = False
+        Me.dgvData.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.None
+        Me.dgvData.AutoSizeRowsMode = System.Windows.Forms.DataGridViewAutoSizeRowsMode.AllCells
+        Me.dgvData.CheckForChangesMode = WinFormControls.CollectionDataGridView.CheckForChangesModeEnum.RowIndexChanged
+        DataGridViewCellStyle1.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
+        DataGridViewCellStyle1.BackColor = System.Drawing.SystemColors.Control
+        DataGridViewCellStyle1.Font = New System.Drawing.Font("Arial", 9.75!, System.Drawing.FontStyle.Bold)
+        DataGridViewCellStyle1.ForeColor = System.Drawing.SystemColors.WindowText
+        DataGridViewCellStyle1.SelectionBackColor = System.Drawing.SystemColors.Highlight
+        DataGridViewCellStyle1.SelectionForeColor = System.Drawing.SystemColors.HighlightText
+        DataGridViewCellStyle1.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.dgvData.ColumnHeadersDefaultCellStyle = DataGridViewCellStyle1
+        Me.dgvData.CurrentCell = Nothing
+        Me.dgvData.DataSource = Nothing
+        DataGridViewCellStyle2.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
+        DataGridViewCellStyle2.BackColor = System.Drawing.SystemColors.Window
+        DataGridViewCellStyle2.Font = New System.Drawing.Font("Arial", 9.75!, System.Drawing.FontStyle.Bold)
+        DataGridViewCellStyle2.ForeColor = System.Drawing.SystemColors.ControlText
+        DataGridViewCellStyle2.SelectionBackColor = System.Drawing.SystemColors.Highlight
+        DataGridViewCellStyle2.SelectionForeColor = System.Drawing.SystemColors.HighlightText
+        DataGridViewCellStyle2.WrapMode = System.Windows.Forms.DataGridViewTriState.[False]
+        Me.dgvData.DefaultCellStyle = DataGridViewCellStyle2
+        Me.dgvData.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.dgvData.EditMode = System.Windows.Forms.DataGridViewEditMode.EditOnEnter
+        Me.dgvData.Font = New System.Drawing.Font("Arial", 9.75!, System.Drawing.FontStyle.Bold)
+        Me.dgvData.Location = New System.Drawing.Point(0, 0)
+        Me.dgvData.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
+        Me.dgvData.Name = "dgvData"
+        Me.dgvData.RowHeight = 22
+        Me.dgvData.Size = New System.Drawing.Size(674, 289)
+        Me.dgvData.TabIndex = 6
+        '
+        'Label1
+        '
+        Me.Label1.Dock = System.Windows.Forms.DockStyle.Left
+        Me.Label1.Font = New System.Drawing.Font("Arial", 9.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label1.Location = New System.Drawing.Point(0, 0)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(369, 65)
+        Me.Label1.TabIndex = 7
+        Me.Label1.Text = "NOTE:  You cannot edit nor delete Issues with ID 1 through 4 because it is a stan" & _
+            "dard Issue Code according to the RSA 704 documentation."
+        Me.Label1.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        '
+        'frmIssueConfig
+        '
+        Me.ClientSize = New System.Drawing.Size(674, 354)
+        Me.Controls.Add(Me.pnlForm)
+        Me.Controls.Add(Me.pnlButtons)
+        Me.Name = "frmIssueConfig"
+        Me.Text = "Community Issue Codes"
+        Me.pnlButtons.ResumeLayout(False)
+        Me.pnlForm.ResumeLayout(False)
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents pnlButtons As System.Windows.Forms.Panel
+    Friend WithEvents btnExit As System.Windows.Forms.Button
+    Friend WithEvents btnNew As System.Windows.Forms.Button
+    Friend WithEvents btnDelete As System.Windows.Forms.Button
+    Friend WithEvents pnlForm As System.Windows.Forms.Panel
+    Friend WithEvents dgvData As WinFormControls.CollectionDataGridView
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+End Class

@@ -1,0 +1,4 @@
+Partial Class frmMain
+    Inherits GARVADOR.WindowsForms.GARVADORForm
+
+End Class
