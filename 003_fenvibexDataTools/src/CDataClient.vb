@@ -395,9 +395,8 @@ Imports System.Data.SqlClient
     Dim dt As New DataTable
     Try
       conn.Open()
-      ' With no collection name, GetSchema returns the list of available metadata collections
-      ' rather than table data.
-      dt = conn.GetSchema()
+      ' The tables, as the Access and ODBC clients return them.
+      dt = conn.GetSchema("Tables")
       conn.Close()
     Catch ex As Exception
       Throw ex

@@ -799,7 +799,9 @@ Public MustInherit Class CDataClientBase
             Case DbType.UInt16
                 Throw New ArgumentOutOfRangeException("Converting from DbType.UInt16 to a SqlDbType is not supported.  Try using a different number type.")
             Case DbType.UInt32
-                Throw New ArgumentOutOfRangeException("Converting from DbType.UInt32 to a SqlDbType is not supported.  Try using a different number type.")
+                ' UInt32 reaches 4294967295, above Int's range, so it needs BigInt, as for ODBC.
+                sqltype = SqlDbType.BigInt
+                Exit Select
             Case DbType.UInt64
                 Throw New ArgumentOutOfRangeException("Converting from DbType.UInt64 to a SqlDbType is not supported.  Try using a different number type.")
             Case DbType.VarNumeric

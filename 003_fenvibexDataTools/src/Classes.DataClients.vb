@@ -296,6 +296,7 @@ Partial Public Class CODBCDataClient
 
 End Class
 
+#If ORACLE Then ' COracleDataClient needs ODP.NET for .NET Framework, which no registry here serves; build with ORACLE defined where it is installed.
 ''' <summary>
 ''' Oracle implementation over ODP.NET. Every call either joins the open transaction's
 ''' connection or opens a connection of its own.
@@ -750,3 +751,4 @@ Public Class COracleDataClient
 #End Region
 
 End Class
+#End If

@@ -21,3 +21,20 @@ Public Module XmlExtensions
 
 
 End Module
+
+''' <summary>
+''' A StringWriter that reports UTF-8 as its encoding, so that a saved XML declaration says utf-8.
+''' </summary>
+Public Class Utf8StringWriter
+    Inherits System.IO.StringWriter
+
+    Public Sub New(ByVal sb As StringBuilder)
+        MyBase.New(sb)
+    End Sub
+
+    Public Overrides ReadOnly Property Encoding() As Encoding
+        Get
+            Return Encoding.UTF8
+        End Get
+    End Property
+End Class
