@@ -1,0 +1,49 @@
+#!/usr/bin/env bash
+# Installs what is missing, builds the suite and runs every test assembly under Mono,
+# with the SQL Server stand-in started on 127.0.0.1 for the tests that need a database.
+set -euo pipefail
+cd "$(dirname "$0")"
+root=$(pwd)
+
+# Debian packages the build, the run and the stand-ins need.
+need=()
+for p in mono-complete libmono-sqlite4.0-cil xvfb xauth python3-pyftpdlib hunspell-en-us; do
+  dpkg -s "$p" >/dev/null 2>&1 || need+=("$p")
+done
+if [ ${#need[@]} -gt 0 ]; then
+  apt-get update -qq
+  DEBIAN_FRONTEND=noninteractive apt-get install -y -qq "${need[@]}" >/dev/null
+fi
+
+dotnet build Suite.slnx -nologo -v q -clp:ErrorsOnly
+
+export MONO_IOMAP=all
+work=$(mktemp -d)
+export MONO_EVENTLOG_TYPE="local:$work/eventlog"
+export GARVADOR_SQL_PORT=${GARVADOR_SQL_PORT:-14330}
+pids=()
+cleanup() { for p in "${pids[@]:-}"; do [ -n "$p" ] && kill "$p" 2>/dev/null || true; done; rm -rf "$work"; }
+trap cleanup EXIT
+
+if [ -f stubs/SqlServer/bin/SqlServerStandIn.exe ]; then
+  mono stubs/SqlServer/bin/SqlServerStandIn.exe "$GARVADOR_SQL_PORT" "$work/GARVADOR.db" database/GARVADOR.sql > "$work/sqlserver.log" 2>&1 &
+  pids+=($!)
+  for i in $(seq 1 50); do (echo > /dev/tcp/127.0.0.1/$GARVADOR_SQL_PORT) 2>/dev/null && break; sleep 0.2; done
+fi
+
+runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
+status=0
+for dll in $(find tests -path "*/bin/*" -name "*.Tests.dll" | sort); do
+  name=$(basename "$dll" .dll)
+  echo "== $name"
+  xvfb-run -a mono "$runner" "$dll" -noshadow -nologo -xml "$work/$name.xml" || status=1
+done
+python3 - "$work" <<'PY'
+import glob, sys, xml.etree.ElementTree as ET
+p = f = s = 0
+for x in glob.glob(sys.argv[1] + '/*.xml'):
+    for a in ET.parse(x).getroot().iter('assembly'):
+        p += int(a.get('passed', 0)); f += int(a.get('failed', 0)) + int(a.get('errors', 0)); s += int(a.get('skipped', 0))
+print(f'{p} passed, {f} failed, {s} skipped')
+PY
+exit $status
