@@ -30,7 +30,7 @@ Public Class CommunityActivityCode
 	Private m_oDataClient As CDataClientBase
 	Private m_UpdateHash As Hashtable
 
-	Public Sub ReLoad()
+	Public Sub ReLoad() Implements IDatabaseObject.ReLoad
 		' Nothing is 0 for an Integer, so an object with ID 0 counts as unloaded and ReLoad
 		' does nothing.
 		If m_iActivityIDOriginal <> Nothing Then
@@ -41,7 +41,7 @@ Public Class CommunityActivityCode
 		End If
 	End Sub
 
-	Public Function GetHashCode() As Integer
+	Public Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
 		' ToString uses the original ID, so changing only ActivityID leaves this value
 		' unchanged.
 		Return ToString().GetHashCode() ' This is (pseudo)unique (with changed data) because the ToString method incorporates ALL of the data members
@@ -174,7 +174,7 @@ Public Class CommunityActivityCode
 		Return (returnValue)
 	End Function
 
-	Public Overrides Function ToString() As String
+	Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
 		Dim s As New StringBuilder("CommunityActivityCode" & Environment.NewLine)
 		s.Append("ActivityID: " & m_iActivityIDOriginal.ToString() & Environment.NewLine)
 		s.Append("Activity: " & Me.Activity & Environment.NewLine)

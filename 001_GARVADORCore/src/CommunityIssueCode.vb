@@ -136,12 +136,12 @@ Public Class CommunityIssueCode
 #End Region
 
 #Region " Public Methods"
-    ReadOnly Property IsNew() As Boolean
+    ReadOnly Property IsNew() As Boolean Implements IDatabaseObject.IsNew
         Get
             Return m_bIsNew
         End Get
     End Property
-    ReadOnly Property HasChanges() As Boolean
+    ReadOnly Property HasChanges() As Boolean Implements IDatabaseObject.HasChanges
         Get
             Return m_UpdateHash.Count > 0
         End Get
@@ -214,7 +214,7 @@ Public Class CommunityIssueCode
         End Try
     End Function
 
-    Public Overrides Function ToString() As String
+    Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
         Dim s As StringBuilder = New StringBuilder("CommunityIssueCode" & System.Environment.NewLine)
         ' Uses the original key so the hash matches what a fresh Load of that key produces.
         s.Append("IssueID: " & m_iIssueIDOriginal.ToString & System.Environment.NewLine)
@@ -226,7 +226,7 @@ Public Class CommunityIssueCode
 
     End Function
 
-    Public Sub Clear()
+    Public Sub Clear() Implements IDatabaseObject.Clear
         'clear anything in the hashtable
         If m_UpdateHash.Count > 0 Then m_UpdateHash.Clear()
 
@@ -244,7 +244,7 @@ Public Class CommunityIssueCode
 
     End Sub
 
-    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean
+    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
         Dim bUpdated As Boolean = False
 
         If HasChanges = True Then
@@ -325,7 +325,7 @@ Public Class CommunityIssueCode
         Return bUpdated
     End Function
 
-    Public Function Delete() As Boolean
+    Public Function Delete() As Boolean Implements IDatabaseObject.Delete
 
         Dim bDeleted As Boolean = False
         Try
@@ -342,7 +342,7 @@ Public Class CommunityIssueCode
 
     End Function
 
-    Public Function Add() As Boolean
+    Public Function Add() As Boolean Implements IDatabaseObject.Add
         Dim bAdded As Boolean = False
 
         Try

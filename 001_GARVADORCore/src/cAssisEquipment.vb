@@ -60,7 +60,7 @@ Public Class cAssisEquipment
     ''' <summary>
     ''' Get Hash Code
     ''' </summary>
-    Public Function GetHashCode() As Integer
+    Public Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
         ' Same formula as the snapshot in Load, Update and Add. Two objects with identical field
         ' values give the same result.
         Return Me.ToString.GetHashCode
@@ -433,7 +433,7 @@ Public Class cAssisEquipment
         End Try
         Return bSuccess
     End Function
-    Public Overrides Function ToString() As String
+    Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
         ' This text is the basis of change detection in Update. A new field must be appended here,
         ' or edits to it made by someone else will not be noticed.
         Dim sBuilder As New Text.StringBuilder("GARVADOR.Core::cAssisEquipment" & Environment.NewLine)

@@ -448,7 +448,7 @@ Public Class cAttendantHistory
 #End Region
 
 #Region " Core CRUD "
-    Public Function Load(ByVal _HID As Integer) As Boolean
+    Public Function Load(ByVal _HID As Integer) As Boolean Implements IDatabaseObject.Load
         Dim bIsSuccessful As Boolean = False
 
         Dim sSql As String
@@ -520,7 +520,7 @@ Public Class cAttendantHistory
     ''' This text feeds GetHashCode and the change snapshot. Changing which fields appear or how
     ''' they are formatted changes the comparison.
     ''' </summary>
-    Overrides Function ToString() As String
+    Overrides Function ToString() As String Implements IDatabaseObject.ToString
         Dim oStringBuilder As New System.Text.StringBuilder("GARVADOR.Core::cAttendantHistory" & Environment.NewLine)
 
         oStringBuilder.Append("HID: " & m_iHID & Environment.NewLine)

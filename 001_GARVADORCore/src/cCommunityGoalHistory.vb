@@ -59,7 +59,7 @@ Implements fenvibex.DataTools.IDatabaseObject
     ''' reach this version. The hash comes from ToString, so two instances with equal field values
     ''' give equal hashes, and Update relies on that to spot changes made elsewhere.
     ''' </summary>
-    Public Shadows Function GetHashCode() As Integer
+    Public Shadows Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
         Return Me.ToString().GetHashCode()
     End Function
 
@@ -431,7 +431,7 @@ Implements fenvibex.DataTools.IDatabaseObject
     ''' the function returns False. Fields are set through their setters, which raise the change
     ''' events and fill the update hash.
     ''' </summary>
-    Public Function Load(ByVal _HID As Integer) As Boolean
+    Public Function Load(ByVal _HID As Integer) As Boolean Implements IDatabaseObject.Load
         Dim bReturn As Boolean = False
         Dim strSQL As String
         Dim oDR As IDataReader = Nothing
@@ -518,7 +518,7 @@ Implements fenvibex.DataTools.IDatabaseObject
     ''' check in Update compares. A field left out of this text could change in the database without
     ''' Update noticing.
     ''' </summary>
-    Public Overrides Function ToString() As String
+    Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
         Dim sb As New System.Text.StringBuilder("GARVADOR.Core::cCommunityGoalHistory" & System.Environment.NewLine)
         sb.Append("HID: " & HID & Environment.NewLine)
         sb.Append("GoalID: " & Me.GoalID & Environment.NewLine)
@@ -546,7 +546,7 @@ Implements fenvibex.DataTools.IDatabaseObject
     ''' Fields are reset directly, not through the setters, so no change events fire and nothing is
     ''' recorded as changed.
     ''' </summary>
-    Public Sub Clear()
+    Public Sub Clear() Implements IDatabaseObject.Clear
         If (m_UpdateHash.Count > 0) Then m_UpdateHash.Clear()
         m_OriginalHashCode = 0
         m_iHID = 0
@@ -571,7 +571,7 @@ Implements fenvibex.DataTools.IDatabaseObject
         m_bIsNew = True
     End Sub
 
-    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean
+    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
         Dim bReturn As Boolean = False
         Dim sSQL As String = ""
         Dim FieldValue As Object
@@ -814,7 +814,7 @@ Implements fenvibex.DataTools.IDatabaseObject
     ''' rNew is set through its setter before the INSERT text is built, so a replica stores the new
     ''' row already flagged.
     ''' </summary>
-    Public Function Add() As Boolean
+    Public Function Add() As Boolean Implements IDatabaseObject.Add
 
         Dim bReturn As Boolean = False
         Dim sSQL As String

@@ -48,15 +48,15 @@ Public Class cConsumerGoalHistory
 
 #Region " IDatabaseObject Interface "
 
-	Public Event UniqueIdentifierChanged(ByVal sender As Object, ByVal e As System.EventArgs) Implements IDatabaseObject.UniqueIdentifierChanged
+	Public Event UniqueIdentifierChanged(ByVal sender As Object, ByVal e As System.EventArgs)
 
-	Public ReadOnly Property UniqueIdentifier() As Integer
+	Public ReadOnly Property UniqueIdentifier() As Integer Implements IDatabaseObject.UniqueIdentifier
 		Get
 			Return Me.HID
 		End Get
 	End Property
 
-	Public Sub ReLoad()
+	Public Sub ReLoad() Implements IDatabaseObject.ReLoad
 			' HID is 0 until a Load or Add succeeds, so an object that was never saved has nothing
 			' to reload.
 			If Me.HID = Nothing Then Exit Sub
@@ -85,7 +85,7 @@ Public Class cConsumerGoalHistory
 	''' reference still get the default hash. Any change to a field shown by ToString changes this
 	''' value.
 	''' </summary>
-	Public Shadows Function GetHashCode() As Integer
+	Public Shadows Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
 		Return ToString().GetHashCode()
 	End Function
 
@@ -492,13 +492,13 @@ Public Class cConsumerGoalHistory
 
 	Private m_bIsNew As Boolean
 
-	Public ReadOnly Property IsNew() As Boolean
+	Public ReadOnly Property IsNew() As Boolean Implements IDatabaseObject.IsNew
 		Get
 			Return m_bIsNew
 		End Get
 	End Property
 
-	Public ReadOnly Property HasChanges() As Boolean
+	Public ReadOnly Property HasChanges() As Boolean Implements IDatabaseObject.HasChanges
 		Get
 			Return (m_UpdateHash.Count <> 0)
 		End Get
@@ -523,7 +523,7 @@ Public Class cConsumerGoalHistory
 		End If
 	End Sub
 
-	Public Function Load(ByVal _HID As Integer) As Boolean
+	Public Function Load(ByVal _HID As Integer) As Boolean Implements IDatabaseObject.Load
 		Dim bLoaded As Boolean = False
 
 		Dim sSQL As String
@@ -598,7 +598,7 @@ Public Class cConsumerGoalHistory
 	''' Every persisted field must appear here. The change snapshot and GetHashCode are built from
 	''' this text, so a field left out would not be seen by the check in Update.
 	''' </summary>
-	Public Overrides Function ToString() As String
+	Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
 		Dim sb As New StringBuilder("GARVADOR.Core::cConsumerGoalHistory" & System.Environment.NewLine)
 
 		sb.Append("HID: " & Me.HID & System.Environment.NewLine)
@@ -633,7 +633,7 @@ Public Class cConsumerGoalHistory
 	''' Fields are written directly, so no change events fire and nothing is recorded. The data
 	''' client and replica flag are kept, so the object can be loaded again.
 	''' </summary>
-	Public Sub Clear()
+	Public Sub Clear() Implements IDatabaseObject.Clear
 		If m_UpdateHash.Count > 0 Then m_UpdateHash.Clear()
 
 		m_OriginalHashCode = 0
@@ -665,7 +665,7 @@ Public Class cConsumerGoalHistory
 
 #Region " Update "
 
-	Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean	
+	Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
 
 		Dim bUpdated As Boolean = False
 
@@ -753,7 +753,7 @@ Public Class cConsumerGoalHistory
 
 #Region " Delete "
 
-	Public Function Delete() As Boolean
+	Public Function Delete() As Boolean Implements IDatabaseObject.Delete
 		Dim bDeleted As Boolean = False
 
 		Try
@@ -782,7 +782,7 @@ Public Class cConsumerGoalHistory
 
 #Region " Add "
 
-	Public Function Add() As Boolean
+	Public Function Add() As Boolean Implements IDatabaseObject.Add
 		Dim bAdded As Boolean = False
 
 		Try

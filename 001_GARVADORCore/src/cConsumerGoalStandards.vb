@@ -46,7 +46,7 @@ Public Class cConsumerGoalStandards
 	''' Equal field values give equal codes. Update compares this against m_OriginalHashCode to spot
 	''' edits made elsewhere.
 	''' </summary>
-	Public Function GetHashCode() As Integer
+	Public Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
 		Return ToString.GetHashCode
 	End Function
 
@@ -165,7 +165,7 @@ Public Class cConsumerGoalStandards
 		m_bIsNew = True
 	End Sub
 
-	Public Function Load(ByVal _StandardGoalID As Integer) As Boolean
+	Public Function Load(ByVal _StandardGoalID As Integer) As Boolean Implements IDatabaseObject.Load
 		Dim bSuccess As Boolean = False
 		Dim SQL As String
 		Dim IDR As IDataReader = Nothing
@@ -216,7 +216,7 @@ Public Class cConsumerGoalStandards
 		Return bSuccess
 	End Function
 
-	Public Overrides Function ToString() As String
+	Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
 		' Every field is listed because this text is the basis of the change check. A field left
 		' out here would not count as a difference.
 		Dim OCSR As New StringBuilder("GARVADOR.Core::cConsumerGoalStandards" & Environment.NewLine)
@@ -229,7 +229,7 @@ Public Class cConsumerGoalStandards
 		Return OCSR.ToString
 	End Function
 
-	Public Sub Clear()
+	Public Sub Clear() Implements IDatabaseObject.Clear
 		If m_UpdateHash.Count > 0 Then
 			m_UpdateHash.Clear()
 		End If
@@ -244,7 +244,7 @@ Public Class cConsumerGoalStandards
 		m_bIsNew = True
 	End Sub
 
-	Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean
+	Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
 		Dim bSuccess As Boolean = False
 		' With no recorded changes nothing is written and False is returned.
 		If HasChanges() Then
@@ -308,7 +308,7 @@ Public Class cConsumerGoalStandards
 	End Function
 
 
-	Public Function Delete() As Boolean
+	Public Function Delete() As Boolean Implements IDatabaseObject.Delete
 		Dim bSuccess As Boolean = False
 		Try
 			Dim SQL As String
@@ -325,7 +325,7 @@ Public Class cConsumerGoalStandards
 	End Function
 
 
-	Public Function Add() As Boolean
+	Public Function Add() As Boolean Implements IDatabaseObject.Add
 		Dim bSuccess As Boolean = False
 		Try
 			'Begin the SQL Statement

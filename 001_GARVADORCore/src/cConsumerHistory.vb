@@ -81,7 +81,7 @@ Public Class cConsumerHistory
     ''' HID is copied first because Clear sets it to 0. An object that was never loaded or added has
     ''' HID 0 and is left as it is.
     ''' </summary>
-    Public Sub ReLoad()
+    Public Sub ReLoad() Implements IDatabaseObject.ReLoad
         If HID <> 0 Then
             Dim iTmpHID As Integer = HID
             Clear()
@@ -93,7 +93,7 @@ Public Class cConsumerHistory
     ''' Built from ToString, so two instances with equal field values give equal results. Update
     ''' relies on this to compare a fresh copy with the snapshot.
     ''' </summary>
-    Public Overloads Function GetHashCode() As Integer
+    Public Overloads Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
         Return ToString.GetHashCode
     End Function
 
@@ -479,7 +479,7 @@ Public Class cConsumerHistory
     ''' Returns False when no row has this HID. The object is then left cleared with IsNew True. Any
     ''' exception from the query is passed on, and the reader is closed either way.
     ''' </summary>
-    Public Function Load(ByVal _HID As Integer) As Boolean
+    Public Function Load(ByVal _HID As Integer) As Boolean Implements IDatabaseObject.Load
         Dim bSuccess As Boolean = False
 
         Dim sSQL As String
@@ -549,7 +549,7 @@ Public Class cConsumerHistory
     ''' This text is also the input to the concurrency hash. Adding, removing or reformatting a line
     ''' changes what counts as a change in the stored row.
     ''' </summary>
-    Public Overrides Function ToString() As String
+    Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
         Dim sData As New StringBuilder("GARVADOR.Core::cConsumerHistory" & Environment.NewLine)
 
         sData.Append("HID: " & HID & Environment.NewLine)
@@ -580,7 +580,7 @@ Public Class cConsumerHistory
     ''' Resets values only. No Changed events are raised, and the data client and replica flag are
     ''' kept.
     ''' </summary>
-    Public Sub Clear()
+    Public Sub Clear() Implements IDatabaseObject.Clear
         If m_UpdateHash.Count > 0 Then
             m_UpdateHash.Clear()
         End If
@@ -712,7 +712,7 @@ Public Class cConsumerHistory
         Return bSuccess
     End Function
 
-    Public Function Add() As Boolean
+    Public Function Add() As Boolean Implements IDatabaseObject.Add
         Dim bSuccess As Boolean = False
 
         Try

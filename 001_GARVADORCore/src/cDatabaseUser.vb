@@ -94,7 +94,7 @@ Public Class cDatabaseUser
 	''' Hashes the ToString text, so two objects with the same field values hash alike. Only fields
 	''' listed in ToString take part in the change check in Update.
 	''' </summary>
-	Public Overloads Function GetHashCode() As Integer
+	Public Overloads Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
 		Return ToString.GetHashCode
 	End Function
 
@@ -572,7 +572,7 @@ Public Class cDatabaseUser
 	''' Returns False and leaves the fields as they were when no row matches. Null columns are
 	''' skipped, so earlier values survive unless Clear ran first.
 	''' </summary>
-	Public Function Load(ByVal _UserID As Int32) As Boolean
+	Public Function Load(ByVal _UserID As Int32) As Boolean Implements IDatabaseObject.Load
 		Dim bRetVal As Boolean = False
 
 		Dim sSQL As String
@@ -698,7 +698,7 @@ Public Class cDatabaseUser
 		Return bRetVal
 	End Function
 
-	Public Overrides Function ToString() As String
+	Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
 		Dim sInfo As String
 
 		sInfo = "GARVADOR.Core::cDatabaseUser" & Environment.NewLine & _
@@ -727,7 +727,7 @@ Public Class cDatabaseUser
 		Return sInfo
 	End Function
 
-	Public Sub Clear()
+	Public Sub Clear() Implements IDatabaseObject.Clear
 		If (m_UpdateHash.Count > 0) Then
 			m_UpdateHash.Clear()
 		End If
@@ -763,7 +763,7 @@ Public Class cDatabaseUser
 	''' Returns False with no database call when nothing has changed. Passing False skips the
 	''' concurrency check.
 	''' </summary>
-	Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean
+	Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
 		Dim bRetVal As Boolean = False
 
 		Dim cNewLoad As cDatabaseUser
@@ -831,7 +831,7 @@ Public Class cDatabaseUser
 		Return bRetVal
 	End Function
 
-	Public Function Delete() As Boolean
+	Public Function Delete() As Boolean Implements IDatabaseObject.Delete
 		'NOTE:  We shouldn't need to delete users.  We should just inactivate them.
 		Dim bRetVal As Boolean = False
 
@@ -852,7 +852,7 @@ Public Class cDatabaseUser
 		Return bRetVal
 	End Function
 
-	Public Function Add() As Boolean
+	Public Function Add() As Boolean Implements IDatabaseObject.Add
 		Dim bRetVal As Boolean = False
 
 		Dim sSQL As String

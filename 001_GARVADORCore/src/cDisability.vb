@@ -53,7 +53,7 @@ Public Class cDisability
     ''' <summary>
     ''' Re-Loads the object in-place
     ''' </summary>
-    Public Sub ReLoad()
+    Public Sub ReLoad() Implements IDatabaseObject.ReLoad
         ' HID is an Integer, so this reads as HID <> 0. An object that was never loaded or added
         ' does nothing here.
         If HID <> Nothing Then
@@ -67,7 +67,7 @@ Public Class cDisability
     ''' Gets the hashcode of the object
     ''' </summary>
     ''' <returns>The hash code of the object's string representation</returns>
-    Public Overloads Function GetHashCode() As Integer
+    Public Overloads Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
         ' Declared Overloads rather than Overrides, so a call through an Object-typed reference
         ' still uses Object.GetHashCode. Two instances with equal field values give equal codes.
         Return ToString().GetHashCode()
@@ -325,7 +325,7 @@ Public Class cDisability
     ''' <param name="_HID">The HID of the record to load</param>
     ''' <returns>Returns True if the object has been found and loaded, or False if otherwise</returns>
     ''' <remarks>Any unsaved changes will be discarded!</remarks>
-    Public Function Load(ByVal _HID As Integer) As Boolean
+    Public Function Load(ByVal _HID As Integer) As Boolean Implements IDatabaseObject.Load
         Dim oReader As System.Data.IDataReader = Nothing
         Dim bIsLoaded As Boolean = False
 
@@ -393,7 +393,7 @@ Public Class cDisability
         End Try
         Return bIsLoaded
     End Function
-    Public Overloads Overrides Function ToString() As String
+    Public Overloads Overrides Function ToString() As String Implements IDatabaseObject.ToString
         Return "GARVADOR.Core::cDisability" & Environment.NewLine & _
                 vbTab & "HID: " & HID & Environment.NewLine & _
                 vbTab & "PersonID: " & PersonID & Environment.NewLine & _
@@ -408,7 +408,7 @@ Public Class cDisability
                 vbTab & "rChange: " & rChange & Environment.NewLine
     End Function
 
-    Public Sub Clear()
+    Public Sub Clear() Implements IDatabaseObject.Clear
         If m_UpdateHash.Count > 0 Then
             m_UpdateHash.Clear()
         End If

@@ -76,7 +76,7 @@ Public Class cDisabilityCode : Implements IDatabaseObject
     ''' runs only through a cDisabilityCode reference; through an Object reference,
     ''' Object.GetHashCode runs.
     ''' </summary>
-    Public Shadows Function GetHashCode() As Integer
+    Public Shadows Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
         Return Me.ToString().GetHashCode()
     End Function
 
@@ -328,7 +328,7 @@ Public Class cDisabilityCode : Implements IDatabaseObject
 
     End Sub
 
-    Public Function Load(ByVal _DisabilityID As Integer) As Boolean
+    Public Function Load(ByVal _DisabilityID As Integer) As Boolean Implements IDatabaseObject.Load
 
         Dim _SQL As String
         Dim _idrReader As IDataReader = Nothing
@@ -398,7 +398,7 @@ Public Class cDisabilityCode : Implements IDatabaseObject
 
     End Function
 
-    Public Overrides Function ToString() As String
+    Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
 
         ' This text is the basis of the concurrency hash. A field left out here is not checked for
         ' outside changes. It uses the stored key, so editing DisabilityID alone does not alter

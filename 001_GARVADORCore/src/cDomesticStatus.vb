@@ -12,7 +12,7 @@ Public Class cDomesticStatus
            End Get
        End Property
 
-       Public Sub ReLoad()
+       Public Sub ReLoad() Implements IDatabaseObject.ReLoad
            ' HID is 0 until the record has been loaded or added, so there is nothing to reload.
            If Me.HID = Nothing Then
                Exit Sub
@@ -26,7 +26,7 @@ Public Class cDomesticStatus
        ''' Shadows rather than Overrides, so the value depends on every field in toString; adding a
        ''' field there changes what the concurrency check in Update compares.
        ''' </summary>
-       Public Shadows Function GetHashCode() As Integer
+       Public Shadows Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
            Return toString.GetHashCode()
        End Function
 	Private m_iHID As Int32 = 0
@@ -256,7 +256,7 @@ Public Class cDomesticStatus
 	End Property
 
 
-       Public ReadOnly Property IsNew As Boolean
+       Public ReadOnly Property IsNew As Boolean Implements IDatabaseObject.IsNew
            Get
                Return m_bIsNew
            End Get
@@ -265,7 +265,7 @@ Public Class cDomesticStatus
 
 #Region " Utility Class Stuff "
 
-       Public ReadOnly Property HasChanges As Boolean
+       Public ReadOnly Property HasChanges As Boolean Implements IDatabaseObject.HasChanges
            Get
                ' True once any property has been set to a value different from its current one
                ' since the last Load, Add or Update.
@@ -294,7 +294,7 @@ Public Class cDomesticStatus
            m_iPersonID = _PersonID
        End Sub
 
-       Public Function Load(ByVal _HID As Int32) As Boolean
+       Public Function Load(ByVal _HID As Int32) As Boolean Implements IDatabaseObject.Load
 
            Load = False
 
@@ -347,7 +347,7 @@ Public Class cDomesticStatus
        End Function
 
 
-       Public Overrides Function toString() As String
+       Public Overrides Function toString() As String Implements IDatabaseObject.ToString
 
            Dim buf As New StringBuilder("GARVADOR.Core::cDomesticStatus" & Environment.NewLine)
            buf.Append("HID: " & HID & Environment.NewLine)
@@ -370,7 +370,7 @@ Public Class cDomesticStatus
        ''' unsaved changes.
        ''' </summary>
        ''' <remarks></remarks>
-       Public Sub Clear()
+       Public Sub Clear() Implements IDatabaseObject.Clear
            ' Clear EVERY field in the Class.
            If m_UpdateHash.Count > 0 Then m_UpdateHash.Clear()
            ' Nothing for an Integer is 0.
@@ -389,7 +389,7 @@ Public Class cDomesticStatus
            m_bIsNew = True
        End Sub
 
-       Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean
+       Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
            Update = False
 
            ' With nothing pending, no SQL is run and the result stays False.
@@ -464,7 +464,7 @@ Public Class cDomesticStatus
 
        End Function
 
-	Public Function Delete() As Boolean
+	Public Function Delete() As Boolean Implements IDatabaseObject.Delete
 
 		Delete = False
 
@@ -483,7 +483,7 @@ Public Class cDomesticStatus
 
 	End Function
 
-	Public Function Add() As Boolean
+	Public Function Add() As Boolean Implements IDatabaseObject.Add
 
 		Add = False
 

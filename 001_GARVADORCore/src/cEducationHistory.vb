@@ -37,7 +37,7 @@ Public Class cEducationHistory
             Return Me.HID
         End Get
     End Property
-	Public Sub ReLoad()
+	Public Sub ReLoad() Implements IDatabaseObject.ReLoad
 		' An object that was never loaded or added has HID 0, and nothing happens.
 		If Me.HID <> 0 Then
 			' HID is kept before Clear because Clear resets it to 0.
@@ -51,7 +51,7 @@ Public Class cEducationHistory
 	''' in Update. Because it shadows rather than overrides, callers holding the object as Object
 	''' get the default hash instead.
 	''' </summary>
-	Public Shadows Function GetHashCode() As Integer
+	Public Shadows Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
 		Return Me.ToString().GetHashCode
 	End Function
     Public ReadOnly Property HID As Integer
@@ -242,7 +242,7 @@ Public Class cEducationHistory
             m_iPersonID = _PersonID
         End If
 	End Sub
-	public Function Load(ByVal _HID as Integer) as Boolean
+	public Function Load(ByVal _HID as Integer) as Boolean Implements IDatabaseObject.Load
 		dim bReturn as Boolean = false
 		Dim sSQL As String
 		Dim reader As IDataReader = nothing
@@ -280,7 +280,7 @@ Public Class cEducationHistory
 		End Try
 		Return bReturn
 	End Function
-    Public Overrides Function ToString() As String
+    Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
         Dim sb As New System.Text.StringBuilder("GARVADOR.Core::cEducationHistory" & Environment.NewLine)
         sb.Append("HID: " & Me.HID & Environment.NewLine)
         sb.Append("PersonID: " & Me.PersonID & Environment.NewLine)
@@ -295,7 +295,7 @@ Public Class cEducationHistory
         Return sb.ToString
     End Function
 	
-    public Sub Clear 
+    public Sub Clear Implements IDatabaseObject.Clear
 		If m_UpdateHash.count > 0 Then m_UpdateHash.Clear
 		m_OriginalHashCode = 0
         m_iHID = 0
@@ -310,7 +310,7 @@ Public Class cEducationHistory
             m_brChange = False
            m_bIsNew = True
     End Sub
-	public function Update(Optional ByVal CheckForDifferences As Boolean = true)  As Boolean
+	public function Update(Optional ByVal CheckForDifferences As Boolean = true)  As Boolean Implements IDatabaseObject.Update
 		Dim bReturn As Boolean = false
         If Me.hasChanges = True
             If CheckForDifferences = True
@@ -370,7 +370,7 @@ Public Class cEducationHistory
         Return bReturn
     End Function
 	
-    public function Delete() As Boolean
+    public function Delete() As Boolean Implements IDatabaseObject.Delete
 		Dim bReturn As Boolean = false
         Try
             Dim sSQL As String
@@ -384,7 +384,7 @@ Public Class cEducationHistory
         End Try
         Return bReturn
     End Function
-    public Function Add() As Boolean
+    public Function Add() As Boolean Implements IDatabaseObject.Add
 		Dim bReturn As Boolean = false
         Try
             If m_bIsReplica = True

@@ -109,7 +109,7 @@ Public Class cEmploymentHistory
     End Property
 
     'Reverts the cEmploymentHistory to the state it was in when it was loaded from database.
-    Public Sub ReLoad()
+    Public Sub ReLoad() Implements IDatabaseObject.ReLoad
         ' An HID of 0 (Nothing) means the object was never loaded or added, so there is no row to
         ' reload from.
         If Me.HID <> Nothing Then
@@ -758,7 +758,7 @@ Public Class cEmploymentHistory
 
 
     'Load row from database based on primary key.
-    Public Function Load(ByVal _HID As Integer) As Boolean
+    Public Function Load(ByVal _HID As Integer) As Boolean Implements IDatabaseObject.Load
         Load = False
         Dim sSQL As String
         Dim oReader As IDataReader = Nothing
@@ -877,7 +877,7 @@ Public Class cEmploymentHistory
         Return sString.ToString
     End Function
 
-    Public Sub Clear()
+    Public Sub Clear() Implements IDatabaseObject.Clear
         ' Clear bypasses the setters, so no Changed events are raised for the reset fields.
         If m_UpdateHash.Count > 0 Then m_UpdateHash.Clear()
 
@@ -926,7 +926,7 @@ Public Class cEmploymentHistory
 
     'Writes the changed attributes to the database as an update of the existing row.
     'Returns true if successful.
-    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean
+    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
         Update = False
         If HasChanges Then
             If CheckForDifferences Then
@@ -1005,7 +1005,7 @@ Public Class cEmploymentHistory
 
     'Deletes row from database using the primary key as criteria.
     'Returns true if successful.
-    Public Function Delete() As Boolean
+    Public Function Delete() As Boolean Implements IDatabaseObject.Delete
         Delete = False
         Try
             Dim sSQL As String
@@ -1023,7 +1023,7 @@ Public Class cEmploymentHistory
     'Writes the attributes as a new row in the database regardless if
     'it's an update to an existing instance or a new instance.
     'Returns true if successful.
-    Public Function Add() As Boolean
+    Public Function Add() As Boolean Implements IDatabaseObject.Add
         Add = False
         Try
             ' Going through the setter sets m_brNew before the value list is built, so replica

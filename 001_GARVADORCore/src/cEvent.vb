@@ -370,7 +370,7 @@ Public Class cEvent
 	End Function
 
 
-    Public Overrides Function ToString() As String
+    Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
         Dim sb As New StringBuilder("GARVADOR.Core::cEvent" & Environment.NewLine)
 
         sb.Append("EventID: " & EventID & Environment.NewLine)

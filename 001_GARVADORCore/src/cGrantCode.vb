@@ -60,7 +60,7 @@ Public Class cGrantCode
     ''' Reload the object using the unique identifier.
     ''' (Typically it is not a good idea to keep a updated object for long periods of time so if you want to make sure you have not already been updated just call ReLoad.)
     ''' </summary>
-    Public Sub ReLoad()
+    Public Sub ReLoad() Implements fenvibex.DataTools.IDatabaseObject.ReLoad
         ' A nonzero id converts to True. With 0 (never loaded, never added, or cleared) nothing is
         ' reloaded.
         If m_iGrantIDOriginal Then
@@ -618,7 +618,7 @@ Public Class cGrantCode
     ''' Loads the specified _ grant ID.
     ''' </summary>
     ''' <param name="_GrantID">The _ grant ID.</param>
-    Public Function Load(ByVal _GrantID As Integer) As Boolean
+    Public Function Load(ByVal _GrantID As Integer) As Boolean Implements fenvibex.DataTools.IDatabaseObject.Load
 
         ' Returns True only when a row with this id exists. On False the instance stays cleared,
         ' with id 0 and IsNew True, and the id assigned by the constructor is gone. Database
@@ -689,7 +689,7 @@ Public Class cGrantCode
     ''' stored key, not GrantID. A field added to the class must be added here too, or changes made
     ''' to it elsewhere go unnoticed.
     ''' </summary>
-    Public Overrides Function ToString() As String
+    Public Overrides Function ToString() As String Implements fenvibex.DataTools.IDatabaseObject.ToString
         Dim sb As New System.Text.StringBuilder("GARVADOR.Core::cGrantCode" & Environment.NewLine)
 
         sb.Append("GrantID: " & m_iGrantIDOriginal & Environment.NewLine)
@@ -718,7 +718,7 @@ Public Class cGrantCode
     ''' <summary>
     ''' Clears this instance.
     ''' </summary>
-    Public Sub Clear()
+    Public Sub Clear() Implements fenvibex.DataTools.IDatabaseObject.Clear
 
         ' Resets to the state of an unsaved record, including id 0. Unlike the constructor it does
         ' not fetch a new id.

@@ -42,7 +42,7 @@ Public Class cHousingHistory
     End Property
 
     'Request to reload the record into memory.
-    Public Sub ReLoad()
+    Public Sub ReLoad() Implements IDatabaseObject.ReLoad
         ' A record with HID 0 has never been loaded or added, so there is nothing to reload.
         If Me.HID <> 0 Then
             ' Clear resets HID, so the id is kept before clearing.
@@ -437,7 +437,7 @@ Public Class cHousingHistory
         If _PersonID > 0 Then m_iPersonID = _PersonID
     End Sub
 
-    Public Function Load(ByVal _HID As Integer) As Boolean
+    Public Function Load(ByVal _HID As Integer) As Boolean Implements IDatabaseObject.Load
         Dim bRetVal As Boolean = False
         Dim DataString As String
         Dim reader As IDataReader = Nothing
@@ -499,7 +499,7 @@ Public Class cHousingHistory
     ''' <summary>
     ''' The output feeds GetHashCode. Only fields listed here take part in Update's change check.
     ''' </summary>
-    Public Overrides Function ToString() As String
+    Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
         Dim strRet As New StringBuilder("GARVADOR.Core::cHousingHistory" & System.Environment.NewLine)
         strRet.Append("HID: " & HID & System.Environment.NewLine)
         strRet.Append("PersonID: " & PersonID & System.Environment.NewLine)
@@ -526,7 +526,7 @@ Public Class cHousingHistory
     ''' Assigns the fields directly, not through the setters, so no events fire and nothing is added
     ''' to m_UpdateHash.
     ''' </summary>
-    Public Sub Clear()
+    Public Sub Clear() Implements IDatabaseObject.Clear
         'Clear the update hash first.
         If m_UpdateHash.Count > 0 Then m_UpdateHash.Clear()
 
@@ -555,7 +555,7 @@ Public Class cHousingHistory
 
     End Sub
 
-    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean
+    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
         Dim bRetVal As Boolean = False
         Dim DataString As String
         Dim enumerator As IDictionaryEnumerator
@@ -626,7 +626,7 @@ Public Class cHousingHistory
         Return bRetVal
     End Function
 
-    Public Function Delete() As Boolean
+    Public Function Delete() As Boolean Implements IDatabaseObject.Delete
         Dim bRetVal As Boolean = False
         Dim SQLString As String
         Try
@@ -644,7 +644,7 @@ Public Class cHousingHistory
         Return bRetVal
     End Function
 
-    Public Function Add() As Boolean
+    Public Function Add() As Boolean Implements IDatabaseObject.Add
         Dim bRetVal As Boolean = False
         Dim DataString As String
         Try

@@ -301,7 +301,7 @@ Public Class cIncomeHistory
 	''' <summary>
 	''' Hashes the text form, so two objects with equal field values give the same hash.
 	''' </summary>
-	Public Function GetHashCode() As Integer
+	Public Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
 		Return (Me.ToString).GetHashCode
 	End Function
 
@@ -346,7 +346,7 @@ Public Class cIncomeHistory
 		m_UpdateHash.Clear()
 	End Sub
 
-	Public Function Load(ByVal _HID As Integer) As Boolean
+	Public Function Load(ByVal _HID As Integer) As Boolean Implements IDatabaseObject.Load
 		Dim sSQL As String
 		Dim drData As IDataReader = Nothing
 		Dim bRetVal As Boolean = False
@@ -397,7 +397,7 @@ Public Class cIncomeHistory
 	End Function
 
 
-	Public Overrides Function ToString() As String
+	Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
 		Dim stTemp As New System.Text.StringBuilder("")
 		stTemp.Append("GARVADOR.Core::cIncomeHistory" & System.Environment.NewLine)
 		stTemp.Append("HID: " & Me.HID & System.Environment.NewLine)
@@ -420,7 +420,7 @@ Public Class cIncomeHistory
 	''' Writes the fields directly instead of using the setters, so no change events fire and
 	''' nothing is queued. The object reads as new until the next load or add.
 	''' </summary>
-	Public Sub Clear()
+	Public Sub Clear() Implements IDatabaseObject.Clear
 		If m_UpdateHash.Count > 0 Then m_UpdateHash.Clear()
 		m_OriginalHashCode = 0
 		m_iHID = 0

@@ -497,7 +497,7 @@ Public Class cInsuranceHistory
     '''  Hash code computed from the object's current values.
     ''' </summary>
     ''' <returns>Returns the hash code of the text listing of the object.</returns>
-    Public Shadows Function GetHashCode() As Integer
+    Public Shadows Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
         ' This is Shadows, not Overrides, so only calls made through a cInsuranceHistory
         ' reference use it. Two instances with the same field text give the same hash, which
         ' is what the Update check relies on.
@@ -509,7 +509,7 @@ Public Class cInsuranceHistory
     '''  Overridden ToString() function to list the contents as text.
     ''' </summary>
     ''' <returns>Returns a string listing each field and its value.</returns>
-    Public Overrides Function ToString() As String
+    Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
 
         Dim oStringBuilder As StringBuilder
 
@@ -542,7 +542,7 @@ Public Class cInsuranceHistory
     ''' <summary>
     '''  Sets the values for this object back to that of a brand 'new' instance.
     ''' </summary>
-    Public Sub Clear()
+    Public Sub Clear() Implements IDatabaseObject.Clear
 
         ' Fields are reset below through the m_ variables, so no Changed event is raised and
         ' nothing enters the update hash.
@@ -576,7 +576,7 @@ Public Class cInsuranceHistory
     ''' <summary>
     '''  Save the current object's values to the database
     ''' </summary>
-    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean
+    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
 
         Dim bReturn As Boolean = False
 
@@ -685,7 +685,7 @@ Public Class cInsuranceHistory
     ''' <summary>
     '''  Deletes the object's existing values from the database
     ''' </summary>
-    Public Function Delete() As Boolean
+    Public Function Delete() As Boolean Implements IDatabaseObject.Delete
 
         Dim bReturn As Boolean = False
 
@@ -715,7 +715,7 @@ Public Class cInsuranceHistory
     ''' Inserts a new record into the database with current object values.
     ''' </summary>
     ''' <returns>True if successful.</returns>
-    Public Function Add() As Boolean
+    Public Function Add() As Boolean Implements IDatabaseObject.Add
 
         Dim bReturn As Boolean = False
 
@@ -800,7 +800,7 @@ Public Class cInsuranceHistory
     ''' </summary>
     ''' <param name="_HID">Primary Key</param>
     ''' <returns>True if successful.</returns>
-    Public Function Load(ByVal _HID As Integer) As Boolean
+    Public Function Load(ByVal _HID As Integer) As Boolean Implements IDatabaseObject.Load
 
         Dim bReturn As Boolean = False
 

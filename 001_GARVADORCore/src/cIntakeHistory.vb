@@ -57,7 +57,7 @@ Public Class cIntakeHistory
     ''' Hashes the text from toString, so every column shown there takes part in the concurrency
     ''' check in Update.
     ''' </summary>
-    Public Function GetHashCode() As Integer
+    Public Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
         Return Me.ToString.GetHashCode
     End Function
 
@@ -264,7 +264,7 @@ Public Class cIntakeHistory
     End Property
 
     ' Loads and populates the Intake History object
-    Public Function Load(ByVal _HID As Int32) As Boolean
+    Public Function Load(ByVal _HID As Int32) As Boolean Implements IDatabaseObject.Load
 
         Dim bResult As Boolean = False
         Dim sSQL As String
@@ -319,7 +319,7 @@ Public Class cIntakeHistory
     ''' Every stored column must appear here, because the concurrency hash is built from this
     ''' text.
     ''' </summary>
-    Public Overrides Function toString() As String
+    Public Overrides Function toString() As String Implements IDatabaseObject.ToString
         Dim strReturn As New System.Text.StringBuilder("GARVADOR.Core::cIntakeHistory" & System.Environment.NewLine)
         strReturn.Append("HID: " & Me.HID & System.Environment.NewLine)
         strReturn.Append("GrantID: " & Me.GrantID & System.Environment.NewLine)
@@ -335,7 +335,7 @@ Public Class cIntakeHistory
     End Function
 
     ' Clears all member data in the object and sets it back to the original state
-    Public Sub Clear()
+    Public Sub Clear() Implements IDatabaseObject.Clear
         ' The baseline hash is zeroed too, so an Update with checks on a cleared object will
         ' throw.
         If m_UpdateHash.Count > 0 Then m_UpdateHash.Clear()
@@ -354,7 +354,7 @@ Public Class cIntakeHistory
     End Sub
 
     ' Checks all relevent values and updates the database with changes
-    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean
+    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
 
         Dim bResult As Boolean = False
         Dim oCurrentCopy As cIntakeHistory
@@ -429,7 +429,7 @@ Public Class cIntakeHistory
     End Function
 
     ' Deletes the loaded object from the database.
-    Public Function Delete() As Boolean
+    Public Function Delete() As Boolean Implements IDatabaseObject.Delete
 
         Dim bResult As Boolean = False
         Dim sSQL As String
@@ -449,7 +449,7 @@ Public Class cIntakeHistory
     End Function
 
     ' Adds a new Intake History object to the database.
-    Public Function Add() As Boolean
+    Public Function Add() As Boolean Implements IDatabaseObject.Add
 
         Dim bResult As Boolean = False
         Dim sSQL As String

@@ -258,7 +258,7 @@ Public Class cInventory
     End Get
   End Property
 
-  Public Function Load(ByVal _InventoryNumber As Integer) As Boolean
+  Public Function Load(ByVal _InventoryNumber As Integer) As Boolean Implements IDatabaseObject.Load
     Dim sSQL As String
     Dim drResult As IDataReader = Nothing
     Dim bOK As Boolean = False
@@ -331,7 +331,7 @@ Public Class cInventory
 
   End Function
 
-  Public Overrides Function ToString() As String
+  Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
     Dim oSb As New StringBuilder("GARVADOR.Core::cInventory" & System.Environment.NewLine)
 
     oSb.Append("InventoryNumber: " & InventoryNumber & System.Environment.NewLine)
@@ -352,7 +352,7 @@ Public Class cInventory
   ''' <summary>
   ''' Sets fields directly, so no change events fire and nothing is recorded for update.
   ''' </summary>
-  Public Sub Clear()
+  Public Sub Clear() Implements IDatabaseObject.Clear
     If m_UpdateHash.Count > 0 Then m_UpdateHash.Clear()
 
     m_OriginalHashCode = 0
@@ -368,7 +368,7 @@ Public Class cInventory
     m_bIsNew = True
   End Sub
 
-  Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean
+  Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
     Dim sSQL As String
     Dim oEnum As IDictionaryEnumerator
     Dim bOK As Boolean = False
@@ -441,7 +441,7 @@ Public Class cInventory
 
   End Function
 
-  Public Function Delete() As Boolean
+  Public Function Delete() As Boolean Implements IDatabaseObject.Delete
     Dim sSQL As String
     Dim bOK As Boolean = False
 
@@ -463,7 +463,7 @@ Public Class cInventory
 
   End Function
 
-  Public Function Add() As Boolean
+  Public Function Add() As Boolean Implements IDatabaseObject.Add
     Dim sSQL As String
     Dim bOK As Boolean = False
     Dim oInventoryNumber As Object

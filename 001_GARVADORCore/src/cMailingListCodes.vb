@@ -194,7 +194,7 @@ Public Class cMailingListCodes
     ''' Reloads the current record from the database
     ''' </summary>
     ''' ----------------------------------------------------------------------
-    Public Sub ReLoad()
+    Public Sub ReLoad() Implements IDatabaseObject.ReLoad
         ' An ID of 0 means there is no record to reload.
         If MailingListID <> 0 Then
             Dim iID As Integer = MailingListID
@@ -211,7 +211,7 @@ Public Class cMailingListCodes
     ''' <remarks>
     ''' </remarks>
     ''' ----------------------------------------------------------------------
-    Public Overrides Function ToString() As String
+    Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
         ' Every field feeds the change-detection hash. A field not appended here is ignored when
         ' comparing records.
         Dim oString As New StringBuilder("clsMailingListCodes" & Environment.NewLine)
@@ -228,7 +228,7 @@ Public Class cMailingListCodes
     ''' Returns a hash value based on the current contents of the record
     ''' </summary>
     ''' ----------------------------------------------------------------------
-    Public Shadows Function GetHashCode() As Integer
+    Public Shadows Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
         ' Because this is Shadows rather than Overrides, only calls made through a
         ' cMailingListCodes reference reach it. Calls through Object or an interface use
         ' Object.GetHashCode.
@@ -242,7 +242,7 @@ Public Class cMailingListCodes
     ''' <remarks>
     ''' </remarks>
     ''' ----------------------------------------------------------------------
-    Public Sub Clear()
+    Public Sub Clear() Implements IDatabaseObject.Clear
         ' Clear raises no change events.
         If Me.m_UpdateHash.Count > 0 Then Me.m_UpdateHash.Clear()
         Me.m_OriginalHashCode = 0

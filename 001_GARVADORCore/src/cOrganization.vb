@@ -490,7 +490,7 @@ Public Class cOrganization
     ''' The ID is copied first because Clear sets it to 0. Nothing happens for a record that has
     ''' no ID yet.
     ''' </summary>
-    Public Sub ReLoad()
+    Public Sub ReLoad() Implements IDatabaseObject.ReLoad
         If OrganizationID <> 0 Then
             Dim iOrganizationID As Integer = OrganizationID
             Me.Clear()
@@ -503,7 +503,7 @@ Public Class cOrganization
     ''' reference. Code holding the object as Object, including a Hashtable, gets the base hash
     ''' instead. Two objects with identical field values give the same number here.
     ''' </summary>
-    Public Shadows Function GetHashCode() As Integer
+    Public Shadows Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
         Return Me.ToString().GetHashCode()
     End Function
 
@@ -597,7 +597,7 @@ Public Class cOrganization
     ''' returns False. Fields go through the setters, so change events fire for each loaded
     ''' value.
     ''' </summary>
-    Public Function Load(ByVal _OrganizationID As Integer) As Boolean
+    Public Function Load(ByVal _OrganizationID As Integer) As Boolean Implements IDatabaseObject.Load
 
         Dim sSelect As String
         Dim bSuccess As Boolean
@@ -716,7 +716,7 @@ Public Class cOrganization
     ''' concurrency check in Update. A field left out would not be compared when deciding
     ''' whether the stored record changed meanwhile.
     ''' </summary>
-    Public Overrides Function ToString() As String
+    Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
         Dim sb As New StringBuilder("GARVADOR.Core::cOrganization" & Environment.NewLine)
         sb.Append("OrganizationID: " & OrganizationID & Environment.NewLine)
         sb.Append("ParentID: " & ParentID & Environment.NewLine)
@@ -751,7 +751,7 @@ Public Class cOrganization
     ''' Writes the fields directly, bypassing the setters, so no change events fire and nothing
     ''' enters m_UpdateHash. The cached keyword, people and mailing list data is not touched.
     ''' </summary>
-    Public Sub Clear()
+    Public Sub Clear() Implements IDatabaseObject.Clear
         ' Clear the updateHash - this gets called in case we had an existing record loaded and want to create a new one.
         If m_UpdateHash.Count > 0 Then
             m_UpdateHash.Clear()
@@ -793,7 +793,7 @@ Public Class cOrganization
     ''' Refuses a record that was never loaded or added. Throws
     ''' UnderlyingDataHasChangedException when the stored record no longer matches the snapshot.
     ''' </summary>
-    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean
+    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
         Dim bReturnValue As Boolean = False
         Dim sUpdate As String
         Dim de As IDictionaryEnumerator
@@ -1108,7 +1108,7 @@ Public Class cOrganization
     ''' success IsNew becomes True but the fields and OrganizationID stay in memory. Update then
     ''' refuses the object, and the Get methods return empty lists.
     ''' </summary>
-    Public Function Delete() As Boolean
+    Public Function Delete() As Boolean Implements IDatabaseObject.Delete
         Dim sSQL As String
         Dim bReturnValue As Boolean = False
 
@@ -1141,7 +1141,7 @@ Public Class cOrganization
 
         Return bReturnValue
     End Function
-    Public Function Add() As Boolean
+    Public Function Add() As Boolean Implements IDatabaseObject.Add
         Dim bReturnValue As Boolean = False
         Dim sInsert As String
 

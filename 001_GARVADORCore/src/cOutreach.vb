@@ -144,7 +144,7 @@ Public Class cOutreach
     ''' HID is copied before Clear because Clear resets it to 0. Nothing happens for an object
     ''' that has no HID yet.
     ''' </summary>
-    Public Sub ReLoad()
+    Public Sub ReLoad() Implements IDatabaseObject.ReLoad
         If Me.HID <> Nothing Then
             Dim iHID As Int32 = Me.HID
             Clear()

@@ -296,7 +296,7 @@ Partial Public Class cPerson
         ' A fresh instance starts with ContactID 10 rather than 0.
         m_iContactID = 10
     End Sub
-    Public Function Load(ByVal _PersonID As Integer) As Boolean
+    Public Function Load(ByVal _PersonID As Integer) As Boolean Implements IDatabaseObject.Load
         Dim bReturn As Boolean = False
         Dim sql As String
         Dim reader As IDataReader = Nothing

@@ -13,7 +13,7 @@ Partial Public Class cPerson
 	''' Update takes its saved-state baseline from the hash of this text. Adding or removing a line
 	''' here changes what counts as a change by someone else.
 	''' </summary>
-	Public Overrides Function ToString() As String
+	Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
 		Return "" _
 			  & "GARVADOR.Core::cPerson" & Environment.NewLine _
 			  & vbTab & "PersonID: " & PersonID & Environment.NewLine _
@@ -65,7 +65,7 @@ Partial Public Class cPerson
 			  & vbTab & "c Homeless: " & cHomeless & Environment.NewLine
 	End Function
 
-	Public Sub Clear()
+	Public Sub Clear() Implements IDatabaseObject.Clear
 		' Needs m_UpdateHash to exist already. Clear does not create it.
 		If (m_UpdateHash.Count > 0) Then Me.m_UpdateHash.Clear()
 
@@ -141,7 +141,7 @@ Partial Public Class cPerson
 		m_bIsNew = True
 	End Sub
 
-	Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean
+	Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
 		Dim bReturn As Boolean = False
 		' With no pending field changes this returns before anything is written. Keyword and
 		' mailing-list edits made on their own are not saved by this call either.
@@ -404,7 +404,7 @@ Partial Public Class cPerson
 	''' The statements run one at a time with no transaction. A failure partway leaves the earlier
 	''' deletes in place.
 	''' </summary>
-	Public Function Delete() As Boolean
+	Public Function Delete() As Boolean Implements IDatabaseObject.Delete
 		Dim bReturn As Boolean = False
 		Dim sSQL As String
 
@@ -447,9 +447,9 @@ Partial Public Class cPerson
 		Return bReturn
 	End Function
 
-	Public Function Add() As Boolean
+	Public Function Add() As Boolean Implements IDatabaseObject.Add
 		' Delegates to the overload, passing True.
-		Add(True)
+		Return Add(True)
 	End Function
 
 End Class

@@ -104,7 +104,7 @@ Partial Public Class cPerson
                 Dim oAutoEntry As New cConsumerHistory(m_oDataClient, m_bIsReplica)
 
                 oAutoEntry.PersonID = PersonID
-                oAutoEntry.HistoryCodeID = Constants.HistoryCodes.InitialCreation
+                oAutoEntry.HistoryCodeID = Constants.HistoryCodes.InitialEntry
                 oAutoEntry.Date = Now
                 oAutoEntry.Notes = "Do not delete this record"
                 oAutoEntry.UserID = UserID
@@ -236,7 +236,7 @@ Partial Public Class cPerson
 
             oBuildSQL.SQL = "SELECT TOP 1 Date FROM [Consumer History]"
             oBuildSQL.AddItem("PersonID=" & m_iPersonID)
-            oBuildSQL.AddItem("HistoryCodeID=" & Constants.HistoryCodes.ClientInactive)
+            oBuildSQL.AddItem("HistoryCodeID=" & Constants.HistoryCodes.ConsumerBecomesInactive)
             ' Date.MaxValue and Date.MinValue mean no bound on that side, so the clause is left
             ' out.
             If _dEndDate <> Date.MaxValue Then
@@ -258,7 +258,7 @@ Partial Public Class cPerson
 
                 oBuildSQL.SQL = "SELECT COUNT(HID) FROM [Consumer History]"
                 oBuildSQL.AddItem("PersonID=" & m_iPersonID)
-                oBuildSQL.AddItem("HistoryCodeID=" & Constants.HistoryCodes.ActivationDate)
+                oBuildSQL.AddItem("HistoryCodeID=" & Constants.HistoryCodes.ConsumerReactivates)
                 ' Only a reactivation strictly after the inactive date cancels it. If a person is
                 ' marked inactive 5 Mar and reactivated 5 Mar, they still became inactive. A
                 ' reactivation on 6 Mar makes the result False.
@@ -295,7 +295,7 @@ Partial Public Class cPerson
             'Most recent reason from period
             sSQL = "SELECT Top 1 RSACode FROM [Inactive Codes] WHERE InactiveID = (SELECT TOP 1 InactiveID FROM [Consumer History] WHERE" & _
             " PersonID=" & m_iPersonID & " AND Date >= " & m_oDataClient.FormatDate(_dBegDate, False) & " AND Date < " & _
-            m_oDataClient.FormatDate(_dEndDate, False) & " AND HistoryCodeID=" & Constants.HistoryCodes.ClientInactive & " ORDER BY Date DESC, InactiveID, HID)"
+            m_oDataClient.FormatDate(_dEndDate, False) & " AND HistoryCodeID=" & Constants.HistoryCodes.ConsumerBecomesInactive & " ORDER BY Date DESC, InactiveID, HID)"
 
             ' When several inactive entries share the latest date, the one with the lowest
             ' InactiveID, then the lowest HID, supplies the reason.
@@ -323,7 +323,7 @@ Partial Public Class cPerson
         Try
 
             sSQL = "SELECT TOP 1 Date FROM [Consumer History] WHERE PersonID=" & m_iPersonID & " And Date < " & _
-            m_oDataClient.FormatDate(_dEndDate, False) & " AND HistoryCodeID=" & Constants.HistoryCodes.ClientInactive & " ORDER BY Date DESC, InactiveID, HID"
+            m_oDataClient.FormatDate(_dEndDate, False) & " AND HistoryCodeID=" & Constants.HistoryCodes.ConsumerBecomesInactive & " ORDER BY Date DESC, InactiveID, HID"
 
             oScalar = m_oDataClient.ExecuteScalar(sSQL)
             If IsDate(oScalar) Then
@@ -350,7 +350,7 @@ Partial Public Class cPerson
         Try
 
             sSQL = "SELECT TOP 1 Date FROM [Consumer History] WHERE PersonID=" & m_iPersonID & " And Date < " & _
-            m_oDataClient.FormatDate(_dEndDate, False) & " AND HistoryCodeID=" & Constants.HistoryCodes.ActivationDate & " ORDER BY Date DESC, HID"
+            m_oDataClient.FormatDate(_dEndDate, False) & " AND HistoryCodeID=" & Constants.HistoryCodes.ConsumerReactivates & " ORDER BY Date DESC, HID"
 
 
             oScalar = m_oDataClient.ExecuteScalar(sSQL)
@@ -381,18 +381,18 @@ Partial Public Class cPerson
             ' end with a real start gives a lower bound only.
             If _dBegDate = Date.MinValue AndAlso _dEndDate <> Date.MaxValue Then
 
-                sSQL = "SELECT Date FROM [Consumer History] WHERE PersonID=" & m_iPersonID & " AND HistoryCodeID=" & Constants.HistoryCodes.ClientStarted & " AND Date < " & m_oDataClient.FormatDate(_dEndDate, False) & " ORDER BY Date DESC"
+                sSQL = "SELECT Date FROM [Consumer History] WHERE PersonID=" & m_iPersonID & " AND HistoryCodeID=" & Constants.HistoryCodes.PersonBecomesConsumer & " AND Date < " & m_oDataClient.FormatDate(_dEndDate, False) & " ORDER BY Date DESC"
 
             ElseIf _dEndDate = Date.MaxValue AndAlso _dBegDate <> Date.MinValue Then
 
 
-                sSQL = "SELECT Date FROM [Consumer History] WHERE PersonID=" & m_iPersonID & " AND HistoryCodeID=" & Constants.HistoryCodes.ClientStarted & " AND Date >= " & m_oDataClient.FormatDate(_dBegDate, False) & " ORDER BY Date DESC"
+                sSQL = "SELECT Date FROM [Consumer History] WHERE PersonID=" & m_iPersonID & " AND HistoryCodeID=" & Constants.HistoryCodes.PersonBecomesConsumer & " AND Date >= " & m_oDataClient.FormatDate(_dBegDate, False) & " ORDER BY Date DESC"
 
 
             Else
                 ' This also covers the case where both bounds are open-ended, formatting MinValue
                 ' and MaxValue as literal dates.
-                sSQL = "SELECT Date FROM [Consumer History] WHERE PersonID=" & m_iPersonID & " AND HistoryCodeID=" & Constants.HistoryCodes.ClientStarted & " AND Date >= " & m_oDataClient.FormatDate(_dBegDate, False) & " And Date < " & m_oDataClient.FormatDate(_dEndDate, False) & " ORDER BY Date DESC"
+                sSQL = "SELECT Date FROM [Consumer History] WHERE PersonID=" & m_iPersonID & " AND HistoryCodeID=" & Constants.HistoryCodes.PersonBecomesConsumer & " AND Date >= " & m_oDataClient.FormatDate(_dBegDate, False) & " And Date < " & m_oDataClient.FormatDate(_dEndDate, False) & " ORDER BY Date DESC"
             End If
 
             oScalar = m_oDataClient.ExecuteScalar(sSQL)

@@ -72,7 +72,7 @@ Partial Public Class cPerson
     ''' This discards all in-memory field values and reloads them from the database by the
     ''' current ID.
     ''' </summary>
-    Public Sub ReLoad()
+    Public Sub ReLoad() Implements IDatabaseObject.ReLoad
         ' A record whose PersonID is 0 is left as it is, with nothing cleared and nothing
         ' loaded.
         If Me.PersonID <> 0 Then
@@ -85,7 +85,7 @@ Partial Public Class cPerson
         End If
     End Sub
 
-    Public Overloads Function GetHashCode() As Integer
+    Public Overloads Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
         ' The hash comes only from the ToString text. Two instances with the same ToString
         ' output hash alike, and the hash changes whenever that text changes.
         Return ToString().GetHashCode()

@@ -69,7 +69,7 @@ Public Class cReferral
 		End Get
 	End Property
 
-	Public Sub ReLoad()
+	Public Sub ReLoad() Implements IDatabaseObject.ReLoad
 		Dim iHID As Integer
 
 		If HID <> 0 Then
@@ -86,7 +86,7 @@ Public Class cReferral
 	''' The value is the hash of ToString, so it changes whenever any field does. Update uses
 	''' this hash to detect edits made by others.
 	''' </summary>
-	Public Function GetHashCode() As Integer
+	Public Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
 		Return ToString.GetHashCode()
 	End Function
 
@@ -498,7 +498,7 @@ Public Class cReferral
 	''' The output feeds the concurrency hash. Any field left out here would not be checked by
 	''' Update.
 	''' </summary>
-	Public Overrides Function ToString() As String
+	Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
 
 		With New StringBuilder
 
@@ -534,7 +534,7 @@ Public Class cReferral
 	''' This resets all fields directly, so no Changed events fire. The child collections are
 	''' dropped so they reload for the next HID, and the object counts as new again.
 	''' </summary>
-	Public Sub Clear()
+	Public Sub Clear() Implements IDatabaseObject.Clear
 
 		If m_UpdateHash.Count > 0 Then Me.m_UpdateHash.Clear()
 		Me.m_OriginalHashCode = 0

@@ -206,7 +206,7 @@ Public Class cReferralStaff
 		m_iHID = _HID
 	End Sub
 
-	Public Function Load(ByVal _PKID As Int32) As Boolean
+	Public Function Load(ByVal _PKID As Int32) As Boolean Implements IDatabaseObject.Load
 		Dim bResult As Boolean = False
 		Dim sSQL As String
 		Dim oDataReader As IDataReader = Nothing
@@ -267,7 +267,7 @@ Public Class cReferralStaff
 	''' Every stored field must appear here. The concurrency hash is taken from this text, so a
 	''' field left out would go unchecked.
 	''' </summary>
-	Public Overrides Function toString() As String
+	Public Overrides Function toString() As String Implements IDatabaseObject.ToString
 
            Dim s As StringBuilder = New StringBuilder("GARVADOR.Core::cReferralStaff" & System.Environment.NewLine)
 
@@ -289,7 +289,7 @@ Public Class cReferralStaff
        ''' <summary>
        ''' Resets to the state of a new object. Nothing gives 0, False and DateTime.MinValue.
        ''' </summary>
-       Public Sub Clear()
+       Public Sub Clear() Implements IDatabaseObject.Clear
 
            If m_UpdateHash.Count > 0 Then m_UpdateHash.Clear()
 
@@ -381,7 +381,7 @@ Public Class cReferralStaff
 
        End Function
 
-	Public Function Delete() As Boolean
+	Public Function Delete() As Boolean Implements IDatabaseObject.Delete
 		Dim bResult As Boolean = False
 
 		Try
@@ -401,7 +401,7 @@ Public Class cReferralStaff
 		Return bResult
 	End Function
 
-	Public Function Add() As Boolean
+	Public Function Add() As Boolean Implements IDatabaseObject.Add
 		Dim bResult As Boolean = False
 
 

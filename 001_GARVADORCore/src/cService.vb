@@ -304,7 +304,7 @@ Public Class cService
 
 #Region "Methods"
 
-    Public Function Load(ByVal _ServiceID As Integer) As Boolean
+    Public Function Load(ByVal _ServiceID As Integer) As Boolean Implements IDatabaseObject.Load
         ' When no row matches, the instance has already been cleared and stays marked new.
         Load = False
         'LOAD Loads an instance with a recordset based on the supplied unique identifier
@@ -380,7 +380,7 @@ Public Class cService
     ''' To string iteration for logging
     ''' </summary>
     ''' <returns>String representation of instance's values</returns>
-    Public Overrides Function ToString() As String
+    Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
 
         Dim sb As New StringBuilder("GARVADOR.Core::cServices" & Environment.NewLine)
         ' The original ID is used rather than ServiceID, so the conflict hash ignores an unsaved

@@ -67,7 +67,7 @@ Public Class cTransportationHistory
     ''' The hash covers every field through ToString, so two objects with equal printed values give
     ''' equal hashes. Update relies on this to compare the stored row with m_OriginalHashCode.
     ''' </summary>
-    Public Shadows Function GetHashCode() As Integer
+    Public Shadows Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
         Return ToString.GetHashCode
     End Function
 
@@ -311,7 +311,7 @@ Private m_oDataClient As fenvibex.DataTools.CDataClientBase
     ''' Returns False when no row matches. The object is cleared either way, so afterwards it reads
     ''' as new with default values.
     ''' </summary>
-    Public Function Load(ByVal _HID As Integer) As Boolean
+    Public Function Load(ByVal _HID As Integer) As Boolean Implements IDatabaseObject.Load
         Load = False
         Dim dr As IDataReader = Nothing
         Dim strSql As String
@@ -377,7 +377,7 @@ Private m_oDataClient As fenvibex.DataTools.CDataClientBase
             dr = Nothing
         End Try
     End Function
-    Public Overrides Function ToString() As String
+    Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
         Dim sb As New StringBuilder("GARVADOR.Core::cTransportationHistory" & Environment.NewLine)
         sb.Append("HID: " & HID & Environment.NewLine)
         sb.Append("PersonID: " & PersonID & Environment.NewLine)
@@ -393,7 +393,7 @@ Private m_oDataClient As fenvibex.DataTools.CDataClientBase
         sb.Append("rchange: " & rchange & Environment.NewLine)
         Return sb.ToString
     End Function
-    Public Sub Clear()
+    Public Sub Clear() Implements IDatabaseObject.Clear
         If m_UpdateHash.Count > 0 Then
             m_UpdateHash.Clear()
         End If
@@ -492,7 +492,7 @@ Private m_oDataClient As fenvibex.DataTools.CDataClientBase
         End Try
     End Function
 
-    Public Function Add() As Boolean
+    Public Function Add() As Boolean Implements IDatabaseObject.Add
         Add = False
         Try
             ' On a replica, the new-row flag is set before the INSERT text is built so that it is

@@ -272,7 +272,7 @@ Public Class cVRStatusHistory
        End Property
 #End Region
 
-       ReadOnly Property IsNew() As Boolean
+       ReadOnly Property IsNew() As Boolean Implements IDatabaseObject.IsNew
            Get
                Return m_bIsNew
            End Get
@@ -281,7 +281,7 @@ Public Class cVRStatusHistory
        ''' <summary>
        ''' True once any setter has stored a differing value since the last Load, Add or Update.
        ''' </summary>
-       ReadOnly Property HasChanges() As Boolean
+       ReadOnly Property HasChanges() As Boolean Implements IDatabaseObject.HasChanges
            Get
                Return m_UpdateHash.Count <> 0
            End Get
@@ -313,7 +313,7 @@ Public Class cVRStatusHistory
        End Sub
 #End Region
 
-       Public Sub ReLoad()
+       Public Sub ReLoad() Implements IDatabaseObject.ReLoad
            ' HID 0 means the object was never loaded or added, so there is nothing to reread.
            If HID <> 0 Then
                ' HID is saved before Clear, because Clear zeroes it.
@@ -327,11 +327,11 @@ Public Class cVRStatusHistory
        ''' This is Shadows, not Overrides. Only calls typed as cVRStatusHistory reach it; calls
        ''' through Object or IDatabaseObject use Object.GetHashCode.
        ''' </summary>
-       Public Shadows Function GetHashCode() As Int32
+       Public Shadows Function GetHashCode() As Int32 Implements IDatabaseObject.GetHashCode
            Return Me.ToString.GetHashCode
        End Function
 
-       Public Function Load(ByVal _HID As Int32) As Boolean
+       Public Function Load(ByVal _HID As Int32) As Boolean Implements IDatabaseObject.Load
            Dim b As Boolean = False
            Dim SQL As String
            Dim dr As IDataReader = Nothing
@@ -378,7 +378,7 @@ Public Class cVRStatusHistory
        ''' This text is the concurrency fingerprint. Adding, removing or reformatting a line
        ''' changes every hash, so baselines taken before the change will not match.
        ''' </summary>
-       Public Overrides Function ToString() As String
+       Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
            Dim b As New StringBuilder("GARVADOR.Core::cVRStatusHistory" & System.Environment.NewLine)
            b.Append("HID: " & HID & System.Environment.NewLine)
            b.Append("PersonID: " & PersonID & System.Environment.NewLine)
@@ -399,7 +399,7 @@ Public Class cVRStatusHistory
        ''' <summary>
        ''' This raises no Changed events. Listeners keep the values they last saw.
        ''' </summary>
-       Public Sub Clear()
+       Public Sub Clear() Implements IDatabaseObject.Clear
            If m_UpdateHash.Count > 0 Then m_UpdateHash.Clear()
 
            m_OriginalHashCode = Nothing
@@ -421,7 +421,7 @@ Public Class cVRStatusHistory
            m_bIsNew = True
        End Sub
 
-       Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean
+       Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
            Dim b As Boolean = False
            ' With no tracked changes, nothing is queried and False is returned.
            If HasChanges Then
@@ -492,7 +492,7 @@ Public Class cVRStatusHistory
            Return b
        End Function
 
-       Public Function Delete() As Boolean
+       Public Function Delete() As Boolean Implements IDatabaseObject.Delete
            Dim b As Boolean = False
            Try
                Dim SQL As String = "DELETE FROM [VR Status History] WHERE HID = " & m_iHID
@@ -507,7 +507,7 @@ Public Class cVRStatusHistory
            Return b
        End Function
 
-       Public Function Add() As Boolean
+       Public Function Add() As Boolean Implements IDatabaseObject.Add
            Dim b As Boolean = False
            Try
                ' rNew is set through the property, so it lands in the update hash. That hash is

@@ -68,7 +68,7 @@ Partial Public Class cVolunteer
     ''' Loads one record by its record number. Returns True only when a row was read. With no row it
     ''' returns False and leaves the new flag and the update hash as they were.
     ''' </summary>
-    Public Function Load(ByVal _HID As Integer) As Boolean
+    Public Function Load(ByVal _HID As Integer) As Boolean Implements IDatabaseObject.Load
 
         Dim sSQL As String
         Dim oDataReader As IDataReader = Nothing

@@ -9,7 +9,7 @@ Partial Public Class cVolunteer
     ''' Update hashes this text as the baseline after a save. A field not appended here is not part
     ''' of that baseline.
     ''' </summary>
-    Public Overrides Function ToString() As String
+    Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
 
         Dim s As StringBuilder, vbcrlf As String
 
@@ -96,7 +96,7 @@ Partial Public Class cVolunteer
     ''' Resets every answer and discards pending changes. m_oDataClient and m_bIsReplica are not
     ''' touched, so the object stays bound to the same data client. m_UpdateHash must already exist.
     ''' </summary>
-    Public Sub Clear()
+    Public Sub Clear() Implements IDatabaseObject.Clear
 
         'Data
         If m_UpdateHash.Count > 0 Then m_UpdateHash.Clear()
@@ -282,7 +282,7 @@ Partial Public Class cVolunteer
     ''' <summary>
     ''' Returns True or throws. It never returns False.
     ''' </summary>
-    Public Function Delete() As Boolean
+    Public Function Delete() As Boolean Implements IDatabaseObject.Delete
 
         Dim rtn As Boolean = False
 

@@ -101,7 +101,7 @@ Partial Public Class cVolunteer
     ''' The hash comes from the ToString text, so two objects with the same text hash alike and the
     ''' value moves whenever that text changes.
     ''' </summary>
-    Public Overloads Overrides Function GetHashCode() As Integer
+    Public Overloads Overrides Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
         Return Me.ToString.GetHashCode
     End Function
 

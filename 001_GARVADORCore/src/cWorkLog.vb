@@ -64,7 +64,7 @@ Public Class cWorkLog
     ''' <summary>
     ''' ReLoad is a no-op for an object with HID 0, meaning one that was never loaded or added.
     ''' </summary>
-    Public Sub ReLoad()
+    Public Sub ReLoad() Implements IDatabaseObject.ReLoad
         If HID = Nothing Then
             Exit Sub
         End If
@@ -80,7 +80,7 @@ Public Class cWorkLog
     ''' cWorkLog reference reach it. It hashes the ToString text, so the concurrency check in Update
     ''' covers exactly the fields that ToString lists.
     ''' </summary>
-    Public Overloads Function GetHashCode() As Integer
+    Public Overloads Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
         Return ToString.GetHashCode
     End Function
 
@@ -925,7 +925,7 @@ Public Class cWorkLog
     ''' <summary>
     ''' Returns False when no row has this HID. The object is then left cleared with IsNew True.
     ''' </summary>
-    Public Function Load(ByVal _HID As Integer) As Boolean
+    Public Function Load(ByVal _HID As Integer) As Boolean Implements IDatabaseObject.Load
         Dim bRC As Boolean = False
 
         Dim sSQL As String
@@ -1079,7 +1079,7 @@ Public Class cWorkLog
     ''' concurrent changes in Update. Values are converted with the current culture, which stays
     ''' consistent because both hashes are computed in the same process.
     ''' </summary>
-    Public Overrides Function ToString() As String
+    Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
         Dim Builder As New StringBuilder("GARVADOR.Core::cWorkLog" & Environment.NewLine)
 
         Builder.Append("HID: " & HID & Environment.NewLine)
@@ -1116,7 +1116,7 @@ Public Class cWorkLog
     ''' Fields are reset directly without the setters, so no Changed events are raised. m_bIsReplica
     ''' and the data client are kept.
     ''' </summary>
-    Public Sub Clear()
+    Public Sub Clear() Implements IDatabaseObject.Clear
         '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
         'Clear the UpdateHash if there are items in it.
         '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
@@ -1169,7 +1169,7 @@ Public Class cWorkLog
     ''' Only the columns recorded in the update hash are written. Fields changed by assigning to
     ''' private members bypass the hash and are not saved.
     ''' </summary>
-    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean
+    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
         Dim bRC As Boolean = False
 
         '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
@@ -1266,7 +1266,7 @@ Public Class cWorkLog
         Return bRC
     End Function
 
-    Public Function Delete() As Boolean
+    Public Function Delete() As Boolean Implements IDatabaseObject.Delete
         Dim bRC As Boolean = False
 
         Try
@@ -1299,7 +1299,7 @@ Public Class cWorkLog
     ''' Add builds the INSERT from every field, not from the update hash, so values set in the
     ''' constructor or before Add are all written.
     ''' </summary>
-    Public Function Add() As Boolean
+    Public Function Add() As Boolean Implements IDatabaseObject.Add
         Dim bRC As Boolean = False
 
         Try
