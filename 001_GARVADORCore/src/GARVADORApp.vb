@@ -5,6 +5,11 @@ Public Interface IApplication
 	ReadOnly Property IsReplica() As Boolean
 	ReadOnly Property State() As Integer
 	ReadOnly Property DisplayVersion() As String
+	ReadOnly Property CustomGarvadorClient() As Boolean
+	Property SiteID() As Integer
+	Property FileServerVersion() As Decimal
+	Property UserLevel() As Integer
+	ReadOnly Property IsP2P() As Boolean
 
 	Property ServerType() As DatabaseType
 	Property AccessPath() As String

@@ -534,9 +534,14 @@ Public Class cDatabaseUser
 
 			sUserName = New [String](" "c, 100)
 			Dim lSize As Int32 = 100
-			GetUserName(sUserName, lSize)
-			' If the buffer holds no null character, IndexOf returns -1 and Substring throws.
-			m_sUserName = sUserName.Substring(0, sUserName.IndexOf(Microsoft.VisualBasic.ChrW(0)))
+			Try
+				GetUserName(sUserName, lSize)
+				' If the buffer holds no null character, IndexOf returns -1 and Substring throws.
+				m_sUserName = sUserName.Substring(0, sUserName.IndexOf(Microsoft.VisualBasic.ChrW(0)))
+			Catch ex As Exception When TypeOf ex Is DllNotFoundException OrElse TypeOf ex Is EntryPointNotFoundException OrElse TypeOf ex Is Runtime.InteropServices.MarshalDirectiveException
+				' No advapi32 here (Mono off Windows): the platform's own login name.
+				m_sUserName = Environment.UserName
+			End Try
 			If m_sUserName <> "" Then
 				bRetVal = True
 			End If
