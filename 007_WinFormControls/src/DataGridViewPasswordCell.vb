@@ -9,8 +9,7 @@ Public Class DataGridViewPasswordCell
     Private m_cPasswordChar As Char = PasswordTextBox.DefaultPasswordChar
     Private m_bEncrypted As Boolean = False
     ''' <summary>
-    ''' Only the encrypted constructor's provider defaults to AES. The other constructors keep
-    ''' Rijndael.
+    ''' Every constructor's provider defaults to Rijndael (the AES cipher).
     ''' </summary>
     Private m_EncryptionProvider As CSecurity.SymmectricProviders = CSecurity.SymmectricProviders.Rijndael
 
@@ -23,7 +22,7 @@ Public Class DataGridViewPasswordCell
         m_cPasswordChar = PasswordChar
     End Sub
 
-    Public Sub New(isEncrypted As Boolean, Optional encryptionProvider As CSecurity.SymmectricProviders = CSecurity.SymmectricProviders.AES)
+    Public Sub New(isEncrypted As Boolean, Optional encryptionProvider As CSecurity.SymmectricProviders = CSecurity.SymmectricProviders.Rijndael)
         MyBase.New
         m_bEncrypted = isEncrypted
         m_EncryptionProvider = encryptionProvider

@@ -26,10 +26,9 @@ Public Class DataGridViewPasswordColumn
     End Sub
 
     ''' <summary>
-    ''' When the provider is omitted, AES is used. The other constructors leave the default of
-    ''' Rijndael.
+    ''' When the provider is omitted, Rijndael (the AES cipher) is used, as by the other constructors.
     ''' </summary>
-    Public Sub New(isEncrypted As Boolean, Optional encryptionProvider As CSecurity.SymmectricProviders = CSecurity.SymmectricProviders.AES)
+    Public Sub New(isEncrypted As Boolean, Optional encryptionProvider As CSecurity.SymmectricProviders = CSecurity.SymmectricProviders.Rijndael)
 
         MyBase.New( )
         m_bEncrypted = isEncrypted

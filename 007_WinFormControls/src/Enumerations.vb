@@ -21,7 +21,8 @@ End Enum
 
 ''' <summary>
 ''' Values 0 to 7 match the numbers of DialogResult, so a cast between them keeps the meaning. Edit
-''' and Delete come after them.
+''' and Delete come after them. Create is the Edit answer under the name a caller uses when it
+''' goes on to create or edit.
 ''' </summary>
 Public Enum DialogResultEx
     None = 0
@@ -34,4 +35,5 @@ Public Enum DialogResultEx
     No = 7
     Edit = 8
     Delete = 9
+    Create = Edit
 End Enum

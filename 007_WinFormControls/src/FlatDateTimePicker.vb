@@ -191,7 +191,7 @@ Public Class FlatDateTimePicker
     ''' If the control has a check box and it is not checked, then an empty string is returned.</remarks>
     <System.ComponentModel.Browsable(False), _
     System.ComponentModel.DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), _
-    System.ComponentModel.EditorBrowsable(ComponentModel.EditorBrowsableState.Advanced) _
+    System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Advanced) _
     > Public Overrides Property Text() As String
         Get
             ' An unchecked box reads as empty text, matching the blank display.
