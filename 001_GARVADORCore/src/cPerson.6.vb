@@ -281,10 +281,10 @@ Partial Public Class cPerson
         End Try
     End Function
 
-    ''' <summary>Returns the last ClientInactive reason during the period</summary>
+    ''' <summary>Returns the last ConsumerBecomesInactive reason during the period</summary>
     ''' <param name="_dBegDate">Beginning date</param>
     ''' <param name="_dEndDate">Ending date (not inclusive)</param>
-    ''' <returns>Last ClientInactive reason during the period, Other if none</returns>
+    ''' <returns>Last ConsumerBecomesInactive reason during the period, Other if none</returns>
     Public Function InactiveReason(ByVal _dBegDate As Date, ByVal _dEndDate As Date) As Constants.InactiveCodes
         Dim sSQL As String
         Dim oScalar As Object
@@ -396,7 +396,7 @@ Partial Public Class cPerson
             End If
 
             oScalar = m_oDataClient.ExecuteScalar(sSQL)
-            ' Only the presence of a ClientStarted entry matters. The ORDER BY does not change the
+            ' Only the presence of a PersonBecomesConsumer entry matters. The ORDER BY does not change the
             ' result, and with no entry the function stays False.
             If IsDate(oScalar) Then
 

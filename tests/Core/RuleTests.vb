@@ -1,0 +1,109 @@
+' The rules the jobs rest on: the "changed by someone else" check, the replica flags, the
+' clean-up of the I&R referral lists and the consumer history codes the reports count.
+Public Class RuleTests
+
+    Private ReadOnly m_oDc As CDataClientBase = Database.NewClient()
+
+    Private Function AddPerson(Optional isReplica As Boolean = False) As cPerson
+        Dim p As New cPerson(m_oDc, isReplica)
+        p.FirstName = "Grace"
+        p.LastName = Database.Unique("Hopper")
+        p.ContactID = Constants.ContactTypes.Consumer
+        p.UserID = 1
+        p.Add()
+        Return p
+    End Function
+
+    Private Function Reload(id As Integer, Optional isReplica As Boolean = False) As cPerson
+        Dim p As New cPerson(m_oDc, isReplica)
+        p.Load(id)
+        Return p
+    End Function
+
+    <DbFact>
+    Public Sub StaleCopyIsRefusedUnlessTheCheckIsWaived()
+        Dim id As Integer = AddPerson().PersonID
+        Dim first As cPerson = Reload(id)
+        Dim second As cPerson = Reload(id)
+
+        first.City = "Albany"
+        Assert.True(first.Update())
+
+        second.City = "Buffalo"
+        Assert.Throws(Of UnderlyingDataHasChangedException)(Function() second.Update())
+        Assert.Equal("Albany", Reload(id).City)
+
+        Assert.True(second.Update(False))
+        Assert.Equal("Buffalo", Reload(id).City)
+    End Sub
+
+    <DbFact>
+    Public Sub ReplicaMarksAddedRowsNewAndEditedRowsChanged()
+        Dim added As cPerson = AddPerson(isReplica:=True)
+        Dim stored As cPerson = Reload(added.PersonID, True)
+        Assert.True(stored.rNew)
+        Assert.False(stored.rChange)
+
+        Dim id As Integer = AddPerson().PersonID
+        Dim edited As cPerson = Reload(id, True)
+        Assert.False(edited.rNew)
+        edited.City = "Utica"
+        edited.Update()
+        Assert.True(Reload(id).rChange)
+
+        Dim local As cPerson = Reload(AddPerson().PersonID)
+        local.City = "Rome"
+        local.Update()
+        Assert.False(Reload(local.PersonID).rChange)
+    End Sub
+
+    <DbFact>
+    Public Sub StaffReferralsDropRepeatsAndThePrimaryReferral()
+        Dim ir As New cServiceReferral(m_oDc, False, 1)
+        ir.PersonID = AddPerson().PersonID
+        ir.ServiceID = 1
+        ir.RequestDate = Date.Now
+        ir.ReferralID = 2
+        ir.Add()
+        ir.ReferredToStaff.Columns("HID").DefaultValue = ir.HID
+        For Each staffID As Integer In {3, 2, 3, 4}
+            Dim row As DataRow = ir.ReferredToStaff.NewRow()
+            row("PersonID") = staffID
+            ir.ReferredToStaff.Rows.Add(row)
+        Next
+        ir.Update()
+
+        Dim loaded As New cServiceReferral(m_oDc, False)
+        loaded.Load(ir.HID)
+        Dim stored = loaded.ReferredToStaff.Rows.Cast(Of DataRow).Select(Function(r) CInt(r("PersonID"))).OrderBy(Function(i) i)
+        Assert.Equal({3, 4}, stored.ToArray())
+    End Sub
+
+    <DbFact>
+    Public Sub HistoryCodesDecideInactiveReactivatedAndBecameConsumer()
+        Dim p As cPerson = AddPerson()
+        Dim begin As New Date(2024, 1, 1), finish As New Date(2024, 4, 1)
+        Assert.False(p.BecameInactiveDuringPeriod(begin, finish))
+        Assert.False(p.BecameConsumerDuringPeriod(begin, finish))
+
+        AddHistory(p.PersonID, Constants.HistoryCodes.ConsumerBecomesInactive, New Date(2024, 2, 1))
+        AddHistory(p.PersonID, Constants.HistoryCodes.PersonBecomesConsumer, New Date(2024, 1, 15))
+        Assert.True(p.BecameInactiveDuringPeriod(begin, finish))
+        Assert.Equal(New Date(2024, 2, 1), p.InactiveDate(finish).Date)
+        Assert.True(p.BecameConsumerDuringPeriod(begin, finish))
+
+        AddHistory(p.PersonID, Constants.HistoryCodes.ConsumerReactivates, New Date(2024, 2, 10))
+        Assert.False(p.BecameInactiveDuringPeriod(begin, finish))
+        Assert.Equal(New Date(2024, 2, 10), p.ReactivationDate(finish).Date)
+    End Sub
+
+    Private Sub AddHistory(personID As Integer, code As Constants.HistoryCodes, day As Date)
+        Dim h As New cConsumerHistory(m_oDc, False)
+        h.PersonID = personID
+        h.HistoryCodeID = code
+        h.Date = day
+        h.UserID = 1
+        h.Add()
+    End Sub
+
+End Class
