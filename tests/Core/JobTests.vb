@@ -79,13 +79,13 @@ Public Class JobTests
         Dim sName As String = Database.Unique("Center ")
         org.OrgName = sName
         org.Notes = "This organization was added via the IRLog"
-        org.Phone = "555-0100"
+        org.POC = "Pat"
         Assert.True(org.Add())
 
         Dim loaded As New cOrganization(m_oDc, False)
         Assert.True(loaded.Load(org.OrganizationID))
         Assert.Equal(sName, loaded.OrgName)
-        Assert.Equal("555-0100", loaded.Phone)
+        Assert.Equal("Pat", loaded.POC)
     End Sub
 
     <DbFact>
