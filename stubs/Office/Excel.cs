@@ -111,7 +111,7 @@ namespace OfficeStandIn.Excel
             ActiveSheet = new Worksheet(this, first);
         }
 
-        public string FullName { get; private set; }
+        internal string FullName { get; private set; }
 
         public void SaveAs(string Filename)
         {
@@ -442,7 +442,6 @@ namespace OfficeStandIn.Excel
         /// <summary>xlCenter -4108, xlLeft -4131, xlRight -4152, xlGeneral 1.</summary>
         public int HorizontalAlignment
         {
-            get { return 1; }
             set
             {
                 Style.Alignment.Horizontal = value == -4108 ? XLAlignmentHorizontalValues.Center
@@ -508,7 +507,7 @@ namespace OfficeStandIn.Excel
                     if (R1C1.IsMatch(s)) cell.FormulaR1C1 = s.Substring(1);
                     else cell.FormulaA1 = s.Substring(1);
                 }
-                else if (s.Trim().Length > 0 && double.TryParse(s, NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.CurrentCulture, out d))
+                else if (s.Trim().Length > 0 && double.TryParse(s, NumberStyles.Float, CultureInfo.CurrentCulture, out d) && !double.IsNaN(d) && !double.IsInfinity(d))
                     cell.Value = d;
                 else
                     cell.Value = s;
@@ -543,7 +542,6 @@ namespace OfficeStandIn.Excel
         /// <summary>A colour of Excel's 56-colour palette (the file's indexed colours, offset by 7).</summary>
         public int ColorIndex
         {
-            get { return 0; }
             set { _style.Fill.BackgroundColor = value > 0 ? XLColor.FromIndex(value + 7) : XLColor.NoColor; }
         }
     }

@@ -119,7 +119,8 @@ namespace OfficeStandIn.Word
             FullName = fullName;
         }
 
-        public string FullName { get; private set; }
+        internal string FullName { get; private set; }
+        internal WordApplication App { get { return _app; } }
         public bool Saved { get; set; }
 
         internal Body Body
@@ -141,10 +142,11 @@ namespace OfficeStandIn.Word
             get { return new Range(this); }
         }
 
+        /// <summary>Makes this the active document, with the insertion point at its start.</summary>
         public void Activate()
         {
             _app.ActiveDocument = this;
-            _app.Selection.Clear();
+            _app.Selection.MoveToStart(Body.Descendants<Paragraph>().FirstOrDefault());
         }
 
         public void CheckSpelling()
@@ -205,9 +207,17 @@ namespace OfficeStandIn.Word
         {
             System.Windows.Forms.IDataObject data = System.Windows.Forms.Clipboard.GetDataObject();
             string text = data == null ? null : data.GetData(System.Windows.Forms.DataFormats.Text) as string;
-            _doc.Body.RemoveAllChildren<Paragraph>();
+            Body body = _doc.Body;
+            body.RemoveAllChildren<Paragraph>();
+            body.RemoveAllChildren<Table>();
+            SectionProperties section = body.GetFirstChild<SectionProperties>();
+            Paragraph last = null;
             foreach (string line in Regex.Split(text ?? string.Empty, "\r\n|\r|\n"))
-                _doc.Body.AppendChild(new Paragraph(new Run(new Text(line) { Space = SpaceProcessingModeValues.Preserve })));
+            {
+                last = new Paragraph(new Run(new Text(line) { Space = SpaceProcessingModeValues.Preserve }));
+                if (section != null) section.InsertBeforeSelf(last); else body.AppendChild(last);
+            }
+            _doc.App.Selection.MoveToEnd(last);
         }
 
         public void Copy()
@@ -287,7 +297,13 @@ namespace OfficeStandIn.Word
             }
         }
 
-        private void MoveToEnd(Paragraph para)
+        internal void MoveToStart(Paragraph para)
+        {
+            Clear();
+            _para = para;
+        }
+
+        internal void MoveToEnd(Paragraph para)
         {
             _para = para;
             _after = para.ChildElements.LastOrDefault(e => !(e is ParagraphProperties));
@@ -370,15 +386,17 @@ namespace OfficeStandIn.Word
             return row;
         }
 
-        /// <summary>Removes the selection's table row and moves into the row that followed it.</summary>
+        /// <summary>Removes the selection's table row and moves into what followed it.</summary>
         internal void DeleteRow()
         {
             TableRow row = CurrentRow();
             TableRow next = row.NextSibling<TableRow>();
             Table table = row.Ancestors<Table>().First();
+            Paragraph following = table.NextSibling() as Paragraph;
             row.Remove();
             if (!table.Elements<TableRow>().Any()) table.Remove();
             if (next != null) MoveToEnd(next.Elements<TableCell>().First().Elements<Paragraph>().First());
+            else if (following != null) MoveToStart(following);
             else Clear();
         }
     }
