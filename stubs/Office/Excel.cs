@@ -379,9 +379,10 @@ namespace OfficeStandIn.Excel
             else Cells.InsertColumnsBefore(_c2 - _c1 + 1);
         }
 
-        /// <summary>Filter buttons on the range's top row over the data below it.</summary>
+        /// <summary>Puts filter buttons on the range's top row over the data below it, or takes the sheet's off again.</summary>
         public void AutoFilter()
         {
+            if (_sheet.Sheet.AutoFilter.IsEnabled) { _sheet.Sheet.AutoFilter.Clear(); return; }
             IXLRange used = _sheet.Sheet.RangeUsed();
             int lastRow = used == null ? _r1 : Math.Max(_r1, used.LastRow().RowNumber());
             int c1 = _kind == Kind.Rows ? (used == null ? 1 : used.FirstColumn().ColumnNumber()) : _c1;
