@@ -80,20 +80,20 @@ Public NotInheritable Class UpdateDb
             oApp.DataClient.ExecuteNonQuery(sSql)
             ' One row per value of AccessCodes; names that need spaces are set by hand, all others
             ' use the enum member name.
-            For Each EnumValue As Integer In [Enum].GetValues(GetType(Constants.AccessCodes))
+            For Each EnumValue As Integer In [Enum].GetValues(GetType(GARVADOR.Core.Constants.AccessCodes))
                 Dim sDescription As String = ""
                 'Could maybe put descriptions in a resource file or database table
                 'I'm just going to hard code them
                 'Get the enum name from the list of names
                 Select Case EnumValue
-                    Case Constants.AccessCodes.AssistiveTechnology
+                    Case GARVADOR.Core.Constants.AccessCodes.AssistiveTechnology
                         sDescription = "Assistive Technology"
-                    Case Constants.AccessCodes.HealthCareServices
+                    Case GARVADOR.Core.Constants.AccessCodes.HealthCareServices
                         sDescription = "Health Care Services"
-                    Case Constants.AccessCodes.Transportation
+                    Case GARVADOR.Core.Constants.AccessCodes.Transportation
                         sDescription = "Transportation"
                     Case Else
-                        sDescription = [Enum].GetName(GetType(Constants.AccessCodes), EnumValue)
+                        sDescription = [Enum].GetName(GetType(GARVADOR.Core.Constants.AccessCodes), EnumValue)
                         'sDescription could actually be brought in from a use resources
                         'db or possibly from a localized resources one.
                 End Select
@@ -116,6 +116,37 @@ Public NotInheritable Class UpdateDb
         ' Reset only when a table or column was added, so an unchanged database keeps the cached
         ' schema.
         If bNoAccessCategories OrElse bNocolumns Then ResetSavedSchema()
+    End Sub
+    ''' <summary>
+    ''' Same pattern as AddAccessCategories: one row per value of Gender, named by the enum member.
+    ''' </summary>
+    Public Shared Sub AddGenderTable(ByRef oApp As cApp)
+        Dim bFound As Boolean = False
+        If m_dtSchema Is Nothing Then m_dtSchema = oApp.DataClient.GetSchema()
+        For Each dr As DataRow In m_dtSchema.Rows
+            If dr("Table_Name") = "Gender Codes" Then
+                bFound = True
+            End If
+        Next
+        If Not bFound Then
+            Dim sSql As String = _
+            "CREATE TABLE [Gender Codes] " & _
+            "([GenderID] Integer Not Null, [Description] Text(50), " & _
+            "CONSTRAINT pkGenderCodes PRIMARY KEY (GenderID))"
+            oApp.DataClient.ExecuteNonQuery(sSql)
+            For Each EnumValue As Integer In [Enum].GetValues(GetType(GARVADOR.Core.Constants.Gender))
+                Dim oCommand As IDbCommand = oApp.DataClient.NewCommand(Nothing)
+                Dim oGenderID As IDbDataParameter = oApp.DataClient.NewParameter("@GenderID", DbType.Int32, 0, "GenderID")
+                Dim oDescription As IDbDataParameter = oApp.DataClient.NewParameter("@Description", DbType.String, 50, "Description")
+                oCommand.CommandText = "insert into [Gender Codes] (GenderID, [Description]) Values (@GenderID, @Description)"
+                oGenderID.Value = EnumValue
+                oDescription.Value = [Enum].GetName(GetType(GARVADOR.Core.Constants.Gender), EnumValue)
+                oCommand.Parameters.Add(oGenderID)
+                oCommand.Parameters.Add(oDescription)
+                oApp.DataClient.ExecuteNonQuery(oCommand)
+            Next
+            ResetSavedSchema()
+        End If
     End Sub
     Public Shared Sub AddFloridaVRTables(ByRef oApp As cApp)
         Dim NoGrantCodeTable As Boolean = True
@@ -148,7 +179,7 @@ Public NotInheritable Class UpdateDb
     End Sub
     Public Shared Sub AddMichiganActivityCode(ByRef oApp As cApp)
         ' Michigan only; other states never get activity 6.
-        If oApp.State = Constants.States.Michigan Then
+        If oApp.State = GARVADOR.Core.Constants.States.Michigan Then
             Dim sSQL As String = "Select ActivityID from [Community Activity Codes] where ActivityID = 6"
             ' ExecuteScalar gives Nothing when no row matches, so the insert runs only when code 6
             ' is absent.

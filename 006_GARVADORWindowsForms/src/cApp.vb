@@ -37,6 +37,14 @@ Public Class cApp
 
     Public Event DataSourceInitialized(sender As cApp, success As Boolean)
 
+    ''' <summary>
+    ''' Values of State that stand for an application rather than a postal state (those are 1 to 50,
+    ''' GARVADOR.Core.Constants.States; -1 and 0 mean none is chosen).
+    ''' </summary>
+    Public Enum ApplicationState
+        PmhApp = 100
+    End Enum
+
     Public Property SQLWindowsAuth() As Boolean
         Get
             Return m_bSQLWindowsAuth
@@ -221,19 +229,19 @@ Public Class cApp
         End Set
     End Property
 
-    Public ReadOnly Property AnonPersonID() As Integer
+    Public ReadOnly Property AnonPersonID() As Integer Implements IApplication.AnonPersonID
         Get
             Return m_iAnonPersonID
         End Get
     End Property
 
-    Public ReadOnly Property State() As Integer
+    Public ReadOnly Property State() As Integer Implements IApplication.State
         Get
             Return m_iState
         End Get
     End Property
 
-    Public ReadOnly Property IsReplica() As Boolean
+    Public ReadOnly Property IsReplica() As Boolean Implements IApplication.IsReplica
         Get
             Return m_bIsReplica
         End Get
@@ -254,7 +262,7 @@ Public Class cApp
         End Set
     End Property
 
-    Public ReadOnly Property DataClient() As CDataClientBase
+    Public ReadOnly Property DataClient() As CDataClientBase Implements IApplication.DataClient
         Get
             Return m_oDataclient
         End Get
@@ -486,7 +494,7 @@ Public Class cApp
                                     Me.ServerType = [Enum].Parse(GetType(DatabaseType), dr("ServerType").ToString, True)
 
                                     Select Case Me.ServerType
-                                        Case DatabaseType.SqlServer
+                                        Case DatabaseType.SQL
                                             Me.SQLServer = dr("Server")
                                             Me.SQLDb = dr("Database")
                                             Me.SQLUser = dr("User")
@@ -556,7 +564,7 @@ Public Class cApp
                         dr("ServerType") = DatabaseType.GetName(GetType(DatabaseType), Me.ServerType)
 
                         Select Case Me.ServerType
-                            Case DatabaseType.SqlServer
+                            Case DatabaseType.SQL
                                 dr("Server") = Me.SQLServer
                                 dr("Database") = Me.SQLDb
                                 dr("User") = Me.SQLUser
@@ -623,7 +631,7 @@ Public Class cApp
         Dim bRet As Boolean = False
 
         Try
-            If Me.ServerType = GARVADOR.Core.DatabaseType.SqlServer Then
+            If Me.ServerType = GARVADOR.Core.DatabaseType.SQL Then
                 '2012-02-08 Removed ApplicationName=GARVADOR from SQL server connections
                 m_oDataclient = New CDataClient(m_sSQLServer, m_sSQLDb, m_sSQLUser, m_sSQLPassword, IIf(m_bSQLWindowsAuth, "Yes", Nothing))
 
@@ -691,7 +699,7 @@ Public Class cApp
         Dim bRet As Boolean = False
 
         Try
-            If Me.ServerType = GARVADOR.Core.DatabaseType.SqlServer Then
+            If Me.ServerType = GARVADOR.Core.DatabaseType.SQL Then
                 '2012-02-08 Removed ApplicationName=GARVADOR from SQL server connections
                 m_oDataclient = New CDataClient(m_sSQLServer, m_sSQLDb, m_sSQLUser, m_sSQLPassword, IIf(m_bSQLWindowsAuth, "Yes", Nothing))
             ElseIf Me.ServerType = GARVADOR.Core.DatabaseType.Access Then
@@ -795,7 +803,7 @@ Public Class cApp
                 newPerson.LastName = "Anonymous"
                 newPerson.Notes = "Do not delete this record."
                 newPerson.Gender = 3
-                newPerson.EthnicID = Constants.EthnicCodes.EMPTY_VALUE
+                newPerson.EthnicID = GARVADOR.Core.Constants.EthnicCodes.Other
 
                 newPerson.Add()
 
@@ -1064,7 +1072,7 @@ Public Class cApp
                 Catch
                 End Try
 
-                Runtime.InteropServices.Marshal.ReleaseComObject(wProcDoc)
+                If Runtime.InteropServices.Marshal.IsComObject(wProcDoc) Then Runtime.InteropServices.Marshal.ReleaseComObject(wProcDoc)
                 wProcDoc = Nothing
             End If
 
@@ -1074,7 +1082,7 @@ Public Class cApp
                 Catch
                 End Try
 
-                Runtime.InteropServices.Marshal.ReleaseComObject(wProc)
+                If Runtime.InteropServices.Marshal.IsComObject(wProc) Then Runtime.InteropServices.Marshal.ReleaseComObject(wProc)
                 wProc = Nothing
             End If
             GC.Collect()

@@ -93,14 +93,14 @@ Public Class frmConnect
 
     Private Sub frmConnect_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'manually set Form values to current settings
-        If m_oApp.ServerType = DatabaseType.sdtMSSQL Then
+        If m_oApp.ServerType = DatabaseType.SQL Then
             Me.txtSQLDatabase.Text = m_oApp.SQLDb
             Me.txtSQLServer.Text = m_oApp.SQLServer
             Me.txtSQLUser.Text = m_oApp.SQLUser
             Me.txtSQLPassword.Text = m_oApp.SQLPassword
             Me.chkWindowsAuth.Checked = m_oApp.SQLWindowsAuth
             Me.rbServerSQL.Select()
-        ElseIf m_oApp.ServerType = DatabaseType.sdtMSAccess Then
+        ElseIf m_oApp.ServerType = DatabaseType.Access Then
             Me.txtAccessFilePath.Text = m_oApp.AccessPath
             Me.rbServerAccess.Select()
         End If

@@ -45,3 +45,15 @@ Namespace My
         End Property
     End Class
 End Namespace
+
+Namespace My
+    ' The My.Settings accessor that AutoSaveSettings above calls.
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    Friend Module MySettingsProperty
+        Friend ReadOnly Property Settings() As Global.GARVADOR.WindowsForms.My.MySettings
+            Get
+                Return Global.GARVADOR.WindowsForms.My.MySettings.Default
+            End Get
+        End Property
+    End Module
+End Namespace
