@@ -4,6 +4,8 @@ Public Class ReportConstants
     ''' existing members keep theirs.
     ''' </summary>
     Public Enum Reports
+        ''' <summary>No report chosen.</summary>
+        None = 0
         CILR = 1
         ConsumerSummary = 2
         RSA704 = 3
@@ -29,5 +31,6 @@ Public Class ReportConstants
 		SDSpecialist = 23
         P2PNewSupportParents = 24
         MIQtrReport = 25
+        SDHIVServiceReport = 27
     End Enum
 End Class

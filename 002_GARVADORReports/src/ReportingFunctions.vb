@@ -111,7 +111,7 @@ Public Class ReportingFunctions
         Dim count As Integer = Convert.ToInt32(obj)
         'the people from this query do not include anonymous who were served only through
         'I&R. This try's to catch that count. 
-        If (serviceCode = GARVADOR.Core.Constants.ISServiceCodes.InformationAndReferral AndAlso anonymousPersonID <> 0 AndAlso CountyIDs.Length = 0 AndAlso GrantID = 0) Then
+        If (serviceCode = GARVADOR.Core.Constants.ISServiceCodes.IandR AndAlso anonymousPersonID <> 0 AndAlso CountyIDs.Length = 0 AndAlso GrantID = 0) Then
             Dim anonCountSQL As String = ""
 
             ' The requested mode uses the same overlap rule as the main query: requested
@@ -185,15 +185,15 @@ Public Class ReportingFunctions
         End If
 
         'Most often the Information and Referral category is not limited to intakes/cases
-        Dim contactTypeStr As String = "People.ContactID IN (" & CStr(ISContactTypes.Client) & ", " &
-            CStr(ISContactTypes.Applicant) & ", " & CStr(ISContactTypes.ISBeneficiary) & ") AND "
+        Dim contactTypeStr As String = "People.ContactID IN (" & CStr(GARVADOR.Core.Constants.ContactTypes.Consumer) & ", " &
+            CStr(GARVADOR.Core.Constants.ContactTypes.ATConsumer) & ", " & CStr(GARVADOR.Core.Constants.ContactTypes.Inactive) & ") AND "
         ' With this flag set, no contact-type limit applies. The I&R anonymous exclusion below
         ' can still be appended.
         If _bNYshowAllContactTypes Then
             contactTypeStr = ""
         End If
 
-        If serviceCode = GARVADOR.Core.Constants.ISServiceCodes.InformationAndReferral Then
+        If serviceCode = GARVADOR.Core.Constants.ISServiceCodes.IandR Then
             If ignoreContactTypeForIandR Then
                 contactTypeStr = ""
             End If
@@ -428,14 +428,14 @@ Public Class ReportingFunctions
         Dim recvIRService As Boolean = False
         ' Consumer History is checked first. The referral table is queried only if no history
         ' row matched.
-        Dim sqlstrng As String = "select count(personid) from [consumer history] inner join services on [consumer history].serviceid = services.serviceid where stateservicecode = " & CStr(ISStateServiceCodes.InformationReferral) & " And personid =" & CStr(_PersonID) & " And [Consumer History].Date>=" & DataClient.FormatDate(_StartDate, False) & " AND [Consumer History].Date<" & DataClient.FormatDate(_StopDate, False)
+        Dim sqlstrng As String = "select count(personid) from [consumer history] inner join services on [consumer history].serviceid = services.serviceid where stateservicecode = " & CStr(GARVADOR.Core.Constants.NYServiceCodes.IandR) & " And personid =" & CStr(_PersonID) & " And [Consumer History].Date>=" & DataClient.FormatDate(_StartDate, False) & " AND [Consumer History].Date<" & DataClient.FormatDate(_StopDate, False)
         Dim obj As Object = DataClient.ExecuteScalar(sqlstrng)
         ' Non-numeric results leave the flag False.
         If IsNumeric(obj) Then
             If (obj > 0) Then recvIRService = True
         End If
         If Not (recvIRService) Then
-            sqlstrng = "select count(personid) from [People-Services-Referrals Junction] inner join services on [People-Services-Referrals Junction].serviceid = services.serviceid where stateservicecode = " & CStr(ISStateServiceCodes.InformationReferral) & " And personid =" & CStr(_PersonID) & " And [People-Services-Referrals Junction].EndDate>=" & DataClient.FormatDate(_StartDate, False) & " AND [People-Services-Referrals Junction].EndDate <" & DataClient.FormatDate(_StopDate, False)
+            sqlstrng = "select count(personid) from [People-Services-Referrals Junction] inner join services on [People-Services-Referrals Junction].serviceid = services.serviceid where stateservicecode = " & CStr(GARVADOR.Core.Constants.NYServiceCodes.IandR) & " And personid =" & CStr(_PersonID) & " And [People-Services-Referrals Junction].EndDate>=" & DataClient.FormatDate(_StartDate, False) & " AND [People-Services-Referrals Junction].EndDate <" & DataClient.FormatDate(_StopDate, False)
             obj = DataClient.ExecuteScalar(sqlstrng)
             If IsNumeric(obj) Then
                 If (obj > 0) Then recvIRService = True

@@ -25,7 +25,7 @@ Partial Public Class c704Report
             ' and a progress step.
             Dim ServCodes() As Integer = System.Enum.GetValues(GetType(GARVADOR.Core.Constants.ISServiceCodes))
 
-            If opt = ReportingFunctions.GetPeopleByServiceOptions.UniqueServsRec Then
+            If opt = ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted Then
                 RaiseEventStatusBarText("Calculating Services Received...")
             Else
                 RaiseEventStatusBarText("Calculating Services Requested...")
@@ -34,7 +34,7 @@ Partial Public Class c704Report
             ' One progress step per service code, matching the increase at the end of each
             ' loop pass.
             Me.RaiseEventStatusBarInitProgress(ServCodes.Length)
-            If opt = ReportingFunctions.GetPeopleByServiceOptions.UniqueServsRec Then
+            If opt = ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted Then
                 drNewServices = Me.ReportDataSet.Tables("IndividualServicesRec").NewRow
             Else
                 drNewServices = Me.ReportDataSet.Tables("IndividualServicesReq").NewRow
@@ -48,7 +48,7 @@ Partial Public Class c704Report
             If m_sCountyIDs.Length > 0 Then
 
                 'Set the initial Person Filter to show only funded consumers and guests, and not the anonymous person
-                Dim sPersonFilter As String = "People.ContactID IN (" & GARVADOR.Core.Constants.ContactType.Consumer & ", " & GARVADOR.Core.Constants.ContactType.Guest & ", " & GARVADOR.Core.Constants.ContactType.OIBConsumer & ") AND "
+                Dim sPersonFilter As String = "People.ContactID IN (" & GARVADOR.Core.Constants.ContactTypes.Consumer & ", " & GARVADOR.Core.Constants.ContactTypes.ATConsumer & ", " & GARVADOR.Core.Constants.ContactTypes.Inactive & ") AND "
                 ' Only the three listed contact types are kept, and the anonymous person is
                 ' left out of the county list.
                 sPersonFilter &= "People.PersonID <> " & m_iAnonymousID
@@ -94,7 +94,7 @@ Partial Public Class c704Report
 
             ' The row is added only after every service column is filled. A failure part way
             ' through leaves no row in the table.
-            If opt = ReportingFunctions.GetPeopleByServiceOptions.UniqueServsRec Then
+            If opt = ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted Then
                 Me.ReportDataSet.Tables("IndividualServicesRec").Rows.Add(drNewServices)
             Else
                 Me.ReportDataSet.Tables("IndividualServicesReq").Rows.Add(drNewServices)

@@ -72,14 +72,14 @@ Partial Public Class c704Report
 
             ' Every filter on oGoals and oServices must be in place before the loop, because each
             ' query in the loop starts from a clone of them.
-            oGoals.AddItem("People.ContactID IN (" & CInt(Contact.Consumer) & ", " & _
-                CInt(Contact.NonDisabled) & ", " & _
-                CInt(Contact.VisionImparedWithSecondaryDiabilities) & ", " & _
-                CInt(Contact.ParentOfChildWithADisability) & ")")
-            oServices.AddItem("People.ContactID IN (" & CInt(Contact.Consumer) & ", " & _
-                CInt(Contact.NonDisabled) & ", " & _
-                CInt(Contact.VisionImparedWithSecondaryDiabilities) & ", " & _
-                CInt(Contact.ParentOfChildWithADisability) & ")")
+            oGoals.AddItem("People.ContactID IN (" & CInt(Constants.ContactTypes.Consumer) & ", " & _
+                CInt(Constants.ContactTypes.ATConsumer) & ", " & _
+                CInt(Constants.ContactTypes.Inactive) & ", " & _
+                CInt(Constants.ContactTypes.FamilyFriend) & ")")
+            oServices.AddItem("People.ContactID IN (" & CInt(Constants.ContactTypes.Consumer) & ", " & _
+                CInt(Constants.ContactTypes.ATConsumer) & ", " & _
+                CInt(Constants.ContactTypes.Inactive) & ", " & _
+                CInt(Constants.ContactTypes.FamilyFriend) & ")")
 
             ' Only people with a disability
             oGoals.AddItem("People.DisabilityID is Not Null")
@@ -202,11 +202,11 @@ Partial Public Class c704Report
 
                 ' Set Data in DataRow
                 Select Case en
-                    Case AccessCodes.AssistiveTechnologyDevicesAndServices
+                    Case AccessCodes.AssistiveTechnology
                         row("AssTechReq") = iReq
                         row("AssTechAch") = iPart
                         row("AssTechProg") = iNoProg
-                    Case AccessCodes.HealthCareDentalMentalServices
+                    Case AccessCodes.HealthCareServices
                         row("HealthCarereq") = iReq
                         row("HealthcareAch") = iPart
                         row("HealthCareProg") = iNoProg

@@ -59,6 +59,14 @@ Partial Public Class c704Report
 #End Region
 
 #Region " Constructors "
+	''' <summary>
+	''' The form the Manager calls with the path chosen for the document. The report leaves
+	''' the filled document open in Word for the user to save, so the path is not used.
+	''' </summary>
+	Public Sub New(ByVal _oApp As IApplication, ByVal _sDocPath As String, ByVal _oReportArgs As Collections.Specialized.NameValueCollection)
+		Me.New(_oApp, _oReportArgs)
+	End Sub
+
 	Public Sub New(ByVal _oApp As IApplication, ByRef _oReportArgs As Collections.Specialized.NameValueCollection)
 
 		MyBase.New(_oApp, _oReportArgs)
@@ -69,8 +77,9 @@ Partial Public Class c704Report
 		' last day still counts.
 		m_dThisStopDate = CDate(m_oReportArgs.Get("StopDate")).AddDays(1)
 		m_sCountyIDs = m_oReportArgs.Get("CountyIDs")
-		' A GrantID of 0 selects consumers by contact type instead of by grant.
-		m_iGrantID = m_oReportArgs.Get("GrantID")
+		' A GrantID of 0 selects consumers by contact type instead of by grant. The first of the
+		' selected GrantIDs is used; none gives 0.
+		m_iGrantID = CInt(Val(m_oReportArgs.Get("GrantIDs")))
 		m_iUserID = _oApp.User.UserID
 		m_iAnonymousID = _oApp.AnonPersonID
 		m_iLetterID = m_oReportArgs.Get("LetterID")
@@ -284,9 +293,9 @@ Partial Public Class c704Report
 		' With GrantID 0 consumers are selected by contact type only; otherwise they are
 		' selected by grant within StartDate and StopDate.
 		If m_iGrantID = 0 Then
-			oConsumers.CollectByContactTypes(New Constants.ContactTypes() {Constants.ContactTypes.Blank, Constants.ContactTypes.Consumer, Constants.ContactTypes.REClosed}, m_sCountyIDs, 0, m_dThisStopDate)
+			oConsumers.CollectByContactTypes(New Constants.ContactTypes() {Constants.ContactTypes.ATConsumer, Constants.ContactTypes.Consumer, Constants.ContactTypes.Inactive}, m_sCountyIDs, 0, m_dThisStopDate)
 		Else
-			oConsumers.CollectByGrant(m_iGrantID, StartDate, StopDate, m_sCountyIDs, New Constants.ContactTypes() {Constants.ContactTypes.Blank, Constants.ContactTypes.Consumer, Constants.ContactTypes.REClosed}, 0, Date.MinValue)
+			oConsumers.CollectByGrant(m_iGrantID, StartDate, StopDate, m_sCountyIDs, New Constants.ContactTypes() {Constants.ContactTypes.ATConsumer, Constants.ContactTypes.Consumer, Constants.ContactTypes.Inactive}, 0)
 		End If
 		RaiseEventStatusBarInitProgress(oConsumers.Count)
 
@@ -312,12 +321,12 @@ Partial Public Class c704Report
 					dr("CarriedOver") += 1
 					Me.People.Add(New Consumer(oPerson, True, False))
 
-				ElseIf ((oPerson.ContactID = Constants.ContactTypes.Consumer Or oPerson.ContactID = Constants.ContactTypes.Blank) AndAlso oPerson.ReactivatedConsumerDuringPeriod(StopDate, Date.MaxValue) AndAlso oPerson.BecameInactiveDuringPeriod(Date.MinValue, StartDate) AndAlso Not oPerson.BecameInactiveDuringPeriod(StartDate, StopDate)) Then
+				ElseIf ((oPerson.ContactID = Constants.ContactTypes.Consumer Or oPerson.ContactID = Constants.ContactTypes.ATConsumer) AndAlso oPerson.ReactivatedConsumerDuringPeriod(StopDate, Date.MaxValue) AndAlso oPerson.BecameInactiveDuringPeriod(Date.MinValue, StartDate) AndAlso Not oPerson.BecameInactiveDuringPeriod(StartDate, StopDate)) Then
 					' was inactive during last report period because of the reason given
 					' then was reactivated during this report period
 					' do nothing
 
-				ElseIf ((oPerson.ContactID = Constants.ContactTypes.REClosed) And Not oPerson.BecameInactiveDuringPeriod(StartDate, Date.MaxValue)) Then
+				ElseIf ((oPerson.ContactID = Constants.ContactTypes.Inactive) And Not oPerson.BecameInactiveDuringPeriod(StartDate, Date.MaxValue)) Then
 					' do nothing
 				Else
 					' Anyone active this period who is neither carried over nor caught by the
@@ -384,16 +393,16 @@ Partial Public Class c704Report
 							dr("Inactive_Moved") += 1
 							' don't send them mail pieces if they moved.  It's not like they can respond to them
 							oConsumer.IncludeInMailingList = False
-						Case Constants.InactiveCodes.WithDrew
+						Case Constants.InactiveCodes.Withdrew
 							' Column lookup by name falls back to case-insensitive matching,
 							' so this spelling resolves to Inactive_Withdrew; the same holds
 							' for InActive_Other below.
 							dr("Inactive_WithDrew") += 1
-						Case Constants.InactiveCodes.Dead
+						Case Constants.InactiveCodes.Died
 							dr("Inactive_Died") += 1
 							' don't send them mail pieces if they're dead.  It makes people feel bad
 							oConsumer.IncludeInMailingList = False
-						Case Constants.InactiveCodes.MetGoals
+						Case Constants.InactiveCodes.GoalsMet
 							dr("Inactive_MetGoals") += 1
 						Case Constants.InactiveCodes.Other
 							dr("InActive_Other") += 1
@@ -437,9 +446,9 @@ Partial Public Class c704Report
 					End If
 
 					Select Case oPerson.Gender
-						Case Constants.GenderCodes.Female
+						Case Constants.Gender.Female
 							drDemo("Gender_Female") += 1
-						Case Constants.GenderCodes.Male
+						Case Constants.Gender.Male
 							drDemo("Gender_Male") += 1
 						Case Else
 							drDemo("Gender_Unknown") += 1
@@ -454,15 +463,15 @@ Partial Public Class c704Report
 						Select Case oPerson.EthnicID
 							Case Constants.EthnicCodes.Asian
 								drDemo("Race_Asian") += 1
-							Case Constants.EthnicCodes.BlackAfricanAmerican
+							Case Constants.EthnicCodes.Black
 								drDemo("Race_Black") += 1
 							Case Constants.EthnicCodes.White
 								drDemo("Race_White") += 1
 							Case Constants.EthnicCodes.Hispanic
 								drDemo("Race_Hispanic") += 1
-							Case Constants.EthnicCodes.AmericanIndianOrAlaskaNative
+							Case Constants.EthnicCodes.IndianOrAlaskan
 								drDemo("Race_Indian") += 1
-							Case Constants.EthnicCodes.NativeHawaiianOrPacificIslander
+							Case Constants.EthnicCodes.HawaiiOrPacific
 								drDemo("Race_Pacific") += 1
 							Case Constants.EthnicCodes.TwoOrMore
 								drDemo("Race_TwoOrMore") += 1

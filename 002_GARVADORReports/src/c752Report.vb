@@ -68,6 +68,14 @@ Public Class c752Report
 
 #Region " Sub New() "
     ''' <summary>
+    ''' The form the Manager calls with the path chosen for the document. The report leaves
+    ''' the filled document open in Word for the user to save, so the path is not used.
+    ''' </summary>
+    Public Sub New(ByVal _oApp As IApplication, ByVal _sDocPath As String, ByVal _oReportArgs As System.Collections.Specialized.NameValueCollection)
+        Me.New(_oApp, _oReportArgs)
+    End Sub
+
+    ''' <summary>
     ''' StartDate, StopDate and CountyID are read from the report arguments as text and converted.
     ''' BuildDataSet runs here so the tables exist before any collection call.
     ''' </summary>
@@ -947,9 +955,9 @@ Public Class c752Report
         ' and the filled document stays open.
         Try
             If WordApp.ActiveWindow.View.SplitSpecial = 0 Then
-                WordApp.ActiveWindow.ActivePane.View.Type = Microsoft.Office.Interop.Word.WdViewType.wdPrintView
+                WordApp.ActiveWindow.ActivePane.View.Type = 3
             Else
-                WordApp.ActiveWindow.View.Type = Microsoft.Office.Interop.Word.WdViewType.wdPrintView
+                WordApp.ActiveWindow.View.Type = 3
             End If
         Catch ex As Exception
             'Don't know why this occasionally fails, but its only a silly view.

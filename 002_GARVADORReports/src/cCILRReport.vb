@@ -344,7 +344,7 @@ Public Class cCILRReport
 
             ' Only the three consumer contact types are collected, within the selected
             ' counties and up to the exclusive stop date.
-            oColCilrPeople.CollectByContactTypes({Constants.ContactTypes.Consumer_NewDateMotion, Constants.ContactTypes.Consumer, Constants.ContactTypes.Consumer_Referred}, _
+            oColCilrPeople.CollectByContactTypes({Constants.ContactTypes.ATConsumer, Constants.ContactTypes.Consumer, Constants.ContactTypes.Inactive}, _
                                               m_sCountyIDs, 0, Me.m_dThisStopDate)
 
             RaiseEventStatusBarInitProgress(oColCilrPeople.Count)
@@ -389,7 +389,7 @@ Public Class cCILRReport
                         ' the referred contact type or made inactive on or after this period's
                         ' start. Or evaluates both sides. The entry added to People uses the
                         ' opposite pair of flags from the carried-over entry.
-                        If oConsumer.ADP AndAlso (oConsumer.ContactID <> Constants.ContactTypes.Consumer_Referred Or oConsumer.BecameInactiveDuringPeriod(m_dThisStartDate, Date.MaxValue)) Then
+                        If oConsumer.ADP AndAlso (oConsumer.ContactID <> Constants.ContactTypes.Inactive Or oConsumer.BecameInactiveDuringPeriod(m_dThisStartDate, Date.MaxValue)) Then
                             rowConsumersServed("NewThisPeriod") = rowConsumersServed("NewThisPeriod") + 1
                             Me.People.Add(New cReportBase.Consumer(oConsumer, False, True))
                         End If
@@ -445,7 +445,7 @@ Public Class cCILRReport
                             Case Constants.InactiveCodes.Died
                                 rowConsumersServed("Inactive_Died") += 1
                                 reportConsumer.IncludeInMailingList = False
-                            Case Constants.InactiveCodes.MetGoals
+                            Case Constants.InactiveCodes.GoalsMet
                                 rowConsumersServed("Inactive_MetGoals") += 1
                             Case Constants.InactiveCodes.Other
                                 rowConsumersServed("InActive_Other") += 1
@@ -489,10 +489,10 @@ Public Class cCILRReport
                 End If
 
                 Select Case oConsumer.Gender
-                    Case Constants.GenderType.Female
+                    Case Constants.Gender.Female
                         rowDemographics("Gender_Female") += 1
 
-                    Case Constants.GenderType.Male
+                    Case Constants.Gender.Male
                         rowDemographics("Gender_Male") += 1
 
                     Case Else
@@ -507,7 +507,7 @@ Public Class cCILRReport
                 Else
                     ' Codes not listed, including 0 for none, count as race unknown.
                     Select Case oConsumer.EthnicID
-                        Case Constants.EthnicCodes.Asan
+                        Case Constants.EthnicCodes.Asian
                             rowDemographics("Race_Asian") += 1
                         Case Constants.EthnicCodes.Black
                             rowDemographics("Race_Black") += 1
@@ -515,11 +515,11 @@ Public Class cCILRReport
                             rowDemographics("Race_White") += 1
                         Case Constants.EthnicCodes.Hispanic
                             rowDemographics("Race_Hispanic") += 1
-                        Case Constants.EthnicCodes.AmericanIndian
+                        Case Constants.EthnicCodes.IndianOrAlaskan
                             rowDemographics("Race_Indian") += 1
-                        Case Constants.EthnicCodes.PacificIslande
+                        Case Constants.EthnicCodes.HawaiiOrPacific
                             rowDemographics("Race_Pacific") += 1
-                        Case Constants.EthnicCodes.MoreThanOne
+                        Case Constants.EthnicCodes.TwoOrMore
                             rowDemographics("Race_TwoOrMore") += 1
                         Case Else
                             rowDemographics("Race_Unknown") += 1
@@ -563,7 +563,7 @@ Public Class cCILRReport
                         rowDemographics("Disability_Hearing") += 1
                     Case Constants.DOLDisabilityCodes.Vision
                         rowDemographics("Disability_Vision") += 1
-                    Case Constants.DOLDisabilityCodes.MultipleDisabilities
+                    Case Constants.DOLDisabilityCodes.Multiple
                         rowDemographics("Disability_Multiple") += 1
                     Case Else
                         rowDemographics("Disability_Other") += 1
@@ -1001,18 +1001,18 @@ Public Class cCILRReport
             ' add nothing.
             If IsNumeric(w.Hours) AndAlso IsNumeric(w.CommunityServiceID) Then
                 Select Case w.CommunityServiceID
-                    Case Constants.CommunityServiceCodes.Advocacy
+                    Case Constants.CommunityServices.Advocacy
                         row("Advocacy") += w.Hours
-                    Case Constants.CommunityServiceCodes.Technical
+                    Case Constants.CommunityServices.Technical
                         row("Technical") += w.Hours
                     ' Three separate codes are folded into the one Education column.
-                    Case Constants.CommunityServiceCodes.Awareness, Constants.CommunityServiceCodes.EagleEye, Constants.CommunityServiceCodes.Beyond
+                    Case Constants.CommunityServices.Publications, Constants.CommunityServices.Education, Constants.CommunityServices.Registries
                         row("Education") += w.Hours
-                    Case Constants.CommunityServiceCodes.Outreach
+                    Case Constants.CommunityServices.Outreach
                         row("Outreach") += w.Hours
-                    Case Constants.CommunityServiceCodes.Collaboration
+                    Case Constants.CommunityServices.Collaboration
                         row("Collaboration") += w.Hours
-                    Case Constants.CommunityServiceCodes.Other
+                    Case Constants.CommunityServices.Other
                         row("Other") += w.Hours
                 End Select
             End If
@@ -1025,17 +1025,17 @@ Public Class cCILRReport
 
             If IsNumeric(oOutreach.Hours) AndAlso IsNumeric(oOutreach.CommunityServiceID) Then
                 Select Case oOutreach.CommunityServiceID
-                    Case Constants.CommunityServiceCodes.Advocacy
+                    Case Constants.CommunityServices.Advocacy
                         row("Advocacy") += oOutreach.Hours
-                    Case Constants.CommunityServiceCodes.Technical
+                    Case Constants.CommunityServices.Technical
                         row("Technical") += oOutreach.Hours
-                    Case Constants.CommunityServiceCodes.Awareness, Constants.CommunityServiceCodes.EagleEye, Constants.CommunityServiceCodes.Beyond
+                    Case Constants.CommunityServices.Publications, Constants.CommunityServices.Education, Constants.CommunityServices.Registries
                         row("Education") += oOutreach.Hours
-                    Case Constants.CommunityServiceCodes.Outreach
+                    Case Constants.CommunityServices.Outreach
                         row("Outreach") += oOutreach.Hours
-                    Case Constants.CommunityServiceCodes.Collaboration
+                    Case Constants.CommunityServices.Collaboration
                         row("Collaboration") += oOutreach.Hours
-                    Case Constants.CommunityServiceCodes.Other
+                    Case Constants.CommunityServices.Other
                         row("Other") += oOutreach.Hours
                 End Select
             End If
@@ -1072,7 +1072,7 @@ Public Class cCILRReport
             ' general column, to workshop, and to a targeted column, so these columns overlap.
             If oOutreach.AT Then
 
-                If oOutreach.CommunityServiceID = Constants.CommunityServiceCodes.Collaboration Then
+                If oOutreach.CommunityServiceID = Constants.CommunityServices.Collaboration Then
                     row("NetworkingHours") += oOutreach.Hours
                 End If
 
@@ -1086,26 +1086,26 @@ Public Class cCILRReport
                     row("PublicationsNumberOfContacts") += oOutreach.NumberofHandouts
                 End If
 
-                If oOutreach.CommunityServiceID = Constants.CommunityServiceCodes.Outreach Then
+                If oOutreach.CommunityServiceID = Constants.CommunityServices.Outreach Then
                     row("GeneralHours") += oOutreach.Hours
                 End If
 
                 Select Case oOutreach.ATOutreachID
-                    Case Constants.ATOutreachCodes.MentalHealth
+                    Case Constants.ATTargetedOutreach.Psychiatric
                         row("TargetedMentalHealth") += oOutreach.Hours
-                    Case Constants.ATOutreachCodes.TBI
+                    Case Constants.ATTargetedOutreach.TBI
                         row("TargetedTBI") += oOutreach.Hours
-                    Case Constants.ATOutreachCodes.MultiCultural
+                    Case Constants.ATTargetedOutreach.Multicultural
                         row("TargetedMultiCultural") += oOutreach.Hours
-                    Case Constants.ATOutreachCodes.Seniors
+                    Case Constants.ATTargetedOutreach.Seniors
                         row("TargetedSeniors") += oOutreach.Hours
-                    Case Constants.ATOutreachCodes.Youth
+                    Case Constants.ATTargetedOutreach.Youth
                         row("TargetedYouth") += oOutreach.Hours
-                    Case Constants.ATOutreachCodes.Rural
+                    Case Constants.ATTargetedOutreach.Rural
                         row("TargetedRural") += oOutreach.Hours
-                    Case Constants.ATOutreachCodes.Vendors
+                    Case Constants.ATTargetedOutreach.Vendors
                         row("TargetedVendors") += oOutreach.Hours
-                    Case Constants.ATOutreachCodes.Other
+                    Case Constants.ATTargetedOutreach.Other
                         row("TargetedOther") += oOutreach.Hours
                 End Select
 
@@ -1120,30 +1120,30 @@ Public Class cCILRReport
         ' workshop hours or handout contacts.
         For Each w In WorkLog
 
-            If w.CommunityServiceID = Constants.CommunityServiceCodes.Collaboration Then
+            If w.CommunityServiceID = Constants.CommunityServices.Collaboration Then
                 row("NetworkingHours") += w.Hours
             End If
 
-            If w.CommunityServiceID = Constants.CommunityServiceCodes.Outreach Then
+            If w.CommunityServiceID = Constants.CommunityServices.Outreach Then
                 row("GeneralHours") += w.Hours
             End If
 
             Select Case w.ATOutreachID
-                Case Constants.ATOutreachCodes.MentalHealth
+                Case Constants.ATTargetedOutreach.Psychiatric
                     row("TargetedMentalHealth") += w.Hours
-                Case Constants.ATOutreachCodes.TBI
+                Case Constants.ATTargetedOutreach.TBI
                     row("TargetedTBI") += w.Hours
-                Case Constants.ATOutreachCodes.MultiCultural
+                Case Constants.ATTargetedOutreach.Multicultural
                     row("TargetedMultiCultural") += w.Hours
-                Case Constants.ATOutreachCodes.Seniors
+                Case Constants.ATTargetedOutreach.Seniors
                     row("TargetedSeniors") += w.Hours
-                Case Constants.ATOutreachCodes.Youth
+                Case Constants.ATTargetedOutreach.Youth
                     row("TargetedYouth") += w.Hours
-                Case Constants.ATOutreachCodes.Rural
+                Case Constants.ATTargetedOutreach.Rural
                     row("TargetedRural") += w.Hours
-                Case Constants.ATOutreachCodes.Vendors
+                Case Constants.ATTargetedOutreach.Vendors
                     row("TargetedVendors") += w.Hours
-                Case Constants.ATOutreachCodes.Other
+                Case Constants.ATTargetedOutreach.Other
                     row("TargetedOther") += w.Hours
             End Select
 
@@ -1226,17 +1226,17 @@ Public Class cCILRReport
             If IsNumeric(irRow("ContactID")) Then
                 Select Case CType(irRow("ContactID"), Constants.ContactTypes)
                     ' All three consumer contact types count together as consumers.
-                    Case Constants.ContactTypes.Consumer_NewDateMotion, Constants.ContactTypes.Consumer, Constants.ContactTypes.Consumer_Referred
+                    Case Constants.ContactTypes.ATConsumer, Constants.ContactTypes.Consumer, Constants.ContactTypes.Inactive
                         row("ATIR_Consumers") += irRow("IRCount")
-                    Case Constants.ContactTypes.FamilyMember, Constants.ContactTypes.guardian
+                    Case Constants.ContactTypes.FamilyFriend, Constants.ContactTypes.FamilyFriend
                         row("ATIR_Family") += irRow("IRCount")
                     Case Constants.ContactTypes.ServiceProvider
                         row("ATIR_Providers") += irRow("IRCount")
-                    Case Constants.ContactTypes.Education
+                    Case Constants.ContactTypes.Educator
                         row("ATIR_Educators") += irRow("IRCount")
-                    Case Constants.ContactTypes.Employers
+                    Case Constants.ContactTypes.Employer
                         row("ATIR_Employers") += irRow("IRCount")
-                    Case Constants.ContactTypes.AT_Vendor
+                    Case Constants.ContactTypes.Vendor
                         row("ATIR_Vendors") += irRow("IRCount")
                     Case Else
                         row("ATIR_Other") += irRow("IRCount")

@@ -44,7 +44,7 @@ Imports GARVADOR.Core.Constants
         End Get
     End Property
 
-    Default Private ReadOnly Property ConsumerGoals(ByVal PersonID As Integer) As cColConsumerGoalHistory
+    Private ReadOnly Property ConsumerGoals(ByVal PersonID As Integer) As cColConsumerGoalHistory
         Get
             If Not m_hshConsumerGoals.Contains(PersonID) Then
                 Dim col As New cColConsumerGoalHistory(m_oApp.DataClient, m_oApp.IsReplica)
@@ -198,7 +198,7 @@ Imports GARVADOR.Core.Constants
         m_bSaveCopy = _SaveReport
         m_AnonResults = _AnonResults
         m_IncludeNotes = _IncludeNotes
-        m_iGrantID = CInt(m_oReportArgs.Get("GrantID"))
+        m_iGrantID = CInt(Val(m_oReportArgs.Get("GrantIDs")))
 
         m_oPeople = New cColPerson(_oApp.DataClient, False)
         m_dsCILRDataSet = New DataSet
@@ -614,7 +614,7 @@ Imports GARVADOR.Core.Constants
             GrantFlag = True
         Else
             oPeople.CollectByGrant(m_iGrantID, m_dThisStartDate, m_dThisStopDate, "", _
-            New ContactTypes() {ContactTypes.Unknown, ContactTypes.Consumer, ContactTypes.InactiveDuring})
+            New ContactTypes() {ContactTypes.ATConsumer, ContactTypes.Consumer, ContactTypes.Inactive})
         End If
 
         RaiseEventStatusBarInitProgress(CInt(oPeople.Count / 20 + 2))
@@ -636,8 +636,8 @@ Imports GARVADOR.Core.Constants
                     oPerson.ADP = True
 
                     Select Case oPerson.ContactID
-                        Case ContactTypes.Consumer, ContactTypes.InactiveDuring
-                            If oPerson.ContactID <> ContactTypes.InactiveDuring OrElse _
+                        Case ContactTypes.Consumer, ContactTypes.Inactive
+                            If oPerson.ContactID <> ContactTypes.Inactive OrElse _
                             oPerson.BecameInactiveDuringPeriod(m_dThisStartDate, Date.MaxValue) Then
                                 If (oPerson.DateEntered >= m_dThisStartDate AndAlso Not oPerson.BecameConsumerDuringPeriod(m_dThisStopDate, Date.MaxValue)) OrElse oPerson.BecameConsumerDuringPeriod(m_dThisStartDate, m_dThisStopDate) Then
                                     'carried over or new during
@@ -652,14 +652,14 @@ Imports GARVADOR.Core.Constants
                                     'recorded as inactive during period for NY but not inactive currently
                                     analyzeConsumer(oPerson, True)
                                 End If
-                            ElseIf oPerson.ContactID = ContactTypes.InactiveDuring AndAlso Not oPerson.BecameInactiveDuringPeriod(m_dThisStartDate, Date.MaxValue) Then
+                            ElseIf oPerson.ContactID = ContactTypes.Inactive AndAlso Not oPerson.BecameInactiveDuringPeriod(m_dThisStartDate, Date.MaxValue) Then
                                 If ReportingFunctions.NYReceivedIRService(m_oApp.DataClient, CInt(oPerson.PersonID), m_dThisStartDate, m_dThisStopDate) Then
                                     analyzeIandR(oPerson)
                                 Else
                                     analyzeIandR(oPerson, , True)
                                 End If
                             End If
-                        Case ContactTypes.PWD
+                        Case ContactTypes.IandR
                             If IsDBNull(oPerson.DisabilityID) OrElse oPerson.DisabilityID = Integer.MinValue Then
                                 analyzeIandR(oPerson, True)
                             End If
@@ -674,7 +674,7 @@ Imports GARVADOR.Core.Constants
                             'Quick QC fix
                             If oPerson.ActiveDuringPeriod(m_dThisStartDate, m_dThisStopDate, False) Then
                                 Select Case oPerson.ContactID
-                                    Case ContactTypes.Family
+                                    Case ContactTypes.FamilyFriend
                                         analyzeIandR(oPerson)
                                     Case Else
                                         If IsDBNull(oPerson.DisabilityID) OrElse oPerson.DisabilityID = Integer.MinValue Then
@@ -698,7 +698,7 @@ Imports GARVADOR.Core.Constants
                     oPerson.ADP = True
                 End If
 
-                If oPerson.ContactID = ContactTypes.Consumer Or oPerson.ContactID = ContactTypes.InactiveDuring Or oPerson.ContactID = ContactTypes.Unknown Then
+                If oPerson.ContactID = ContactTypes.Consumer Or oPerson.ContactID = ContactTypes.Inactive Or oPerson.ContactID = ContactTypes.ATConsumer Then
 
                     If oPerson.ActiveDuringPeriod(m_dLastStartDate, m_dLastStopDate, False) AndAlso _
                     Not oPerson.BecameInactiveDuringPeriod(Date.MinValue, m_dLastStopDate) AndAlso Not oPerson.BecameConsumerDuringPeriod(m_dThisStartDate, Date.MaxValue) Then
@@ -708,7 +708,7 @@ Imports GARVADOR.Core.Constants
 
                     ElseIf oPerson.ADP = True Then
 
-                        If (oPerson.ContactID = ContactTypes.InactiveDuring AndAlso Not oPerson.BecameInactiveDuringPeriod(m_dThisStartDate, Date.MaxValue)) OrElse (oPerson.BecameConsumerDuringPeriod(m_dThisStopDate, Date.MaxValue) OrElse oPerson.ReactivatedConsumerDuringPeriod(m_dThisStopDate, Date.MaxValue)) Then
+                        If (oPerson.ContactID = ContactTypes.Inactive AndAlso Not oPerson.BecameInactiveDuringPeriod(m_dThisStartDate, Date.MaxValue)) OrElse (oPerson.BecameConsumerDuringPeriod(m_dThisStopDate, Date.MaxValue) OrElse oPerson.ReactivatedConsumerDuringPeriod(m_dThisStopDate, Date.MaxValue)) Then
                             'recorded as inactive during period for NY but not inactive currently
 
                             'or became consumer during reporting period OR re-activated
@@ -752,7 +752,7 @@ Imports GARVADOR.Core.Constants
 
                 ElseIf oPerson.ADP = True Then
 
-                    If (oPerson.ContactID = ContactTypes.InactiveDuring AndAlso Not oPerson.BecameInactiveDuringPeriod(m_dThisStartDate, Date.MaxValue)) OrElse (oPerson.BecameConsumerDuringPeriod(m_dThisStopDate, Date.MaxValue) OrElse oPerson.ReactivatedConsumerDuringPeriod(m_dThisStopDate, Date.MaxValue)) Then
+                    If (oPerson.ContactID = ContactTypes.Inactive AndAlso Not oPerson.BecameInactiveDuringPeriod(m_dThisStartDate, Date.MaxValue)) OrElse (oPerson.BecameConsumerDuringPeriod(m_dThisStopDate, Date.MaxValue) OrElse oPerson.ReactivatedConsumerDuringPeriod(m_dThisStopDate, Date.MaxValue)) Then
 
                         'recorded as inactive during period for NY but not inactive currently
 
@@ -832,11 +832,11 @@ Imports GARVADOR.Core.Constants
                 If Not m_bNYACCES Then
                     analyzeIncome(oPerson)
 
-                    If oPerson.ContactID <> ContactTypes.Consumer AndAlso oPerson.ContactID <> ContactTypes.Unknown Then
+                    If oPerson.ContactID <> ContactTypes.Consumer AndAlso oPerson.ContactID <> ContactTypes.ATConsumer Then
 
-                        If oPerson.ContactID <> ContactTypes.InactiveDuring Then
+                        If oPerson.ContactID <> ContactTypes.Inactive Then
                             analyzeIandR(oPerson)
-                        ElseIf oPerson.ContactID = ContactTypes.InactiveDuring And Not oPerson.BecameInactiveDuringPeriod(m_dThisStartDate, Date.MaxValue) Then
+                        ElseIf oPerson.ContactID = ContactTypes.Inactive And Not oPerson.BecameInactiveDuringPeriod(m_dThisStartDate, Date.MaxValue) Then
                             analyzeIandR(oPerson)
                         End If
                     End If
@@ -934,13 +934,13 @@ Imports GARVADOR.Core.Constants
                 Case InactiveCodes.Moved
                     oRow("InactiveReason") = "Moved"
 
-                Case InactiveCodes.WithDrew
+                Case InactiveCodes.Withdrew
                     oRow("InactiveReason") = "WithDrew"
 
                 Case InactiveCodes.Died
                     oRow("InactiveReason") = "Died"
 
-                Case InactiveCodes.MetGoals
+                Case InactiveCodes.GoalsMet
                     oRow("InactiveReason") = "MetGoals"
 
                 Case InactiveCodes.Other
@@ -971,9 +971,9 @@ Imports GARVADOR.Core.Constants
         End If
 
         Select Case oPerson.Gender
-            Case Genders.Female
+            Case Gender.Female
                 oRow("Gender") = "Female"
-            Case Genders.Male
+            Case Gender.Male
                 oRow("Gender") = "Male"
             Case Else
                 oRow("Gender") = "Other"
@@ -998,13 +998,13 @@ Imports GARVADOR.Core.Constants
             Case EthnicCodes.Hispanic
                 oRow("Race") = "Hispanic"
 
-            Case EthnicCodes.Indian
+            Case EthnicCodes.IndianOrAlaskan
                 oRow("Race") = "Indian"
 
-            Case EthnicCodes.PacificIslander
+            Case EthnicCodes.HawaiiOrPacific
                 oRow("Race") = "Pacific"
 
-            Case EthnicCodes.Mixed
+            Case EthnicCodes.TwoOrMore
                 oRow("Race") = "Two or More"
 
             Case Else
@@ -1108,7 +1108,7 @@ Imports GARVADOR.Core.Constants
 
         Select Case operson.ContactID
 
-            Case ContactTypes.Unknown, ContactTypes.Consumer, ContactTypes.InactiveDuring
+            Case ContactTypes.ATConsumer, ContactTypes.Consumer, ContactTypes.Inactive
 
                 'DOB
                 If (operson.DOB = Nothing OrElse operson.DOB = Nothing) Then sTemp = "Missing DOB; "
@@ -1162,7 +1162,7 @@ Imports GARVADOR.Core.Constants
 
                 ' See if they were inactivated and have a reason. This check is a bit out of our bailiwick,
                 ' but not prohibitively far, I think
-                If operson.ContactID = ContactTypes.InactiveDuring Then
+                If operson.ContactID = ContactTypes.Inactive Then
                     sql = "SELECT Count([Consumer History].HID) From [Consumer History] WHERE ((([Consumer History].PersonID)=" & operson.PersonID & ") AND (([Consumer History].HistoryCodeID)=6) AND (([Consumer History].InactiveID) Is Not Null))"
                     objGoals = m_oApp.DataClient.ExecuteScalar(sql)
                     If IsDBNull(objGoals) Then objGoals = 0
@@ -1292,31 +1292,31 @@ Imports GARVADOR.Core.Constants
         End If
 
         If m_bNYACCES Then
-            If oPerson.ContactID = ContactTypes.PWD AndAlso _bNoDis = False AndAlso _bIRnoIRService = False Then
+            If oPerson.ContactID = ContactTypes.IandR AndAlso _bNoDis = False AndAlso _bIRnoIRService = False Then
                 oRow("ContactType") = "I&R PWD"
-            ElseIf oPerson.ContactID = ContactTypes.PWD AndAlso _bNoDis = False AndAlso _bIRnoIRService <> False Then
+            ElseIf oPerson.ContactID = ContactTypes.IandR AndAlso _bNoDis = False AndAlso _bIRnoIRService <> False Then
                 oRow("ContactType") = "(NOT COUNTED IN REPORT) I&R PWD - NO IR Service"
-            ElseIf oPerson.ContactID = ContactTypes.PWD AndAlso _bNoDis <> False AndAlso _bIRnoIRService = False Then
+            ElseIf oPerson.ContactID = ContactTypes.IandR AndAlso _bNoDis <> False AndAlso _bIRnoIRService = False Then
                 oRow("ContactType") = "Other Non Disabled"
 
-            ElseIf oPerson.ContactID = ContactTypes.Family Then
+            ElseIf oPerson.ContactID = ContactTypes.FamilyFriend Then
                 oRow("ContactType") = "Family"
 
             ElseIf oPerson.ContactID = ContactTypes.Consumer AndAlso _bIRnoIRService = False Then
                 oRow("ContactType") = "I&R PWD - Became Consumer after Report Period"
             ElseIf oPerson.ContactID = ContactTypes.Consumer AndAlso _bIRnoIRService <> False Then
                 oRow("ContactType") = "(NOT COUNTED IN REPORT) I&R PWD - No IR Service - Became Consumer after Report Period"
-            ElseIf oPerson.ContactID = ContactTypes.InactiveDuring AndAlso _bIRnoIRService = False AndAlso _bNoDis <> False Then
+            ElseIf oPerson.ContactID = ContactTypes.Inactive AndAlso _bIRnoIRService = False AndAlso _bNoDis <> False Then
                 oRow("ContactType") = "Other Non Disabled - Inactive (not during period) (Received IR Service) No disability"
-            ElseIf oPerson.ContactID = ContactTypes.InactiveDuring AndAlso _bIRnoIRService = False Then
+            ElseIf oPerson.ContactID = ContactTypes.Inactive AndAlso _bIRnoIRService = False Then
                 oRow("ContactType") = "Inactive (not during period) (Received IR Service)"
-            ElseIf oPerson.ContactID = ContactTypes.InactiveDuring AndAlso _bIRnoIRService <> False Then
+            ElseIf oPerson.ContactID = ContactTypes.Inactive AndAlso _bIRnoIRService <> False Then
                 oRow("ContactType") = "(NOT COUNTED IN REPORT) Inactive (not during period) (NO IR Service)"
             Else
                 oRow("ContactType") = "Other Non Disabled"
             End If
         Else
-            If oPerson.ContactID = ContactTypes.InactiveDuring AndAlso _Zombie = False Then
+            If oPerson.ContactID = ContactTypes.Inactive AndAlso _Zombie = False Then
                 oRow("ContactType") = "Inactive (not during period) (Received Service)"
             ElseIf _Zombie = True Then
                 oRow("ContactType") = "Inactive (not during period) (Received Service) - Reactivates in Future"
@@ -1354,9 +1354,9 @@ Imports GARVADOR.Core.Constants
         End If
 
         Select Case oPerson.Gender
-            Case Genders.Female
+            Case Gender.Female
                 oRow("Gender") = "Female"
-            Case Genders.Male
+            Case Gender.Male
                 oRow("Gender") = "Male"
             Case Else
                 oRow("Gender") = "Other"
@@ -1381,13 +1381,13 @@ Imports GARVADOR.Core.Constants
             Case EthnicCodes.Hispanic
                 oRow("Race") = "Hispanic"
 
-            Case EthnicCodes.Indian
+            Case EthnicCodes.IndianOrAlaskan
                 oRow("Race") = "Indian"
 
-            Case EthnicCodes.PacificIslander
+            Case EthnicCodes.HawaiiOrPacific
                 oRow("Race") = "Pacific"
 
-            Case EthnicCodes.Mixed
+            Case EthnicCodes.TwoOrMore
                 oRow("Race") = "Two or More"
 
             Case Else
@@ -1710,9 +1710,9 @@ Imports GARVADOR.Core.Constants
             Dim oTable2 As DataTable
             Dim oTableReader2 As DataTableReader
             If m_bNYACCES = False Then
-                oTable2 = ReportingFunctions.GetDistinctPeopleByService(m_oApp.DataClient, m_dThisStartDate, m_dThisStopDate, ISServiceCodes.All, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, m_iGrantID, , m_iAnonymousID, True, False, CInt(orow2("ServiceID")), m_bNYACCES)
+                oTable2 = ReportingFunctions.GetDistinctPeopleByService(m_oApp.DataClient, m_dThisStartDate, m_dThisStopDate, Nothing, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, m_iGrantID, , m_iAnonymousID, True, False, CInt(orow2("ServiceID")), m_bNYACCES)
             Else
-                oTable2 = ReportingFunctions.GetDistinctPeopleByService(m_oApp.DataClient, m_dThisStartDate, m_dThisStopDate, ISServiceCodes.All, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, m_iGrantID, , m_iAnonymousID, True, False, -1, m_bNYACCES, CInt(orow2("StateServiceCode")))
+                oTable2 = ReportingFunctions.GetDistinctPeopleByService(m_oApp.DataClient, m_dThisStartDate, m_dThisStopDate, Nothing, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, m_iGrantID, , m_iAnonymousID, True, False, -1, m_bNYACCES, CInt(orow2("StateServiceCode")))
             End If
 
             oTableReader2 = oTable2.CreateDataReader
@@ -2160,7 +2160,7 @@ Imports GARVADOR.Core.Constants
             If m_iGrantID = 0 Then
                 _cs1 &= "All"
             Else
-                _cs1 = _cs1 & """" & GARVADOR.Core.cGrantCode.GetName(m_oApp.DataClient, m_iGrantID) & """"
+                _cs1 = _cs1 & """" & GARVADOR.Core.cGrantCode.GetGrantNames(m_oApp.DataClient, CStr(m_iGrantID)) & """"
             End If
             ExcelWorkBook.ActiveSheet.Cells(13, 1) = _cs1 & " Consumers"
             ExcelWorkBook.ActiveSheet.Cells(16, 1) = "Created: " & Date.Now.ToString("MMMM d yyyy h:mm tt")

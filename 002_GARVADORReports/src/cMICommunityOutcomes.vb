@@ -450,7 +450,7 @@ Public Class cMICommunityOutcomes
 
 
 #Region "Database Routines"
-    ReadOnly Property IsNew As Boolean
+    ReadOnly Property IsNew As Boolean Implements IDatabaseObject.IsNew
         Get
             Return m_bIsNew
         End Get
@@ -459,7 +459,7 @@ Public Class cMICommunityOutcomes
     ''' <summary>
     ''' True while at least one property has been changed since the last load, add or update.
     ''' </summary>
-    ReadOnly Property HasChanges As Boolean
+    ReadOnly Property HasChanges As Boolean Implements IDatabaseObject.HasChanges
         Get
             Return (m_UpdateHash.Count <> 0)
         End Get
@@ -476,7 +476,7 @@ Public Class cMICommunityOutcomes
         m_bIsNew = True
     End Sub
 
-    Public Function Load(ByVal _ID As Integer) As Boolean
+    Public Function Load(ByVal _ID As Integer) As Boolean Implements IDatabaseObject.Load
         Dim bReturnValue As Boolean = False
         Dim sSQL As String
         Dim dr As IDataReader = Nothing
@@ -549,7 +549,7 @@ Public Class cMICommunityOutcomes
     ''' Every persisted field must appear here. A field left out would not change the hash, so
     ''' Update could not detect a concurrent change to it.
     ''' </summary>
-    Public Overrides Function ToString() As String
+    Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
         Dim sb As New StringBuilder("GARVADOR.Core::ccMICommunityOurcomes" & Environment.NewLine)
         sb.Append("ID: " & ID & Environment.NewLine)
         sb.Append("ReportID: " & ReportID & Environment.NewLine)
@@ -580,7 +580,7 @@ Public Class cMICommunityOutcomes
     ''' Fields are reset directly rather than through the properties. No Changed events fire and
     ''' no change entries are recorded.
     ''' </summary>
-    Public Sub Clear()
+    Public Sub Clear() Implements IDatabaseObject.Clear
 
         If m_UpdateHash.Count > 0 Then
             m_UpdateHash.Clear()
@@ -612,7 +612,7 @@ Public Class cMICommunityOutcomes
         m_bIsNew = True
     End Sub
 
-    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean
+    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
 
         Dim bReturnValue As Boolean = False
 
@@ -683,7 +683,7 @@ Public Class cMICommunityOutcomes
 
     End Function
 
-    Public Function Delete() As Boolean
+    Public Function Delete() As Boolean Implements IDatabaseObject.Delete
 
         Dim bReturnValue As Boolean = False
         Try
@@ -703,7 +703,7 @@ Public Class cMICommunityOutcomes
 
     End Function
 
-    Public Function Add() As Boolean
+    Public Function Add() As Boolean Implements IDatabaseObject.Add
 
         Dim bReturnValue As Boolean = False
         Try

@@ -169,7 +169,7 @@ Public Class cMIConsumerServiceHistory
     Private m_UpdateHash As Hashtable
     Private m_bIsNew As Boolean
 
-    Public ReadOnly Property IsNew() As Boolean
+    Public ReadOnly Property IsNew() As Boolean Implements IDatabaseObject.IsNew
         Get
             Return m_bIsNew
         End Get
@@ -178,7 +178,7 @@ Public Class cMIConsumerServiceHistory
     ''' <summary>
     ''' Property return true if this object has been modified.
     ''' </summary>
-    Public ReadOnly Property HasChanges() As Boolean
+    Public ReadOnly Property HasChanges() As Boolean Implements IDatabaseObject.HasChanges
         Get
             ' This stays true even if a field is set back to its loaded value.
             Return m_UpdateHash.Count <> 0
@@ -196,7 +196,7 @@ Public Class cMIConsumerServiceHistory
 #End Region
 
 #Region "public methods"
-    Public Function Load(ByVal _ID As Integer) As Boolean
+    Public Function Load(ByVal _ID As Integer) As Boolean Implements IDatabaseObject.Load
         Dim blnSuccess As Boolean = False
         Dim sSQL As String
         Dim reader As IDataReader = Nothing
@@ -235,7 +235,7 @@ Public Class cMIConsumerServiceHistory
     ''' Returns a string that represents the object.
     ''' </summary>
     ''' <returns>String</returns>
-    Public Overrides Function ToString() As String
+    Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
         Dim oTemp As New StringBuilder("GARVADOR.Core::cMIConsumerServiceHistory" & NewLine)
         oTemp.Append("ID: " & ID & NewLine)
         oTemp.Append("ReportID: " & ReportID & NewLine)
@@ -250,7 +250,7 @@ Public Class cMIConsumerServiceHistory
     ''' <summary>
     ''' Clears all of the properties.
     ''' </summary>
-    Public Sub Clear()
+    Public Sub Clear() Implements IDatabaseObject.Clear
         ' Fields are written directly here, so no change events are raised.
         If m_UpdateHash.Count > 0 Then m_UpdateHash.Clear()
         m_OriginalHashCode = 0
@@ -269,7 +269,7 @@ Public Class cMIConsumerServiceHistory
     ''' Update current record in database.
     ''' </summary>
     ''' <returns>Boolean</returns>
-    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean
+    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
         Dim blnSuccess As Boolean = False
         ' With nothing changed, the function returns False without a check or a query.
         If HasChanges Then
@@ -322,7 +322,7 @@ Public Class cMIConsumerServiceHistory
         Return blnSuccess
     End Function
 
-    Public Function Delete() As Boolean
+    Public Function Delete() As Boolean Implements IDatabaseObject.Delete
         Dim blnSuccess As Boolean = False
         Try
             ' Fields, including ID, are kept, and IsNew becomes True, so a later Add inserts the
@@ -337,7 +337,7 @@ Public Class cMIConsumerServiceHistory
         Return blnSuccess
     End Function
 
-    Public Function Add() As Boolean
+    Public Function Add() As Boolean Implements IDatabaseObject.Add
         Dim blnSuccess As Boolean = False
         Try
             Dim sSQL As String = "INSERT INTO [ConsumerServiceHistory] (ReportID, StateServiceID, PriorityServiceAreaID, Hours, Individuals, "

@@ -37,7 +37,7 @@ Partial Public Class cMIDataCompilation
                 strSQL = ""
                 ' ALL_OTHER also takes services with no StateServiceCode, so unclassified services
                 ' are still reported.
-                If aServicesValues(j) = Constants.MIConsumerServiceCodes.ALL_OTHER Then
+                If aServicesValues(j) = Constants.MIConsumerServiceCodes.Other Then
                     ' The inner DISTINCT counts a consumer once, however many history rows they
                     ' have. The same ContactID list appears in every consumer query, so a change
                     ' to it must be made in all of them.
@@ -63,14 +63,14 @@ Partial Public Class cMIDataCompilation
                 ' Engaged support also counts referrals, filtered by RequestDate rather than the
                 ' history Date. The two counts are added together, and DISTINCT applies only
                 ' within each query.
-                If aServicesValues(j) = Constants.MIConsumerServiceCodes.MI_ENGAGE_SILS Then 'engaged support
-                    strSQL = "SELECT Count(PersonID) From ( Select Distinct [People-Services-Referrals Junction].PersonID FROM [People-Services-Referrals Junction] INNER JOIN Services ON [People-Services-Referrals Junction].ServiceID = Services.ServiceID WHERE ((([People-Services-Referrals Junction].RequestDate)>= " & m_oApp.DataClient.FormatDate(m_dThisStartDate) & " And ([People-Services-Referrals Junction].RequestDate)< " & m_oApp.DataClient.FormatDate(m_dThisStopDate) & ") AND ((Services.StateServiceCode)= " & Constants.MIConsumerServiceCodes.MI_ENGAGE_SILS & ")))"
+                If aServicesValues(j) = Constants.MIConsumerServiceCodes.ILSkills Then 'engaged support
+                    strSQL = "SELECT Count(PersonID) From ( Select Distinct [People-Services-Referrals Junction].PersonID FROM [People-Services-Referrals Junction] INNER JOIN Services ON [People-Services-Referrals Junction].ServiceID = Services.ServiceID WHERE ((([People-Services-Referrals Junction].RequestDate)>= " & m_oApp.DataClient.FormatDate(m_dThisStartDate) & " And ([People-Services-Referrals Junction].RequestDate)< " & m_oApp.DataClient.FormatDate(m_dThisStopDate) & ") AND ((Services.StateServiceCode)= " & Constants.MIConsumerServiceCodes.ILSkills & ")))"
                     oTemp = m_oApp.DataClient.ExecuteScalar(strSQL)
                     ' The += relies on the column already holding a number, either written above
                     ' or taken from the column default.
                     If IsNumeric(oTemp) Then dRow("Sum_" & aServicesNames(j) & "_Ind") += CInt(oTemp)
 
-                    strSQL = "SELECT Sum([People-Services-Referrals Junction].Hours) AS SumOfHours FROM [People-Services-Referrals Junction] INNER JOIN Services ON [People-Services-Referrals Junction].ServiceID = Services.ServiceID WHERE ((([People-Services-Referrals Junction].RequestDate)>= " & m_oApp.DataClient.FormatDate(m_dThisStartDate) & " And ([People-Services-Referrals Junction].RequestDate)< " & m_oApp.DataClient.FormatDate(m_dThisStopDate) & ") AND ((Services.StateServiceCode)= " & Constants.MIConsumerServiceCodes.MI_ENGAGE_SILS & "))"
+                    strSQL = "SELECT Sum([People-Services-Referrals Junction].Hours) AS SumOfHours FROM [People-Services-Referrals Junction] INNER JOIN Services ON [People-Services-Referrals Junction].ServiceID = Services.ServiceID WHERE ((([People-Services-Referrals Junction].RequestDate)>= " & m_oApp.DataClient.FormatDate(m_dThisStartDate) & " And ([People-Services-Referrals Junction].RequestDate)< " & m_oApp.DataClient.FormatDate(m_dThisStopDate) & ") AND ((Services.StateServiceCode)= " & Constants.MIConsumerServiceCodes.ILSkills & "))"
                     oTemp = m_oApp.DataClient.ExecuteScalar(strSQL)
                     If IsNumeric(oTemp) Then dRow("Sum_" & aServicesNames(j) & "_Hours") += CDec(oTemp)
                 End If 'engaged support
@@ -87,14 +87,14 @@ Partial Public Class cMIDataCompilation
                     ' BusinessAsUsual takes history rows with ContactTypeID of 11 or above, or no
                     ' ContactTypeID. The other areas match ContactTypeID to the enum value, so
                     ' those enum values must equal the stored ContactTypeID codes.
-                    If aPrioritySAValues(i) = Constants.MIPriorityServiceAreas.BusinessAsUsual Then 'Business as usual
-                        If aServicesValues(j) = Constants.MIConsumerServiceCodes.ALL_OTHER Then
+                    If aPrioritySAValues(i) = Constants.MIPriorityServiceAreas.Other Then 'Business as usual
+                        If aServicesValues(j) = Constants.MIConsumerServiceCodes.Other Then
                             strSQL = "SELECT COUNT(PersonID) FROM (SELECT Distinct [Consumer History].PersonID From (People INNER JOIN [Consumer History] ON People.PersonID = [Consumer History].PersonID) INNER JOIN Services ON [Consumer History].ServiceID = Services.ServiceID WHERE People.ContactID IN (0,1,7,10) AND ([Consumer History].ContactTypeID >=11 Or [Consumer History].ContactTypeID is null)  And (Services.StateServiceCode = " & aServicesValues(j) & " Or Services.StateServiceCode is null) AND [Consumer History].Date>=" & m_oApp.DataClient.FormatDate(m_dThisStartDate) & " AND [Consumer History].Date<" & m_oApp.DataClient.FormatDate(m_dThisStopDate) & ")"
                         Else
                             strSQL = "SELECT COUNT(PersonID) FROM (SELECT Distinct [Consumer History].PersonID From (People INNER JOIN [Consumer History] ON People.PersonID = [Consumer History].PersonID) INNER JOIN Services ON [Consumer History].ServiceID = Services.ServiceID WHERE People.ContactID IN (0,1,7,10) AND ([Consumer History].ContactTypeID >=11 Or [Consumer History].ContactTypeID is null)  And Services.StateServiceCode = " & aServicesValues(j) & " AND [Consumer History].Date>=" & m_oApp.DataClient.FormatDate(m_dThisStartDate) & " AND [Consumer History].Date<" & m_oApp.DataClient.FormatDate(m_dThisStopDate) & ")"
                         End If
                     Else
-                        If aServicesValues(j) = Constants.MIConsumerServiceCodes.ALL_OTHER Then
+                        If aServicesValues(j) = Constants.MIConsumerServiceCodes.Other Then
                             strSQL = "SELECT COUNT(PersonID) FROM (SELECT Distinct [Consumer History].PersonID From (People INNER JOIN [Consumer History] ON People.PersonID = [Consumer History].PersonID) INNER JOIN Services ON [Consumer History].ServiceID = Services.ServiceID WHERE People.ContactID IN (0,1,7,10) AND [Consumer History].ContactTypeID=" & aPrioritySAValues(i) & " And (Services.StateServiceCode = " & aServicesValues(j) & " Or Services.StateServiceCode is Null) AND [Consumer History].Date>=" & m_oApp.DataClient.FormatDate(m_dThisStartDate) & " AND [Consumer History].Date<" & m_oApp.DataClient.FormatDate(m_dThisStopDate) & ")"
                         Else
                             strSQL = "SELECT COUNT(PersonID) FROM (SELECT Distinct [Consumer History].PersonID From (People INNER JOIN [Consumer History] ON People.PersonID = [Consumer History].PersonID) INNER JOIN Services ON [Consumer History].ServiceID = Services.ServiceID WHERE People.ContactID IN (0,1,7,10) AND [Consumer History].ContactTypeID=" & aPrioritySAValues(i) & " And Services.StateServiceCode = " & aServicesValues(j) & " AND [Consumer History].Date>=" & m_oApp.DataClient.FormatDate(m_dThisStartDate) & " AND [Consumer History].Date<" & m_oApp.DataClient.FormatDate(m_dThisStopDate) & ")"
@@ -103,14 +103,14 @@ Partial Public Class cMIDataCompilation
                     oTemp = m_oApp.DataClient.ExecuteScalar(strSQL)
                     If IsNumeric(oTemp) Then dRow(aPrioritySANames(i) & "_" & aServicesNames(j) & "_Ind") = CInt(oTemp)
 
-                    If aPrioritySAValues(i) = Constants.MIPriorityServiceAreas.BusinessAsUsual Then
-                        If aServicesValues(j) = Constants.MIConsumerServiceCodes.ALL_OTHER Then
+                    If aPrioritySAValues(i) = Constants.MIPriorityServiceAreas.Other Then
+                        If aServicesValues(j) = Constants.MIConsumerServiceCodes.Other Then
                             strSQL = "SELECT Sum([Consumer History].Hours) FROM (People INNER JOIN [Consumer History] ON People.PersonID = [Consumer History].PersonID) INNER JOIN Services ON [Consumer History].ServiceID = Services.ServiceID WHERE People.ContactID IN (0,1,7,10) AND ([Consumer History].ContactTypeID >=11 or [Consumer History].ContactTypeID is null) AND (Services.StateServiceCode =" & aServicesValues(j) & " OR Services.StateServiceCode is null) AND [Consumer History].Date>=" & m_oApp.DataClient.FormatDate(m_dThisStartDate) & " AND [Consumer History].Date<" & m_oApp.DataClient.FormatDate(m_dThisStopDate)
                         Else
                             strSQL = "SELECT Sum([Consumer History].Hours) FROM (People INNER JOIN [Consumer History] ON People.PersonID = [Consumer History].PersonID) INNER JOIN Services ON [Consumer History].ServiceID = Services.ServiceID WHERE People.ContactID IN (0,1,7,10) AND ([Consumer History].ContactTypeID >=11 or [Consumer History].ContactTypeID is null) AND Services.StateServiceCode =" & aServicesValues(j) & " AND [Consumer History].Date>=" & m_oApp.DataClient.FormatDate(m_dThisStartDate) & " AND [Consumer History].Date<" & m_oApp.DataClient.FormatDate(m_dThisStopDate)
                         End If
                     Else
-                        If aServicesValues(j) = Constants.MIConsumerServiceCodes.ALL_OTHER Then
+                        If aServicesValues(j) = Constants.MIConsumerServiceCodes.Other Then
                             strSQL = "SELECT Sum([Consumer History].Hours) FROM (People INNER JOIN [Consumer History] ON People.PersonID = [Consumer History].PersonID) INNER JOIN Services ON [Consumer History].ServiceID = Services.ServiceID WHERE People.ContactID IN (0,1,7,10) AND [Consumer History].ContactTypeID=" & aPrioritySAValues(i) & " AND (Services.StateServiceCode =" & aServicesValues(j) & " OR Services.StateServiceCode is Null) AND [Consumer History].Date>=" & m_oApp.DataClient.FormatDate(m_dThisStartDate) & " AND [Consumer History].Date<" & m_oApp.DataClient.FormatDate(m_dThisStopDate)
                         Else
                             strSQL = "SELECT Sum([Consumer History].Hours) FROM (People INNER JOIN [Consumer History] ON People.PersonID = [Consumer History].PersonID) INNER JOIN Services ON [Consumer History].ServiceID = Services.ServiceID WHERE People.ContactID IN (0,1,7,10) AND [Consumer History].ContactTypeID=" & aPrioritySAValues(i) & " AND Services.StateServiceCode =" & aServicesValues(j) & " AND [Consumer History].Date>=" & m_oApp.DataClient.FormatDate(m_dThisStartDate) & " AND [Consumer History].Date<" & m_oApp.DataClient.FormatDate(m_dThisStopDate)
@@ -121,12 +121,12 @@ Partial Public Class cMIDataCompilation
                     ' Here referrals are matched to the priority area through
                     ' Services.DOLServiceCode, not ContactTypeID. This includes BusinessAsUsual,
                     ' which gets no ">= 11 or null" rule on this side.
-                    If aServicesValues(j) = Constants.MIConsumerServiceCodes.MI_ENGAGE_SILS Then
-                        strSQL = "SELECT Count(PersonID) From ( Select Distinct [People-Services-Referrals Junction].PersonID FROM [People-Services-Referrals Junction] INNER JOIN Services ON [People-Services-Referrals Junction].ServiceID = Services.ServiceID WHERE ((([People-Services-Referrals Junction].RequestDate)>= " & m_oApp.DataClient.FormatDate(m_dThisStartDate) & " And ([People-Services-Referrals Junction].RequestDate)< " & m_oApp.DataClient.FormatDate(m_dThisStopDate) & ") AND ((Services.DOLServiceCode)=" & aPrioritySAValues(i) & ") AND ((Services.StateServiceCode)= " & Constants.MIConsumerServiceCodes.MI_ENGAGE_SILS & ")))"
+                    If aServicesValues(j) = Constants.MIConsumerServiceCodes.ILSkills Then
+                        strSQL = "SELECT Count(PersonID) From ( Select Distinct [People-Services-Referrals Junction].PersonID FROM [People-Services-Referrals Junction] INNER JOIN Services ON [People-Services-Referrals Junction].ServiceID = Services.ServiceID WHERE ((([People-Services-Referrals Junction].RequestDate)>= " & m_oApp.DataClient.FormatDate(m_dThisStartDate) & " And ([People-Services-Referrals Junction].RequestDate)< " & m_oApp.DataClient.FormatDate(m_dThisStopDate) & ") AND ((Services.DOLServiceCode)=" & aPrioritySAValues(i) & ") AND ((Services.StateServiceCode)= " & Constants.MIConsumerServiceCodes.ILSkills & ")))"
                         oTemp = m_oApp.DataClient.ExecuteScalar(strSQL)
                         If IsNumeric(oTemp) Then dRow(aPrioritySANames(i) & "_" & aServicesNames(j) & "_Ind") += CInt(oTemp)
 
-                        strSQL = "SELECT Sum([People-Services-Referrals Junction].Hours) AS SumOfHours FROM [People-Services-Referrals Junction] INNER JOIN Services ON [People-Services-Referrals Junction].ServiceID = Services.ServiceID WHERE ((([People-Services-Referrals Junction].RequestDate)>= " & m_oApp.DataClient.FormatDate(m_dThisStartDate) & " And ([People-Services-Referrals Junction].RequestDate)< " & m_oApp.DataClient.FormatDate(m_dThisStopDate) & ") AND ((Services.DOLServiceCode)=" & aPrioritySAValues(i) & ") AND ((Services.StateServiceCode)= " & Constants.MIConsumerServiceCodes.MI_ENGAGE_SILS & "))"
+                        strSQL = "SELECT Sum([People-Services-Referrals Junction].Hours) AS SumOfHours FROM [People-Services-Referrals Junction] INNER JOIN Services ON [People-Services-Referrals Junction].ServiceID = Services.ServiceID WHERE ((([People-Services-Referrals Junction].RequestDate)>= " & m_oApp.DataClient.FormatDate(m_dThisStartDate) & " And ([People-Services-Referrals Junction].RequestDate)< " & m_oApp.DataClient.FormatDate(m_dThisStopDate) & ") AND ((Services.DOLServiceCode)=" & aPrioritySAValues(i) & ") AND ((Services.StateServiceCode)= " & Constants.MIConsumerServiceCodes.ILSkills & "))"
                         oTemp = m_oApp.DataClient.ExecuteScalar(strSQL)
                         If IsNumeric(oTemp) Then dRow(aPrioritySANames(i) & "_" & aServicesNames(j) & "_Hours") += CDec(oTemp)
                     End If

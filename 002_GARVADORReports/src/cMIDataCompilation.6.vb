@@ -10,7 +10,7 @@ Partial Public Class cMIDataCompilation
     ''' date range exactly. Each table must already exist with every column written below, or the
     ''' DataRow indexer throws.
     ''' </summary>
-    Public Sub FillDSfromSQL(ByRef _SqlDataClient As CDataClient, ByVal _StartDate As Date, ByVal _EndDate As Date, Optional ByVal siteIDs As List(Of Integer) = Nothing)
+    Public Overloads Sub FillDSfromSQL(ByRef _SqlDataClient As CDataClient, ByVal _StartDate As Date, ByVal _EndDate As Date, Optional ByVal siteIDs As List(Of Integer) = Nothing)
         Dim dr As DataRow
         Dim sqlstr As String = ""
 

@@ -134,7 +134,7 @@ Public Class cMICommunityActivityHistory
 			RaiseEvent EntitiesChanged(Me, New System.EventArgs())
 		End Set
 	End Property
-	Public ReadOnly Property IsNew() As Boolean
+	Public ReadOnly Property IsNew() As Boolean Implements IDatabaseObject.IsNew
 		Get
 			Return m_bIsNew
 		End Get
@@ -152,7 +152,7 @@ Public Class cMICommunityActivityHistory
 		m_bIsNew = True
 	End Sub
 
-	Public Function Load(ByVal _ID As Integer) As Boolean
+	Public Function Load(ByVal _ID As Integer) As Boolean Implements IDatabaseObject.Load
 		Dim bReturn As Boolean = False
 		Dim SQL As String
 		Dim dataReader As IDataReader = Nothing
@@ -192,7 +192,7 @@ Public Class cMICommunityActivityHistory
 	''' Every persisted field must appear here, because this text feeds the hash used by the
 	''' change check.
 	''' </summary>
-	Public Overrides Function ToString() As String
+	Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
 		Dim sb As New System.Text.StringBuilder("GARVADOR.Core::cMICommunityActivityHistory" & System.Environment.NewLine)
 		sb.Append("ID: " & ID & System.Environment.NewLine)
 		sb.Append("ReportID: " & ReportID & System.Environment.NewLine)
@@ -206,7 +206,7 @@ Public Class cMICommunityActivityHistory
 	''' <summary>
 	''' Fields are set directly so no change events are raised and nothing is queued for Update.
 	''' </summary>
-	Public Sub Clear()
+	Public Sub Clear() Implements IDatabaseObject.Clear
 		If m_UpdateHash.Count > 0 Then m_UpdateHash.Clear()
 		m_OriginalHashCode = 0
 		m_iID = 0
@@ -218,7 +218,7 @@ Public Class cMICommunityActivityHistory
 		m_bIsNew = True
 	End Sub
 
-	Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean
+	Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
 		Dim bReturn As Boolean = False
 		Dim SQL As String
 		' With no pending changes nothing is sent and False is returned.
@@ -269,7 +269,7 @@ Public Class cMICommunityActivityHistory
 		Return bReturn
 	End Function
 
-	Public Function Delete() As Boolean
+	Public Function Delete() As Boolean Implements IDatabaseObject.Delete
 		Dim bReturn As Boolean = False
 		Dim SQL As String
 		Try
@@ -286,7 +286,7 @@ Public Class cMICommunityActivityHistory
 		Return bReturn
 	End Function
 
-	Public Function Add() As Boolean
+	Public Function Add() As Boolean Implements IDatabaseObject.Add
 		Dim bReturn As Boolean = False
 		Dim SQL As String
 		Try

@@ -120,17 +120,17 @@ Partial Public Class cNYACCESExport
                         ' The Hispanic flag decides the label, except when the ethnic code is
                         ' Two_or_More_Races. That code is always reported as "Two Or More
                         ' Races".
-                        If oPerson.Hispanic = True And oPerson.EthnicID <> GARVADOR.Core.Constants.EthnicCodes.Two_or_More_Races Then
+                        If oPerson.Hispanic = True And oPerson.EthnicID <> GARVADOR.Core.Constants.EthnicCodes.TwoOrMore Then
                             raceethnic = "Hispanic/Latino Or any race Or Hispanic/Latino only"
                         Else
                             Select Case oPerson.EthnicID
                                 Case GARVADOR.Core.Constants.EthnicCodes.Asian : raceethnic = "Asian"
-                                Case GARVADOR.Core.Constants.EthnicCodes.Black_American : raceethnic = "Black Or African American"
+                                Case GARVADOR.Core.Constants.EthnicCodes.Black : raceethnic = "Black Or African American"
                                 Case GARVADOR.Core.Constants.EthnicCodes.White : raceethnic = "White"
-                                Case GARVADOR.Core.Constants.EthnicCodes.Hispanic_Latino : raceethnic = "Hispanic/Latino Or any race Or Hispanic/Latino only"
-                                Case GARVADOR.Core.Constants.EthnicCodes.Hawaiian__Other_Pacific_Is : raceethnic = "Native Hawaiian Or other Pacific Islander"
-                                Case GARVADOR.Core.Constants.EthnicCodes.Native_Hawaiian__Other_Pacific_Islander : raceethnic = "Native Hawaiian Or other Pacific Islander"
-                                Case GARVADOR.Core.Constants.EthnicCodes.Two_or_More_Races : raceethnic = "Two Or More Races"
+                                Case GARVADOR.Core.Constants.EthnicCodes.Hispanic : raceethnic = "Hispanic/Latino Or any race Or Hispanic/Latino only"
+                                Case GARVADOR.Core.Constants.EthnicCodes.HawaiiOrPacific : raceethnic = "Native Hawaiian Or other Pacific Islander"
+                                Case GARVADOR.Core.Constants.EthnicCodes.HawaiiOrPacific : raceethnic = "Native Hawaiian Or other Pacific Islander"
+                                Case GARVADOR.Core.Constants.EthnicCodes.TwoOrMore : raceethnic = "Two Or More Races"
                             End Select
                         End If
                         If raceethnic.Length > 0 Then nr("RaceEthnicity") = raceethnic

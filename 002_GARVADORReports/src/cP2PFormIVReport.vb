@@ -41,6 +41,14 @@ Public Class cP2PFormIVReport
 
 #Region " Public Methods "
 
+	''' <summary>
+	''' The form the Manager calls with the path chosen for the document. The report leaves
+	''' the filled document open in Word for the user to save, so the path is not used.
+	''' </summary>
+	Public Sub New(ByVal _oApp As IApplication, ByVal _sDocPath As String, ByVal _oReportArgs As System.Collections.Specialized.NameValueCollection)
+		Me.New(_oApp, _oReportArgs)
+	End Sub
+
 	Public Sub New( _
 	  ByVal _oApp As IApplication, _
 	  ByRef _oReportArgs As Specialized.NameValueCollection)

@@ -190,7 +190,7 @@
 
             ' Access databases are identified by file path, and other databases by server and
             ' database name.
-            If Me.m_oApp.ServerType = GARVADOR.Core.DatabaseType.garvador_Access Then
+            If Me.m_oApp.ServerType = GARVADOR.Core.DatabaseType.Access Then
                 Me.ExcelWorkBook.ActiveSheet.Cells(18, 1) = "Database File: " & Me.m_oApp.AccessPath
             Else
                 Me.ExcelWorkBook.ActiveSheet.Cells(18, 1) = "Database: " & Me.m_oApp.SQLServer() & ", " & Me.m_oApp.SQLDb

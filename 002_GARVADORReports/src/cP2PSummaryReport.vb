@@ -44,6 +44,14 @@ Partial Public Class cP2PSummaryReport
 #Region "Class Constructor/Destructor"
 
   ''' <summary>
+  ''' The form the Manager calls with the path chosen for the document. The report leaves
+  ''' the filled document open in Word for the user to save, so the path is not used.
+  ''' </summary>
+  Public Sub New(ByVal _oApp As IApplication, ByVal _sDocPath As String, ByVal _oReportArgs As NameValueCollection)
+      Me.New(_oApp, _oReportArgs)
+  End Sub
+
+  ''' <summary>
   ''' Sets up the report shell only. Every table starts with columns and no rows, and nothing is
   ''' read from the data client here. A StartDate or StopDate value that can't be read as a date
   ''' throws, and then the report is never built.
@@ -71,7 +79,7 @@ Partial Public Class cP2PSummaryReport
     m_dLastStartDate = m_dLastStopDate.AddYears(-1)
 
     With _oApp
-      m_oPeople = New cColPerson(.DataClient)
+      m_oPeople = New cColPerson(.DataClient, False)
     End With
 
     ' The DataSet must exist before BuildDataSet runs, because every section is added straight

@@ -208,7 +208,7 @@ Public Class cParentMatches
             ExcelWorkBook.ActiveSheet.Cells(16, 1) = ("Created: " & Date.Now.ToString("MMMM d yyyy h:mm tt"))
             ExcelWorkBook.ActiveSheet.Cells(16, 4) = ("By: " & m_oApp.User.Initials)
             ExcelWorkBook.ActiveSheet.Cells(16, 6) = ("Software Version: " & m_oApp.DisplayVersion)
-            If m_oApp.ServerType = DatabaseType.dbAccess Then
+            If m_oApp.ServerType = DatabaseType.Access Then
                 ExcelWorkBook.ActiveSheet.Cells(18, 1) = ("Database File: " & m_oApp.AccessPath)
             Else
                 ExcelWorkBook.ActiveSheet.Cells(18, 1) = ("Database: " & m_oApp.SQLServer & ", " & m_oApp.SQLDb)

@@ -55,7 +55,7 @@ Imports System.IO
         ' October gives a prior period from 1 October of the year before up to this 1 October.
         m_dLastStopDate = m_dThisStartDate
         m_dLastStartDate = m_dLastStopDate.AddYears(-1)
-        m_iGrantID = CInt(Me.m_oReportArgs.Get("GrantID"))
+        m_iGrantID = CInt(Val(Me.m_oReportArgs.Get("GrantIDs")))
 
         m_oPeople = New cColPerson(_oApp.DataClient, False)
         m_dsPeople = New DataSet
@@ -108,7 +108,7 @@ Imports System.IO
     ''' Goal history is loaded once for each PersonID for this report's period and reused from the
     ''' hashtable afterwards.
     ''' </summary>
-    Default Private ReadOnly Property ConsumerGoals(ByVal PersonID As Integer) As cColConsumerGoalHistory
+    Private ReadOnly Property ConsumerGoals(ByVal PersonID As Integer) As cColConsumerGoalHistory
         Get
             If Not m_hshConsumerGoals.Contains(PersonID) Then
                 Dim oCGs As New cColConsumerGoalHistory(Me.m_oApp.DataClient, Me.m_oApp.IsReplica)
@@ -244,7 +244,7 @@ Imports System.IO
         If m_iGrantID = 0 Then
             oPeople.CollectAll("", Date.MinValue)
         Else
-            oPeople.CollectByGrant(m_iGrantID, m_dThisStartDate, m_dThisStopDate, "", Nothing, 0, Date.MinValue)
+            oPeople.CollectByGrant(m_iGrantID, m_dThisStartDate, m_dThisStopDate, "", Nothing, 0)
         End If
 
         Me.RaiseEventStatusBarInitProgress(oPeople.Count)
@@ -371,7 +371,7 @@ Imports System.IO
                     dr("InactiveReason") = "WithDrew"
                 Case InactiveCodes.Died
                     dr("InactiveReason") = "Died"
-                Case InactiveCodes.MetGoals
+                Case InactiveCodes.GoalsMet
                     dr("InactiveReason") = "MetGoals"
                 Case InactiveCodes.Other
                     dr("InactiveReason") = "Other"
@@ -388,7 +388,7 @@ Imports System.IO
                     dr("InactiveReason") = "WithDrew"
                 Case InactiveCodes.Died
                     dr("InactiveReason") = "Died"
-                Case InactiveCodes.MetGoals
+                Case InactiveCodes.GoalsMet
                     dr("InactiveReason") = "MetGoals"
                 Case InactiveCodes.Other
                     dr("InactiveReason") = "Other"
@@ -405,7 +405,7 @@ Imports System.IO
                     dr("InactiveReason") = "WithDrew"
                 Case InactiveCodes.Died
                     dr("InactiveReason") = "Died"
-                Case InactiveCodes.MetGoals
+                Case InactiveCodes.GoalsMet
                     dr("InactiveReason") = "MetGoals"
                 Case InactiveCodes.Other
                     dr("InactiveReason") = "Other"
@@ -488,7 +488,7 @@ Imports System.IO
                     dr("RSADisability") = "Vision"
                 Case DOLDisabilityCodes.Multiple
                     dr("RSADisability") = "Multiple"
-                Case DOLDisabilityCodes.None
+                Case DOLDisabilityCodes.Other
                     dr("RSADisability") = "Other"
                 Case Else
                     ' A DOL code that matches no case falls back on DisabilityID: a positive ID
@@ -832,7 +832,7 @@ Imports System.IO
             If m_iGrantID = 0 Then
                 sCSZ = sCSZ & "All"
             Else
-                sCSZ &= """" & cGrantCode.GetName(Me.m_oApp.DataClient, Me.m_iGrantID) & """"
+                sCSZ &= """" & cGrantCode.GetGrantNames(Me.m_oApp.DataClient, CStr(Me.m_iGrantID)) & """"
             End If
 
             ExcelWorkBook.ActiveSheet.Cells(13, 1) = sCSZ & " Consumers"

@@ -554,7 +554,7 @@ Public Sub ExcelDump()
             Dim _oMaxDate As Object
             For Each _row In _dt.Rows
                 If _row("ContactID") = GARVADOR.Core.Constants.ContactTypes.Consumer Then
-                    _sSQL = "Select Max(Date) as MaxDate from [Consumer History] where PersonID= " & _row("PersonID") & " And HistoryCodeID =" & GARVADOR.Core.Constants.HistoryCodes.Reactivated
+                    _sSQL = "Select Max(Date) as MaxDate from [Consumer History] where PersonID= " & _row("PersonID") & " And HistoryCodeID =" & GARVADOR.Core.Constants.HistoryCodes.ConsumerReactivates
                     _oMaxDate = m_oApp.DataClient.ExecuteScalar(_sSQL)
                     ' "1/1/1900" stands for "never reactivated", so any real inactive date
                     ' compares later.
@@ -569,14 +569,14 @@ Public Sub ExcelDump()
                         Dim _oHistory As New cConsumerHistory(m_oApp.DataClient, False) With {.PersonID = CInt(_row("PersonID")), .Date = CDate(_oMaxDate).AddSeconds(1), .HistoryCodeID = 7, .Notes = "QC: Written " & Now, .UserID = m_oApp.User.UserID}
                         _oHistory.Add()
                     End If
-                ElseIf _row("contactid") = GARVADOR.Core.Constants.ContactTypes.InactiveConsumer Then
-                    _sSQL = "Select Max(Date) as MaxDate from [Consumer History] where PersonID= " & _row("PersonID") & " And HistoryCodeID =" & GARVADOR.Core.Constants.HistoryCodes.Reactivated
+                ElseIf _row("contactid") = GARVADOR.Core.Constants.ContactTypes.Inactive Then
+                    _sSQL = "Select Max(Date) as MaxDate from [Consumer History] where PersonID= " & _row("PersonID") & " And HistoryCodeID =" & GARVADOR.Core.Constants.HistoryCodes.ConsumerReactivates
                     Dim _oReactivated As Object = m_oApp.DataClient.ExecuteScalar(_sSQL)
                     If Not IsDate(_oReactivated) Then _oReactivated = "1/1/1900"
                     ' A reactivation dated after the inactive date is deleted by matching its
                     ' exact date. Every reactivation entry with that same date goes with it.
                     If CDate(_oReactivated) > _row("InactiveDate") Then
-                        _sSQL = "Delete from [Consumer History] where PersonID= " & _row("PersonID") & " And HistoryCodeID=" & GARVADOR.Core.Constants.HistoryCodes.Reactivated & " And Date = " & m_oApp.DataClient.FormatDate(_oReactivated)
+                        _sSQL = "Delete from [Consumer History] where PersonID= " & _row("PersonID") & " And HistoryCodeID=" & GARVADOR.Core.Constants.HistoryCodes.ConsumerReactivates & " And Date = " & m_oApp.DataClient.FormatDate(_oReactivated)
                         m_oApp.DataClient.ExecuteNonQuery(_sSQL)
                     End If
                     ' Service entries dated after inactivity are moved back to the inactive date.
@@ -593,7 +593,7 @@ Public Sub ExcelDump()
             ' Inactive consumers with no Inactive history entry get one (HistoryCodeID 6,
             ' InactiveID 5). It is dated one second after their latest entry, or now if they have
             ' none.
-            _sSQL = "select PersonID from People where ContactID = " & GARVADOR.Core.Constants.ContactTypes.InactiveConsumer & " and PersonID not in (select distinct personid from [Consumer History] where HistoryCodeID = " & GARVADOR.Core.Constants.HistoryCodes.Inactive & ")"
+            _sSQL = "select PersonID from People where ContactID = " & GARVADOR.Core.Constants.ContactTypes.Inactive & " and PersonID not in (select distinct personid from [Consumer History] where HistoryCodeID = " & GARVADOR.Core.Constants.HistoryCodes.ConsumerBecomesInactive & ")"
             _dr = m_oApp.DataClient.ExecuteReader(_sSQL)
             RaiseEventStatusBarInitProgress(1)
             RaiseEventStatusBarInitProgress(_dr.RecordsAffected)

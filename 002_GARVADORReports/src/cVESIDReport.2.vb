@@ -37,7 +37,7 @@ Partial Public Class cVESIDReport
 
         Try
             ' Find Persons who were consumers during the report date span
-            Dim oColAll As New cColPerson(m_oApp.DataClient)
+            Dim oColAll As New cColPerson(m_oApp.DataClient, False)
 
             ' Updated per Jira CFS-275 to use stop date in filter
             ' -------------------------------------------------------------------------
@@ -82,11 +82,11 @@ Partial Public Class cVESIDReport
                     Select Case oPerson.ContactID
                             ' -------------------------------------------------------------------------
 
-                        Case Constants.ContactCodes.OriginalApplicant, Constants.ContactCodes.Applicant
+                        Case Constants.ContactTypes.Consumer, Constants.ContactTypes.Inactive
                             ' Don't consider inactive or deceased Applicants
-                            If (((oPerson.ContactID = Constants.ContactCodes.Applicant) AndAlso (oPerson.BecameInactiveDuringPeriod(m_dThisStartDate) = True)) OrElse _
-                                (oPerson.ContactID = Constants.ContactCodes.OriginalApplicant)) AndAlso _
-                                (oPerson.BecameConsumerDuringPeriod(m_dThisStopDate) = False) Then
+                            If (((oPerson.ContactID = Constants.ContactTypes.Inactive) AndAlso (oPerson.BecameInactiveDuringPeriod(m_dThisStartDate, Date.MaxValue) = True)) OrElse _
+                                (oPerson.ContactID = Constants.ContactTypes.Consumer)) AndAlso _
+                                (oPerson.BecameConsumerDuringPeriod(m_dThisStopDate, Date.MaxValue) = False) Then
 
                                 ' Reached by original applicants, and by applicants for whom
                                 ' BecameInactiveDuringPeriod(start) is True, in both cases only if
@@ -130,7 +130,7 @@ Partial Public Class cVESIDReport
                                     drPeopleServed("PeopleServed_WDisabilitiesTotVR") += 1
                                 End If
 
-                                If ((oPerson.DateEntered >= m_dThisStartDate) AndAlso (oPerson.BecameConsumerDuringPeriod(m_dThisStopDate) = False)) OrElse _
+                                If ((oPerson.DateEntered >= m_dThisStartDate) AndAlso (oPerson.BecameConsumerDuringPeriod(m_dThisStopDate, Date.MaxValue) = False)) OrElse _
                                     oPerson.BecameConsumerDuringPeriod(m_dThisStartDate, m_dThisStopDate) Then
                                     ' Started-since covers a person entered on or after the start
                                     ' date, or one who became a consumer within the period; the
@@ -144,7 +144,7 @@ Partial Public Class cVESIDReport
                                     ' -------------------------------------------------------------------------
                                     People.Add(New Consumer(oPerson, False, True))
                                     ' -------------------------------------------------------------------------
-                                ElseIf oPerson.BecameConsumerDuringPeriod(m_dThisStopDate) Then
+                                ElseIf oPerson.BecameConsumerDuringPeriod(m_dThisStopDate, Date.MaxValue) Then
                                     excludNDrop = False
                                 Else
                                     drPeopleServed("PeopleServed_CSRReturningServerPriorYear") += 1
@@ -156,8 +156,8 @@ Partial Public Class cVESIDReport
                                 End If
 
                                 ' Record Inactive, and This client was inactive prior to the start of the reporting span.
-                            ElseIf (oPerson.ContactID = Constants.ContactCodes.Applicant) OrElse _
-                                (oPerson.BecameInactiveDuringPeriod(, m_dThisStartDate) = True) Then
+                            ElseIf (oPerson.ContactID = Constants.ContactTypes.Inactive) OrElse _
+                                (oPerson.BecameInactiveDuringPeriod(Date.MinValue, m_dThisStartDate) = True) Then
 
                                 ' Determine if the client started receiving services during the period or have received services during the period.
                                 If IsDBNull(oPerson.DisabilityID) OrElse (oPerson.DisabilityID = Integer.MinValue) Then
@@ -212,7 +212,7 @@ Partial Public Class cVESIDReport
                             End If
 
                             ' -------------------------------------------------------------------------
-                        Case Constants.ContactCodes.Consumer
+                        Case Constants.ContactTypes.IandR
 
                             ' Determine if the client started receiving services during the period or have received services during the period.
                             If IsDBNull(oPerson.DisabilityID) OrElse (oPerson.DisabilityID = Integer.MinValue) Then
@@ -283,7 +283,7 @@ Partial Public Class cVESIDReport
                             End If
 
                             ' -------------------------------------------------------------------------
-                        Case Constants.ContactCodes.FamilyMember
+                        Case Constants.ContactTypes.FamilyFriend
                             ' Family members are counted whatever their disability and funding,
                             ' and they always reach the county step.
                             drPeopleServed("PeopleServed_FamilyMembers") += 1
@@ -343,8 +343,8 @@ Partial Public Class cVESIDReport
                     End Select
 
                     ' Check for Consumer - Walk-ins.
-                    If oPerson.ContactID = Constants.ContactCodes.OriginalApplicant Or oPerson.ContactID = Constants.ContactCodes.Applicant Then
-                        If (oPerson.BecameConsumerDuringPeriod(m_dThisStopDate) = True) Then
+                    If oPerson.ContactID = Constants.ContactTypes.Consumer Or oPerson.ContactID = Constants.ContactTypes.Inactive Then
+                        If (oPerson.BecameConsumerDuringPeriod(m_dThisStopDate, Date.MaxValue) = True) Then
                             If IsDBNull(oPerson.DisabilityID) = False Then
                                 If (oPerson.DisabilityID > Integer.MinValue) Then
 
@@ -484,7 +484,7 @@ Partial Public Class cVESIDReport
             Next
 
             ' Set public variables accordingly
-            m_AllPeople = New cColPerson(m_oApp.DataClient)
+            m_AllPeople = New cColPerson(m_oApp.DataClient, False)
             ' m_AllPeople receives the whole collection, including people not active in the
             ' period; ADP tells them apart.
             m_AllPeople = oColAll
@@ -535,14 +535,14 @@ Partial Public Class cVESIDReport
                 'Date : 03/18/2015
                 'The below change works only for the applicants. When filtering only applcants, if they are closed we need to set a IncludeInMailingList flag to false for the respective applicant.
 
-                If (oPerson.ContactID = Constants.ContactCodes.Applicant) Then
+                If (oPerson.ContactID = Constants.ContactTypes.Inactive) Then
                     ' Only applicants whose inactive reason as of the stop date is Death or
                     ' Developmental_Disability are taken off the mailing list. They still count in
                     ' the demographics below.
                     Dim intInactiveCode As Integer = Nothing
-                    intInactiveCode = oPerson.InactiveReason(, m_dThisStopDate)
+                    intInactiveCode = oPerson.InactiveReason(Date.MinValue, m_dThisStopDate)
                     Select Case intInactiveCode
-                        Case Constants.InActiveCodes.Death, Constants.InActiveCodes.Developmental_Disability
+                        Case Constants.InactiveCodes.Died, Constants.InactiveCodes.Moved
                             oConsumer.IncludeInMailingList = False
                     End Select
                 End If
@@ -573,16 +573,16 @@ Partial Public Class cVESIDReport
 
                 ' Prepare Gender Data
                 Select Case oPerson.Gender
-                    Case Constants.Genders.Female
+                    Case Constants.Gender.Female
                         drDemographicData("Gender_Female") += 1
-                    Case Constants.Genders.Male
+                    Case Constants.Gender.Male
                         drDemographicData("Gender_Male") += 1
                     Case Else
                         drDemographicData("Gender_Unknown") += 1
                 End Select
 
                 ' Prepare Race Data
-                If oPerson.Hispanic And (oPerson.EthnicID <> Constants.EthnicCodes.Multi_Racial) Then
+                If oPerson.Hispanic And (oPerson.EthnicID <> Constants.EthnicCodes.TwoOrMore) Then
                     drDemographicData("Race_Hispanic") += 1
                 Else
                     Select Case oPerson.EthnicID
@@ -592,13 +592,13 @@ Partial Public Class cVESIDReport
                             drDemographicData("Race_Black") += 1
                         Case Constants.EthnicCodes.White
                             drDemographicData("Race_White") += 1
-                        Case Constants.EthnicCodes.Hispanic_Latino
+                        Case Constants.EthnicCodes.Hispanic
                             drDemographicData("Race_Hispanic") += 1
-                        Case Constants.EthnicCodes.Native_American
+                        Case Constants.EthnicCodes.IndianOrAlaskan
                             drDemographicData("Race_AmerIndian") += 1
-                        Case Constants.EthnicCodes.Native_Hawaiian_or_Pacific_Islander
+                        Case Constants.EthnicCodes.HawaiiOrPacific
                             drDemographicData("Race_Pacific") += 1
-                        Case Constants.EthnicCodes.Multi_Racial
+                        Case Constants.EthnicCodes.TwoOrMore
                             drDemographicData("Race_TwoOrMore") += 1
                         Case Else
                             drDemographicData("Race_Other") += 1

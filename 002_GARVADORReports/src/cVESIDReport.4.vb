@@ -25,7 +25,7 @@ Partial Public Class cVESIDReport
                ' NewsYork_Application is counted only if NYReceivedIRService finds a matching
                ' service between the start and stop dates. Any other contact type needs only the
                ' ADP flag.
-               If oPerson.ADP = True AndAlso (oPerson.ContactID <> GARVADOR.Core.Constants.ContactType.NewsYork_Application OrElse ReportingFunctions.NYReceivedIRService(m_oApp.DataClient, oPerson.PersonID, m_dThisStartDate, m_dThisStopDate) = True) Then
+               If oPerson.ADP = True AndAlso (oPerson.ContactID <> GARVADOR.Core.Constants.ContactTypes.IandR OrElse ReportingFunctions.NYReceivedIRService(m_oApp.DataClient, oPerson.PersonID, m_dThisStartDate, m_dThisStopDate) = True) Then
 
                    ' Rows come back ordered by Disorder, and later codes in a group already
                    ' counted are skipped. So within a group, the first code in Disorder order
@@ -329,7 +329,7 @@ Partial Public Class cVESIDReport
                ' EndDate. Both use start <= date < stop.
                For i = 0 To aEnumNames.Length - 1
 
-                   If aEnumValues(i) <> GARVADOR.Core.Constants.NYServiceCodes.OtherService Then
+                   If aEnumValues(i) <> GARVADOR.Core.Constants.NYServiceCodes.Other Then
                        ' because some services can be logged with the [Consumer History]
                        ' and could also be logged in the [People-Services-Referrals Junction]
                        ' we can't just check on that junction table in this query

@@ -53,6 +53,14 @@ Partial Public Class cVESIDReport
 
 #Region " Constructor/Initializer/Destructor "
 
+    ''' <summary>
+    ''' The form the Manager calls with the path chosen for the document. The report leaves
+    ''' the filled document open in Word for the user to save, so the path is not used.
+    ''' </summary>
+    Public Sub New(ByVal _oApp As IApplication, ByVal _sDocPath As String, ByVal _oReportArgs As NameValueCollection)
+        Me.New(_oApp, _oReportArgs)
+    End Sub
+
     Public Sub New(ByVal _oApp As IApplication, ByRef _oReportArgs As NameValueCollection)
         MyBase.New(_oApp, _oReportArgs)
 

@@ -151,7 +151,7 @@ Public Class clsMIConsumerOutcomes
 	''' Discards unsaved changes and reads the row again. The ID is copied first because Clear
 	''' sets it to 0. An object with ID 0 is left as it is.
 	''' </summary>
-	Public Sub ReLoad()
+	Public Sub ReLoad() Implements fenvibex.DataTools.IDatabaseObject.ReLoad
 		If (ID <> 0) Then
 			Dim temp As Integer = ID
 			Clear()
@@ -161,7 +161,7 @@ Public Class clsMIConsumerOutcomes
 	''' <summary>
 	''' This is how we tell if this object has been changed from the original object.
 	''' </summary>
-	Public Overloads Function GetHashCode() As Integer
+	Public Overloads Function GetHashCode() As Integer Implements fenvibex.DataTools.IDatabaseObject.GetHashCode
 		' Depends on every value listed in ToString, so the result changes whenever any stored
 		' field changes. Two objects with the same field values give the same result, which is
 		' what the comparison in Update relies on.
@@ -1115,7 +1115,7 @@ Public Class clsMIConsumerOutcomes
 	''' Replaces all current values and pending changes with the row that has this ID. Returns
 	''' True when the row is found. Database errors go on to the caller.
 	''' </summary>
-	Public Function Load(ByVal _ID As Integer) As Boolean
+	Public Function Load(ByVal _ID As Integer) As Boolean Implements fenvibex.DataTools.IDatabaseObject.Load
 
 		Dim SQLStatement As String
 		Dim rsData As IDataReader = Nothing
@@ -1341,7 +1341,7 @@ Public Class clsMIConsumerOutcomes
 	''' in the concurrency check in Update. The first line is a constant label, so only the
 	''' field values change the hash.
 	''' </summary>
-	Public Overrides Function ToString() As String
+	Public Overrides Function ToString() As String Implements fenvibex.DataTools.IDatabaseObject.ToString
 		Dim sb As New System.Text.StringBuilder("GARVADOR.Core::cMIConsumerOutcomes" & Environment.NewLine)
 		sb.Append("ID: " & Me.ID & Environment.NewLine)
 		sb.Append("ReportID: " & Me.ReportID & Environment.NewLine)
@@ -1407,7 +1407,7 @@ Public Class clsMIConsumerOutcomes
 	''' event, since the fields are written directly. Afterwards the object is new again, with
 	''' ID 0 and baseline hash 0.
 	''' </summary>
-	Public Sub Clear()
+	Public Sub Clear() Implements fenvibex.DataTools.IDatabaseObject.Clear
 		' Clear out the changed values for this item.
 		If (m_UpdateHash.Count > 0) Then
 			m_UpdateHash.Clear()
@@ -1481,7 +1481,7 @@ Public Class clsMIConsumerOutcomes
 	''' what was loaded or last saved. Passing False skips that read and writes the changed
 	''' columns regardless.
 	''' </summary>
-	Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean
+	Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements fenvibex.DataTools.IDatabaseObject.Update
 
 		Dim SQLStatement As String
 		' Stays False, and nothing is sent to the database, when there are no pending changes.
@@ -1567,7 +1567,7 @@ Public Class clsMIConsumerOutcomes
 	''' Removes the row with this ID. Field values and any pending entries in m_UpdateHash are
 	''' kept, and IsNew becomes True while m_iID still holds the deleted row's ID.
 	''' </summary>
-	Public Function Delete() As Boolean
+	Public Function Delete() As Boolean Implements fenvibex.DataTools.IDatabaseObject.Delete
 
 		Dim SQLStatement As String
 		Delete = False
@@ -1587,7 +1587,7 @@ Public Class clsMIConsumerOutcomes
 	''' Inserts a new row from the current field values, then sets ID, IsNew and the baseline
 	''' hash so that the object behaves as if it had just been loaded.
 	''' </summary>
-	Public Function Add() As Boolean
+	Public Function Add() As Boolean Implements fenvibex.DataTools.IDatabaseObject.Add
 
 		Dim SQLStatement As String
 		Add = False

@@ -611,13 +611,13 @@ Public Class clsMIDemographics
     ''' This is True after construction, Clear or Delete. It is False after a Load that finds a
     ''' row, an Add or an Update.
     ''' </summary>
-    Public ReadOnly Property IsNew() As Boolean
+    Public ReadOnly Property IsNew() As Boolean Implements IDatabaseObject.IsNew
         Get
             Return m_bIsNew
         End Get
     End Property
 
-    Public ReadOnly Property HasChanges As Boolean
+    Public ReadOnly Property HasChanges As Boolean Implements IDatabaseObject.HasChanges
         Get
             ' This is True when any setter has recorded a change since the last Load, Update,
             ' Add or Clear.
@@ -639,7 +639,7 @@ Public Class clsMIDemographics
         m_bIsNew = True
     End Sub
 
-    Public Function Load(ByVal _ID As Integer) As Boolean
+    Public Function Load(ByVal _ID As Integer) As Boolean Implements IDatabaseObject.Load
 
         Dim bReturnValue As Boolean = False
         Dim strSQL As String
@@ -741,7 +741,7 @@ Public Class clsMIDemographics
     ''' of the comparison use this same text, so editing the labels or the order changes both
     ''' alike.
     ''' </summary>
-    Public Overrides Function ToString() As String
+    Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
 
         Dim strLog As New System.Text.StringBuilder("GARVADOR.Core::cDemographics" & Environment.NewLine)
 
@@ -781,7 +781,7 @@ Public Class clsMIDemographics
     End Function
 
 
-    Public Sub Clear()
+    Public Sub Clear() Implements IDatabaseObject.Clear
 
         ' Clear resets the fields directly rather than through the setters. It raises no
         ' Changed events and records no changes.
@@ -826,7 +826,7 @@ Public Class clsMIDemographics
 
     End Sub
 
-    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean
+    Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
 
         Dim bReturnValue As Boolean = False
 
@@ -906,7 +906,7 @@ Public Class clsMIDemographics
 
     End Function
 
-    Public Function Delete() As Boolean
+    Public Function Delete() As Boolean Implements IDatabaseObject.Delete
 
         Dim bReturnValue As Boolean = False
         Dim strSQL As String
@@ -929,7 +929,7 @@ Public Class clsMIDemographics
 
     End Function
 
-    Public Function Add() As Boolean
+    Public Function Add() As Boolean Implements IDatabaseObject.Add
 
         Dim bReturnValue As Boolean = False
         Dim strSQL As String

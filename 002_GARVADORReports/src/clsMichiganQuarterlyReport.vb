@@ -324,10 +324,10 @@ Public Class clsMichiganQuarterlyReport
 
         ' The 1st quarter needs no subtraction, since its cumulative window starts at the
         ' report start date.
-        dr("PeerRelationshipsQtr1") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d1stQtrStopDate, ISServiceCodes.PeerRelationships, ReportingFunctions.GetPeopleByServiceOptions.ServicesRequested, 0, "", 0, True, False, -1, False, -1, "")
-        dr("IandRQtr1") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d1stQtrStopDate, ISServiceCodes.InformationAndReferral, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "")
-        dr("ILSkillsQtr1") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d1stQtrStopDate, ISServiceCodes.ILSkills, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "")
-        dr("IndAdvocacyQtr1") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d1stQtrStopDate, ISServiceCodes.IndividualAdvocacy, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "")
+        dr("PeerRelationshipsQtr1") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d1stQtrStopDate, ISServiceCodes.PeerCounseling, ReportingFunctions.GetPeopleByServiceOptions.ServicesRequested, 0, "", 0, True, False, -1, False, -1, "")
+        dr("IandRQtr1") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d1stQtrStopDate, ISServiceCodes.IandR, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "")
+        dr("ILSkillsQtr1") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d1stQtrStopDate, ISServiceCodes.SkillsTraining, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "")
+        dr("IndAdvocacyQtr1") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d1stQtrStopDate, ISServiceCodes.Advocacy, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "")
 
         RaiseEventStatusBarIncreaseProgress()
 
@@ -352,10 +352,10 @@ Public Class clsMichiganQuarterlyReport
             ' of this quarter. Earlier quarters are then subtracted, so a person already
             ' counted in the 1st quarter is not counted again here. For example, 40 distinct
             ' people through the 2nd quarter, with 25 in the 1st, gives 15.
-            dr("PeerRelationshipsQtr2") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d2ndQtrStopDate, ISServiceCodes.PeerRelationships, ReportingFunctions.GetPeopleByServiceOptions.ServicesRequested, 0, "", 0, True, False, -1, False, -1, "") - dr("PeerRelationshipsQtr1")
-            dr("IandRQtr2") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d2ndQtrStopDate, ISServiceCodes.InformationAndReferral, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "") - dr("IandRQtr1")
-            dr("ILSkillsQtr2") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d2ndQtrStopDate, ISServiceCodes.ILSkills, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "") - dr("ILSkillsQtr1")
-            dr("IndAdvocacyQtr2") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d2ndQtrStopDate, ISServiceCodes.IndividualAdvocacy, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "") - dr("IndAdvocacyQtr1")
+            dr("PeerRelationshipsQtr2") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d2ndQtrStopDate, ISServiceCodes.PeerCounseling, ReportingFunctions.GetPeopleByServiceOptions.ServicesRequested, 0, "", 0, True, False, -1, False, -1, "") - dr("PeerRelationshipsQtr1")
+            dr("IandRQtr2") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d2ndQtrStopDate, ISServiceCodes.IandR, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "") - dr("IandRQtr1")
+            dr("ILSkillsQtr2") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d2ndQtrStopDate, ISServiceCodes.SkillsTraining, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "") - dr("ILSkillsQtr1")
+            dr("IndAdvocacyQtr2") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d2ndQtrStopDate, ISServiceCodes.Advocacy, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "") - dr("IndAdvocacyQtr1")
             RaiseEventStatusBarIncreaseProgress()
 
             ' Hours are summed over this quarter's own window rather than cumulatively. Each
@@ -382,10 +382,10 @@ Public Class clsMichiganQuarterlyReport
             ' The 1st and 2nd quarter values together equal the cumulative count through the
             ' 2nd quarter. Subtracting them leaves only people first seen in the 3rd quarter.
             ' For example, 52 cumulative minus (25 + 15) gives 12.
-            dr("PeerRelationshipsQtr3") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d3rdQtrStopDate, ISServiceCodes.PeerRelationships, ReportingFunctions.GetPeopleByServiceOptions.ServicesRequested, 0, "", 0, True, False, -1, False, -1, "") - (dr("PeerRelationshipsQtr1") + dr("PeerRelationshipsQtr2"))
-            dr("IandRQtr3") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d3rdQtrStopDate, ISServiceCodes.InformationAndReferral, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "") - (dr("IandRQtr1") + dr("IandRQtr2"))
-            dr("ILSkillsQtr3") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d3rdQtrStopDate, ISServiceCodes.ILSkills, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "") - (dr("ILSkillsQtr1") + dr("ILSkillsQtr2"))
-            dr("IndAdvocacyQtr3") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d3rdQtrStopDate, ISServiceCodes.IndividualAdvocacy, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "") - (dr("IndAdvocacyQtr1") + dr("IndAdvocacyQtr2"))
+            dr("PeerRelationshipsQtr3") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d3rdQtrStopDate, ISServiceCodes.PeerCounseling, ReportingFunctions.GetPeopleByServiceOptions.ServicesRequested, 0, "", 0, True, False, -1, False, -1, "") - (dr("PeerRelationshipsQtr1") + dr("PeerRelationshipsQtr2"))
+            dr("IandRQtr3") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d3rdQtrStopDate, ISServiceCodes.IandR, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "") - (dr("IandRQtr1") + dr("IandRQtr2"))
+            dr("ILSkillsQtr3") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d3rdQtrStopDate, ISServiceCodes.SkillsTraining, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "") - (dr("ILSkillsQtr1") + dr("ILSkillsQtr2"))
+            dr("IndAdvocacyQtr3") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d3rdQtrStopDate, ISServiceCodes.Advocacy, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "") - (dr("IndAdvocacyQtr1") + dr("IndAdvocacyQtr2"))
             RaiseEventStatusBarIncreaseProgress()
 
             dr("CommunityAdvocacyQtr3") = getWorkLogHours(m_d3rdQtrStartDate, m_d3rdQtrStopDate, 1)
@@ -406,10 +406,10 @@ Public Class clsMichiganQuarterlyReport
             ' The 4th quarter subtracts all three earlier quarters. Its window ends at the
             ' report stop date, so people first seen between the 3rd quarter end and that date
             ' fall here.
-            dr("PeerRelationshipsQtr4") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d4thQtrStopDate, ISServiceCodes.PeerRelationships, ReportingFunctions.GetPeopleByServiceOptions.ServicesRequested, 0, "", 0, True, False, -1, False, -1, "") - (dr("PeerRelationshipsQtr1") + dr("PeerRelationshipsQtr2") + dr("PeerRelationshipsQtr3"))
-            dr("IandRQtr4") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d4thQtrStopDate, ISServiceCodes.InformationAndReferral, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "") - (dr("IandRQtr1") + dr("IandRQtr2") + dr("IandRQtr3"))
-            dr("ILSkillsQtr4") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d4thQtrStopDate, ISServiceCodes.ILSkills, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "") - (dr("ILSkillsQtr1") + dr("ILSkillsQtr2") + dr("ILSkillsQtr3"))
-            dr("IndAdvocacyQtr4") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d4thQtrStopDate, ISServiceCodes.IndividualAdvocacy, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "") - (dr("IndAdvocacyQtr1") + dr("IndAdvocacyQtr2") + dr("IndAdvocacyQtr3"))
+            dr("PeerRelationshipsQtr4") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d4thQtrStopDate, ISServiceCodes.PeerCounseling, ReportingFunctions.GetPeopleByServiceOptions.ServicesRequested, 0, "", 0, True, False, -1, False, -1, "") - (dr("PeerRelationshipsQtr1") + dr("PeerRelationshipsQtr2") + dr("PeerRelationshipsQtr3"))
+            dr("IandRQtr4") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d4thQtrStopDate, ISServiceCodes.IandR, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "") - (dr("IandRQtr1") + dr("IandRQtr2") + dr("IandRQtr3"))
+            dr("ILSkillsQtr4") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d4thQtrStopDate, ISServiceCodes.SkillsTraining, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "") - (dr("ILSkillsQtr1") + dr("ILSkillsQtr2") + dr("ILSkillsQtr3"))
+            dr("IndAdvocacyQtr4") = ReportingFunctions.GetDistinctPeopleByServiceCount(m_oApp.DataClient, m_dReportStartDate, m_d4thQtrStopDate, ISServiceCodes.Advocacy, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, 0, "", 0, True, False, -1, False, -1, "") - (dr("IndAdvocacyQtr1") + dr("IndAdvocacyQtr2") + dr("IndAdvocacyQtr3"))
             RaiseEventStatusBarIncreaseProgress()
 
             dr("CommunityAdvocacyQtr4") = getWorkLogHours(m_d4thQtrStartDate, m_d4thQtrStopDate, 1)

@@ -188,7 +188,7 @@ Imports GARVADOR.Core
 
             ExcelWorkBook.ActiveSheet.Cells(2, 1) = "By: " & m_oApp.User.Initials
             ExcelWorkBook.ActiveSheet.Cells(3, 1) = "Software Version: " & m_oApp.DisplayVersion
-            If m_oApp.ServerType = DatabaseType.Microsoft_Access Then
+            If m_oApp.ServerType = DatabaseType.Access Then
                 ExcelWorkBook.ActiveSheet.Cells(4, 1) = "Database File: " & m_oApp.AccessPath
             Else
                 ExcelWorkBook.ActiveSheet.Cells(4, 1) = "Database: " & m_oApp.SQLServer & ", " & m_oApp.SQLDb

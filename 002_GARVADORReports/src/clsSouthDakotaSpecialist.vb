@@ -192,7 +192,7 @@ Public Class clsSouthDakotaSpecialist
 					' Active consumers count in full from the day they became consumers.
 					' Before that, only service code 3 counts, capped at 0.25, and a null
 					' Hours writes nothing.
-					If dr("ContactID") = ContactTypes.ActiveConsumer Then
+					If dr("ContactID") = Constants.ContactTypes.Consumer Then
 						Dim oPerson As New cPerson(m_oApp.DataClient, False)
 						oPerson.Load(CType(dr("PersonID"), Integer))
 						Dim dConsumer As Date = oPerson.BecameConsumerDate()
@@ -211,7 +211,7 @@ Public Class clsSouthDakotaSpecialist
 							ExcelWorkBook.ActiveSheet.Cells(i, 5) = 0
 							ExcelWorkBook.ActiveSheet.Cells(i, 6) = "Person's time does not count for this service"
 						End If
-					ElseIf dr("ContactID") = ContactTypes.FormerConsumer Then
+					ElseIf dr("ContactID") = Constants.ContactTypes.Inactive Then
 						Dim oPerson As New cPerson(m_oApp.DataClient, False)
 						oPerson.Load(CType(dr("PersonID"), Integer))
 						' A former consumer who did not become inactive on or after the start
