@@ -111,7 +111,7 @@ namespace OfficeStandIn.Excel
             ActiveSheet = new Worksheet(this, first);
         }
 
-        public string FullName { get; private set; }
+        internal string FullName { get; private set; }
 
         public void SaveAs(string Filename)
         {
@@ -379,9 +379,10 @@ namespace OfficeStandIn.Excel
             else Cells.InsertColumnsBefore(_c2 - _c1 + 1);
         }
 
-        /// <summary>Filter buttons on the range's top row over the data below it.</summary>
+        /// <summary>Puts filter buttons on the range's top row over the data below it, or takes the sheet's off again.</summary>
         public void AutoFilter()
         {
+            if (_sheet.Sheet.AutoFilter.IsEnabled) { _sheet.Sheet.AutoFilter.Clear(); return; }
             IXLRange used = _sheet.Sheet.RangeUsed();
             int lastRow = used == null ? _r1 : Math.Max(_r1, used.LastRow().RowNumber());
             int c1 = _kind == Kind.Rows ? (used == null ? 1 : used.FirstColumn().ColumnNumber()) : _c1;
@@ -442,7 +443,6 @@ namespace OfficeStandIn.Excel
         /// <summary>xlCenter -4108, xlLeft -4131, xlRight -4152, xlGeneral 1.</summary>
         public int HorizontalAlignment
         {
-            get { return 1; }
             set
             {
                 Style.Alignment.Horizontal = value == -4108 ? XLAlignmentHorizontalValues.Center
@@ -508,7 +508,7 @@ namespace OfficeStandIn.Excel
                     if (R1C1.IsMatch(s)) cell.FormulaR1C1 = s.Substring(1);
                     else cell.FormulaA1 = s.Substring(1);
                 }
-                else if (s.Trim().Length > 0 && double.TryParse(s, NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.CurrentCulture, out d))
+                else if (s.Trim().Length > 0 && double.TryParse(s, NumberStyles.Float, CultureInfo.CurrentCulture, out d) && !double.IsNaN(d) && !double.IsInfinity(d))
                     cell.Value = d;
                 else
                     cell.Value = s;
@@ -543,7 +543,6 @@ namespace OfficeStandIn.Excel
         /// <summary>A colour of Excel's 56-colour palette (the file's indexed colours, offset by 7).</summary>
         public int ColorIndex
         {
-            get { return 0; }
             set { _style.Fill.BackgroundColor = value > 0 ? XLColor.FromIndex(value + 7) : XLColor.NoColor; }
         }
     }
