@@ -193,7 +193,7 @@ namespace fenvibex.DEncrypt.Core {
 		public static string EncryptSetting(string value) {
 			string ret = value;
 			if (!string.IsNullOrEmpty(ret)) {
-				CSecurity oSec = new CSecurity(CSecurity.SymmectricProviders.MD5);
+				CSecurity oSec = new CSecurity(CSecurity.SymmectricProviders.Rijndael);
 				ret = oSec.Encrypt(ret, DNC);
 			}
 			return ret;
@@ -277,7 +277,7 @@ namespace fenvibex.DEncrypt.Core {
 		public static string DecryptSetting(string value) {
 			string ret = value;
 			if (!string.IsNullOrEmpty(ret)) {
-				CSecurity oSec = new CSecurity(CSecurity.SymmectricProviders.MD5);
+				CSecurity oSec = new CSecurity(CSecurity.SymmectricProviders.Rijndael);
 				ret = oSec.Decrypt(ret, DNC);
 			}
 			return ret;
@@ -506,7 +506,7 @@ namespace fenvibex.DEncrypt.Core {
 				hostForm.TopMost = true;
 			}
 
-			SingletonApplication.SetForegroundWindow(hostForm.Handle);
+			hostForm.Activate();
 
 			MessageBoxEx mb = new MessageBoxEx(showDontAskAgain);
 			DialogResultEx ret = mb.ShowDialog(hostForm, message, caption, buttons, icon, MessageBoxDefaultButton.Button1);
@@ -690,7 +690,7 @@ namespace fenvibex.DEncrypt.Core {
 			frmPassword passForm = new frmPassword();
 			passForm.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent;
 			result = passForm.ShowDialog();
-			SingletonApplication.SetForegroundWindow(passForm.Handle);
+			passForm.Activate();
 
 			return passForm.Password;
 		}

@@ -427,7 +427,7 @@ namespace fenvibex.DEncrypt.Core
                     {
                         // An existing local file is resumed over FTP, whereas the SFTP branch
                         // always truncates it with FileMode.Create.
-                        Client.DownloadFile(localFileName, remoteFile.FullName, FtpLocalExists.Resume, FtpVerify.None, m_ftpProgress);
+                        Client.DownloadFile(localFileName, remoteFile.FullName, FtpLocalExists.Append, FtpVerify.None, m_ftpProgress);
                     }
                     else if (SshClient != null)
                     {
@@ -487,7 +487,7 @@ namespace fenvibex.DEncrypt.Core
 
                 using (FileStream stream = File.OpenRead(localFileName))
                 {
-                    FtpRemoteExists rem = resume ? FtpRemoteExists.Resume : FtpRemoteExists.Overwrite;
+                    FtpRemoteExists rem = resume ? FtpRemoteExists.Append : FtpRemoteExists.Overwrite;
                     // The file goes into the current remote working folder under its local file
                     // name; resume appends to a partial remote file instead of replacing it.
                     Client.Upload(stream, Path.GetFileName(localFileName), rem, false, m_ftpProgress);

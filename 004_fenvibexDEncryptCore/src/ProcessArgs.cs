@@ -3,11 +3,6 @@ using System.IO;
 namespace fenvibex.DEncrypt.Core
 {
     /// <summary>
-    /// Allowed processing modes
-    /// </summary>
-	public enum ProcessType { Hash, UnHash, Encrypt, Decrypt }
-
-    /// <summary>
     /// These are the parameters given to us by Windows Explorer (or however the user wanted to process the file).
     /// </summary>
     public class ProcessArgs

@@ -13,6 +13,16 @@ namespace fenvibex.DEncrypt.Core
         /// <summary>
         /// Decrypt data
         /// </summary>
-        Decrypt
+        Decrypt,
+
+        /// <summary>
+        /// Hash data
+        /// </summary>
+        Hash,
+
+        /// <summary>
+        /// Undo Hash
+        /// </summary>
+        UnHash
     }
 }

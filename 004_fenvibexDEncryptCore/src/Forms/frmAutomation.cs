@@ -244,7 +244,7 @@ namespace fenvibex.DEncrypt.Core.Forms
         private void btnBrowse_Click(object sender, EventArgs e)
         {
             fenvibex.DataTools.FolderBrowser fb = new fenvibex.DataTools.FolderBrowser(this.Handle);
-            string startFolder = Environment.SpecialFolder.LocalApplicationData.ToString();
+            string startFolder = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData);
             // A single handler serves both browse buttons, and the sender decides which text box
             // is read and filled.
             if (sender == this.btnBrowseDestination)
@@ -295,7 +295,7 @@ namespace fenvibex.DEncrypt.Core.Forms
                 else
                 {
                     exists = true;
-                    rslt = WinFormControls.MessageBoxEx.Show(this, "The scheduled task already exists, would you like to" + Environment.NewLine + "edit the settings or delete the scheduled task?", "Already Exists", MessageBoxButtonsEx.YesNoCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1);
+                    rslt = WinFormControls.MessageBoxEx.Show(this, "The scheduled task already exists, would you like to" + Environment.NewLine + "edit the settings or delete the scheduled task?", "Already Exists", MessageBoxButtonsEx.EditDeleteCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1);
                 }
             }
             finally

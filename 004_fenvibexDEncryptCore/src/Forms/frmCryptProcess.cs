@@ -175,7 +175,7 @@ namespace fenvibex.DEncrypt.Core.Forms
 
 			if (success)
 			{
-				if (FileUtilities.GetPathType(originalFile.Directory) == FileUtilities.PathType.File &&
+				if (FileUtilities.GetPathType(originalFile) == FileUtilities.PathType.File &&
 					MessageBox.Show(this, "Decryption was successful." + Environment.NewLine +
 						"Should the original, encrypted file be deleted?", "Delete Original", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) == DialogResult.Yes)
 				{
