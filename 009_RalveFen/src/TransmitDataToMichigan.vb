@@ -91,11 +91,11 @@ Public Class TransmitDataToMichigan : Inherits TransferDataForm
     ''' </summary>
     Private Sub TransmitDataToMichigan_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim dbFile As FileInfo = Nothing
-        If GarvadorApp.ServerType = GARVADOR.Core.DatabaseType.SQLServer Then
+        If GarvadorApp.ServerType = GARVADOR.Core.DatabaseType.SQL Then
             MessageBox.Show(Me, "The current version of ZenviNix Manager does not yet support backing up a SQL database.", "SQL Database Not Yet Supported", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.Close()
             Return
-        ElseIf GarvadorApp.ServerType = GARVADOR.Core.DatabaseType.LocalDatabase Then
+        ElseIf GarvadorApp.ServerType = GARVADOR.Core.DatabaseType.Access Then
             dbFile = New FileInfo(GarvadorApp.AccessPath)
         End If
 

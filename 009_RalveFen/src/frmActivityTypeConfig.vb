@@ -77,7 +77,7 @@ Public Class frmActivityTypeConfig
             If dgvData.DataSource.Count = 1 AndAlso dgvData.DataSource(0).IsNew Then
 
                 dgvData.Focus()
-                dgvData(0, 0).Selected = True
+                dgvData.Item(0, 0).Selected = True
             Else
                 btnNew.Focus()
             End If
@@ -123,7 +123,7 @@ Public Class frmActivityTypeConfig
             ' ===========================================================================================
             '   Default, standard Activity Type IDs may not be deleted.
             ' ===========================================================================================
-            If [Enum].IsDefined(GetType(Constants.CommunityActivityCodes), o.ActivityID) Then
+            If [Enum].IsDefined(GetType(GARVADOR.Core.Constants.CommunityActivityCodes), o.ActivityID) Then
                 e.Cancel = True
                 Exit Sub
             End If
@@ -150,7 +150,7 @@ Public Class frmActivityTypeConfig
 
         ' The same standard-ID rule as deletion applies here, so any cell of a standard row
         ' refuses to enter edit mode.
-        If o IsNot Nothing AndAlso [Enum].IsDefined(GetType(Constants.CommunityActivityCodes), o.ActivityID) Then e.Cancel = True
+        If o IsNot Nothing AndAlso [Enum].IsDefined(GetType(GARVADOR.Core.Constants.CommunityActivityCodes), o.ActivityID) Then e.Cancel = True
     End Sub
 
     Private Sub dgvData_NeedNewObject(sender As Object, ByRef e As System.ComponentModel.AddingNewEventArgs) Handles dgvData.NeedNewObject

@@ -52,11 +52,11 @@ Public Class frmBackup
     Private Sub frmBackup_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim fiFileServer As FileInfo = Nothing
 
-        If GarvadorApp.ServerType = GARVADOR.Core.DatabaseType.SqlDB Then
+        If GarvadorApp.ServerType = GARVADOR.Core.DatabaseType.SQL Then
             MessageBox.Show(Me, "The current version of ZenviNix Manager does not yet support backing up a SQL database.", "SQL Database Not Yet Supported", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.Close()
             Exit Sub
-        ElseIf GarvadorApp.ServerType = GARVADOR.Core.DatabaseType.AccessDB Then
+        ElseIf GarvadorApp.ServerType = GARVADOR.Core.DatabaseType.Access Then
             fiFileServer = New FileInfo(GarvadorApp.AccessPath)
         End If
 

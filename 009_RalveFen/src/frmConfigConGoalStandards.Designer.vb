@@ -34,7 +34,7 @@
     Me.dgvData.AllowUserToAddRows = False
     Me.dgvData.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.None
     Me.dgvData.AutoSizeRowsMode = System.Windows.Forms.DataGridViewAutoSizeRowsMode.None
-    Me.dgvData.CheckForChangesMode = WinFormControls.CollectionDataGridView.CheckForChangesModeEnum.Cancel
+    Me.dgvData.CheckForChangesMode = WinFormControls.CollectionDataGridView.CheckForChangesModeEnum.OnDataGridLeave
     DataGridViewCellStyle3.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
     DataGridViewCellStyle3.BackColor = System.Drawing.SystemColors.Control
     DataGridViewCellStyle3.Font = New System.Drawing.Font("Arial", 9.75!, System.Drawing.FontStyle.Bold)

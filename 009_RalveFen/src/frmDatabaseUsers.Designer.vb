@@ -45,7 +45,7 @@ Partial Class frmDatabaseUsers
         Me.dgvData.AllowUserToAddRows = False
         Me.dgvData.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.None
         Me.dgvData.AutoSizeRowsMode = System.Windows.Forms.DataGridViewAutoSizeRowsMode.None
-        Me.dgvData.CheckForChangesMode = WinFormControls.CollectionDataGridView.CheckForChangesModeEnum.InfoQuestion
+        Me.dgvData.CheckForChangesMode = WinFormControls.CollectionDataGridView.CheckForChangesModeEnum.OnDataGridLeave
         DataGridViewCellStyle1.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
         DataGridViewCellStyle1.BackColor = System.Drawing.SystemColors.Control
         DataGridViewCellStyle1.Font = New System.Drawing.Font("Arial", 9.75!, System.Drawing.FontStyle.Bold)

@@ -98,7 +98,7 @@ Public Class frmGrantsByStaff
             dgvData.Focus()
             ' With adding rows allowed, the last row is the blank new row, so focus lands ready to
             ' add a grant.
-            dgvData(0, dgvData.Rows.Count - 1).Selected = True
+            dgvData.Item(0, dgvData.Rows.Count - 1).Selected = True
         End If
     End Sub
 

@@ -107,7 +107,7 @@ Public Class frmHoursAllocation
     Private Sub frmHoursAllocation_FirstActivated() Handles MyBase.OnFirstActivated
         If dgvData.DataSource IsNot Nothing Then
             dgvData.Focus()
-            dgvData(1, 0).Selected = True
+            dgvData.Item(1, 0).Selected = True
         End If
     End Sub
 

@@ -67,7 +67,7 @@ Public Class frmIssueConfig
 			' cell. Otherwise the New button gets focus.
 			If dgvData.DataSource.Count = 1 AndAlso dgvData.DataSource(0).IsNew Then
 				dgvData.Focus()
-				dgvData(0, 0).Selected = True
+				dgvData.Item(0, 0).Selected = True
 				Exit Sub
 			End If
 

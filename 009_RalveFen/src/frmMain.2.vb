@@ -50,13 +50,13 @@ Partial Public Class frmMain
             Dim oReport As cReportBase = Nothing
 
             Select Case report
-                Case ReportConstants.Reports.CILR_Report
+                Case ReportConstants.Reports.CILR
                     ' ReportArgs is a function, so it is evaluated here. It may query the database
                     ' when CARES grants are excluded.
                     oReport = New cCILRReport(GarvadorApp, ReportArgs)
-                Case ReportConstants.Reports.Consumer_Summary
+                Case ReportConstants.Reports.ConsumerSummary
                     oReport = New cConsumerSummaryReport(Me.GarvadorApp, ReportArgs, False, Me.chkAnonResults.Checked, Me.chkIncludeNotes.Checked, False, False)
-                Case ReportConstants.Reports.Report_704
+                Case ReportConstants.Reports.RSA704
                     sReportPath = GetWordDocPath("704 Report.docx")
 
                     ' An empty path means the save dialog was cancelled, so the report is not run.
@@ -67,13 +67,13 @@ Partial Public Class frmMain
                     End If
 
                     oReport = New c704Report(GarvadorApp, sReportPath, ReportArgs)
-                Case ReportConstants.Reports.Services_Report
+                Case ReportConstants.Reports.Services
                     oReport = New cServicesReport(GarvadorApp, ReportArgs)
-                Case ReportConstants.Reports.BFS_Report
+                Case ReportConstants.Reports.BFSReport
                     oReport = New cBFSReport(GarvadorApp, ReportArgs)
-                Case ReportConstants.Reports.BFS_monthly
+                Case ReportConstants.Reports.BFSMonthlyReport
                     oReport = New cBFSMonthlyReport(GarvadorApp, ReportArgs)
-                Case ReportConstants.Reports.Ny_acces_docx
+                Case ReportConstants.Reports.NYVESIDPartII
                     sReportPath = GetWordDocPath("NY ACCES-VR Part 2.docx")
 
                     If sReportPath.Length = 0 Then
@@ -83,16 +83,16 @@ Partial Public Class frmMain
                     End If
 
                     oReport = New cVESIDReport(GarvadorApp, sReportPath, ReportArgs)
-                Case ReportConstants.Reports.MI_Data_Compilation
+                Case ReportConstants.Reports.MIDataCompilation
                     oReport = New cMIDataCompilation(GarvadorApp, ReportArgs)
-                Case ReportConstants.Reports.Geographic_Client_Profile
+                Case ReportConstants.Reports.GeoClientProfile
                     oReport = New cGeographicClientProfile(GarvadorApp, ReportArgs)
-                Case ReportConstants.Reports.work_log
+                Case ReportConstants.Reports.WorkLogReport
                     oReport = New cWorkLogReport(GarvadorApp, ReportArgs, GarvadorApp.IsP2P)
-                Case ReportConstants.Reports.QC_REPORT
+                Case ReportConstants.Reports.QCReport
                     ' Kansas runs the report without asking. Other states must accept the
                     ' configuration check and have it succeed, or the report is cancelled.
-                    If GarvadorApp.State = cProjectState.Kansas Then
+                    If GarvadorApp.State = Constants.States.Kansas Then
                         oReport = New cQCReport(GarvadorApp, ReportArgs)
                     Else
                         If MessageBox.Show(Me, "Would you like your configuration checked and automatically " & Environment.NewLine & _
@@ -113,7 +113,7 @@ Partial Public Class frmMain
                             Exit Sub
                         End If
                     End If
-                Case ReportConstants.Reports.SkillsKansas
+                Case ReportConstants.Reports.RSATitleVIIChapter2
                     sReportPath = GetWordDocPath("RSA Title VII Ch 2.docx")
 
                     If sReportPath.Length = 0 Then
@@ -147,13 +147,13 @@ Partial Public Class frmMain
                     End If
 
                     oReport = New cP2PSummaryReport(GarvadorApp, sReportPath, ReportArgs)
-                Case ReportConstants.Reports.FloridaVRMonthly
+                Case ReportConstants.Reports.FLVRMonthly
                     oReport = New FloridaVRMonthly(GarvadorApp, ReportArgs)
-                Case ReportConstants.Reports.People_Report
+                Case ReportConstants.Reports.PeopleReport
                     oReport = New cPeopleReport(GarvadorApp, ReportArgs)
-                Case ReportConstants.Reports.Consumer_SummaryDetailed
+                Case ReportConstants.Reports.RSATitleVIIChapter2Detail
                     oReport = New cConsumerSummaryReport(GarvadorApp, ReportArgs, True, False, False, False, False)
-                Case ReportConstants.Reports.South_Dakota_Vendor_Billing
+                Case ReportConstants.Reports.SDBilling
                     Dim dblUnitRate As Decimal = 14.84D
                     ' The stored BillRate replaces the built-in rate only when it is above zero. A
                     ' null is treated as 0, so a null, zero or negative rate keeps 14.84.
@@ -179,20 +179,20 @@ Partial Public Class frmMain
                         oReport = New clsSouthDakotaBilling(GarvadorApp, ReportArgs, False)
                     End If
 
-                Case ReportConstants.Reports.South_Dakota_Vendor_Specialist
+                Case ReportConstants.Reports.SDSpecialist
                     oReport = New clsSouthDakotaSpecialist(GarvadorApp, ReportArgs, False)
 
-                Case ReportConstants.Reports.Consumer_Summary_Criteria
+                Case ReportConstants.Reports.NYACCESDetail
                     oReport = New cConsumerSummaryReport(GarvadorApp, ReportArgs, False, False, False, True, False)
                 Case ReportConstants.Reports.P2PSpreadsheet
                     oReport = New cP2PSpreadsheetReport(GarvadorApp, ReportArgs)
-                Case ReportConstants.Reports.P2PNewSupportParent
+                Case ReportConstants.Reports.P2PNewSupportParents
                     oReport = New cP2PNewSupportParent(GarvadorApp, ReportArgs)
-                Case ReportConstants.Reports.Michigan_Quarterly_Stats_Report
+                Case ReportConstants.Reports.MIQtrReport
                     oReport = New clsMichiganQuarterlyReport(GarvadorApp, ReportArgs)
-                Case ReportConstants.Reports.NYACCESExport
+                Case ReportConstants.Reports.NYACCESDetail
                     oReport = New cNYACCESExport(GarvadorApp, ReportArgs)
-                Case ReportConstants.Reports.South_Dakota_HIV_Service_Report
+                Case ReportConstants.Reports.SDHIVServiceReport
                     oReport = New clsSDHIVServiceReport(GarvadorApp, ReportArgs)
                 Case Else
                     ' An unlisted report type lands in the Catch below, which reports the error

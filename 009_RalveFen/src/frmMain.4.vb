@@ -461,7 +461,7 @@ Partial Public Class frmMain
             rep = CType([Enum].Parse(GetType(ReportConstants.Reports), acReports.SelectedItem.Value), ReportConstants.Reports)
         End If
 
-        lstGrants.Visible = rep = ReportConstants.Reports.CCR OrElse rep = ReportConstants.Reports.DaySpanAct OrElse rep = ReportConstants.Reports.SummaryByGrant
+        lstGrants.Visible = rep = ReportConstants.Reports.RSA704 OrElse rep = ReportConstants.Reports.ConsumerSummary
         lblGrant.Visible = lstGrants.Visible
         chkAllGrants.Visible = lstGrants.Visible
         ' The exclude-CARES option is offered only when the grant list is shown and at least one
@@ -477,22 +477,23 @@ Partial Public Class frmMain
             chkExcludeCARES.Visible = False
         End If
 
-        lstCounty.Visible = rep = ReportConstants.Reports.CCR OrElse rep = ReportConstants.Reports.CompStatewide OrElse rep = ReportConstants.Reports.Statistical
+        lstCounty.Visible = rep = ReportConstants.Reports.RSA704 OrElse rep = ReportConstants.Reports.NYVESIDPartII OrElse rep = ReportConstants.Reports.CILR
         chkAllCounties.Visible = lstCounty.Visible
         lblCountyList.Visible = lstCounty.Visible
 
-        acStaff.Visible = rep = ReportConstants.Reports.MonthlyParticipantAct
+        ' No report reads StaffID, so the staff list stays hidden.
+        acStaff.Visible = False
         lblStaff.Visible = acStaff.Visible
 
-        chkLettersQue.Visible = rep = ReportConstants.Reports.CCR OrElse _
-            rep = ReportConstants.Reports.Statistical OrElse _
-            rep = ReportConstants.Reports.CompStatewide
+        chkLettersQue.Visible = rep = ReportConstants.Reports.RSA704 OrElse _
+            rep = ReportConstants.Reports.CILR OrElse _
+            rep = ReportConstants.Reports.NYVESIDPartII
         ' The letters picker appears only when its checkbox is both visible and checked. Switching
         ' to a report without letters hides it even if the box stays checked.
         acLetters.Visible = chkLettersQue.Checked AndAlso chkLettersQue.Visible
         lblLetters.Visible = chkLettersQue.Checked AndAlso chkLettersQue.Visible
 
-        chkAnonResults.Visible = rep = ReportConstants.Reports.DaySpanAct
+        chkAnonResults.Visible = rep = ReportConstants.Reports.ConsumerSummary
 
         If GarvadorApp.State = 5 Then
             Dim sProfile As New GARVADOR.Core.cSiteProfile(GarvadorApp.DataClient)
@@ -500,16 +501,15 @@ Partial Public Class frmMain
             If sProfile.CenterName.Contains("Zenrolio") Then
                 chkIncludeNotes.Visible = False
             Else
-                chkIncludeNotes.Visible = rep = ReportConstants.Reports.DaySpanAct
+                chkIncludeNotes.Visible = rep = ReportConstants.Reports.ConsumerSummary
             End If
         Else
-            chkIncludeNotes.Visible = rep = ReportConstants.Reports.DaySpanAct
+            chkIncludeNotes.Visible = rep = ReportConstants.Reports.ConsumerSummary
         End If
 
         ' These reports take a single month rather than a range. The start picker is hidden and
         ' the stop picker is reused as a month selector.
-        Dim lastMonthOnly As Boolean = rep = ReportConstants.Reports.UnscheduledAnnual OrElse _
-            rep = ReportConstants.Reports.SummaryByGrant
+        Dim lastMonthOnly As Boolean = rep = ReportConstants.Reports.FLVRMonthly
         gbDateRange.Visible = rep <> ReportConstants.Reports.None AndAlso Not lastMonthOnly
 
         dtStart.Visible = gbDateRange.Visible
@@ -541,16 +541,6 @@ Partial Public Class frmMain
             dtStop.Value = dateStop
         End If
 
-        ' The start becomes the most recent March 1 that has passed. In January or February that
-        ' is March 1 of the previous year.
-        If rep = ReportConstants.Reports.nc2takover Then
-            Dim newDate As Date = Now
-            Dim year As Integer = newDate.Year
-            If Now.Date.Month = 1 OrElse Now.Date.Month = 2 Then
-                year = year - 1
-            End If
-            dtStart.Value = New Date(year, 3, 1)
-        End If
     End Sub
 
     ''' <summary>

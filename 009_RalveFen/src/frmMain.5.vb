@@ -92,7 +92,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub CompactAndRepairToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        If (GarvadorApp.ServerType = DatabaseType.AccessDatabase) Then
+        If (GarvadorApp.ServerType = DatabaseType.Access) Then
             'First, check to see who is currently connected to the application.
             Dim bIsLocal As Boolean = True
             Dim sDatabasePath As String = GarvadorApp.AccessPath
@@ -217,7 +217,7 @@ Partial Public Class frmMain
     Private Sub BackupToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BackupToolStripMenuItem.Click
         ' SQL installations are refused before the in-progress check, so no existing transfer
         ' window is brought forward for them.
-        If GarvadorApp.ServerType = DatabaseType.SqlDatabase Then
+        If GarvadorApp.ServerType = DatabaseType.SQL Then
             MessageBox.Show(Me, "FTP Backup is not supported for SQL installations." & Environment.NewLine & Environment.NewLine & "Please contact tech support for assistance.", "Backup Not Supported", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             Return
@@ -456,7 +456,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub QCReportToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles QCReportToolStripMenuItem.Click
-        RunReport(ReportConstants.Reports.eQcReport)
+        RunReport(ReportConstants.Reports.QCReport)
     End Sub
 
     Private Sub RemoteAssistanceToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RemoteAssistanceToolStripMenuItem.Click

@@ -3,10 +3,9 @@ Imports System.Data
 Imports System.Data.Common
 Imports System.IO.StreamReader
 Imports System.Threading
-Imports GARVADOR.Core.cUser
 Imports GARVADOR.Reports
-Imports fenvibex.Core.CDataClientBase
-Imports fenvibex.Core.CDataClientAccess
+Imports fenvibex.DataTools.CDataClientBase
+Imports fenvibex.DataTools.CAccessDataClient
 Imports System.Environment
 Imports System.Data.SqlClient
 Imports System.Runtime.InteropServices
@@ -90,7 +89,7 @@ Partial Public Class frmMain
             FillStaffList()
             FillLettersList()
 
-            If Me.GarvadorApp.State = GARVADORBase.eState.Michigan Then
+            If Me.GarvadorApp.State = Constants.States.Michigan Then
                 TransmitDataToDNMToolStripMenuItem.Visible = False
             Else
                 TransmitDataToDNMToolStripMenuItem.Visible = False
@@ -227,15 +226,14 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub CheckUserLevel()
-        ' Manager requires an exact level match, while admin uses >= so every higher level also
-        ' counts.
-        Dim _ISmanager As Boolean = GarvadorApp.UserLevel = cUser.eUserLevel.cManager
-        Dim _ISadmin As Boolean = GarvadorApp.UserLevel >= cUser.eUserLevel.cAdmin
+        ' Every higher level also counts, for manager as for admin.
+        Dim _ISmanager As Boolean = GarvadorApp.UserLevel >= MINIMUM_USERLEVEL
+        Dim _ISadmin As Boolean = GarvadorApp.UserLevel >= 10
         ' This replaces the backup visibility set in Initialize, adding the admin requirement.
         BackupToolStripMenuItem.Visible = _ISadmin AndAlso Not My.CustomizedMyModule.GarvadorApp.IsRemoteApp
         ConfigToolStripMenuItem.Visible = _ISmanager
         ToolStripSeparator1.Visible = _ISmanager
-        HoursAllocationMenuItem.Visible = _ISmanager AndAlso GarvadorApp.State = GARVADORBase.eState.Florida
+        HoursAllocationMenuItem.Visible = _ISmanager AndAlso GarvadorApp.State = Constants.States.Florida
     End Sub
 
     ''' <summary>
@@ -248,18 +246,18 @@ Partial Public Class frmMain
 
         If GarvadorApp.IsP2P = False Then
             acReports.Items.Add(New WinFormControls.cComboBoxItem(3, "704 Report (MS Word)"))
-            If GarvadorApp.State = GARVADORBase.eState.California Then
+            If GarvadorApp.State = Constants.States.California Then
                 acReports.Items.Add(New WinFormControls.cComboBoxItem(6, "CA BFS Monthly Report (MS Word)"))
                 acReports.Items.Add(New WinFormControls.cComboBoxItem(1, "CA CILR Report (MS Excel)"))
             End If
         End If
         acReports.Items.Add(New WinFormControls.cComboBoxItem(2, "Consumer Summary Report (MS Excel)"))
         If GarvadorApp.IsP2P Then acReports.Items.Add(New WinFormControls.cComboBoxItem(12, "Form IV Report (MS Word)"))
-        If Not GarvadorApp.IsP2P AndAlso GarvadorApp.State = GARVADORBase.eState.Florida Then
+        If Not GarvadorApp.IsP2P AndAlso GarvadorApp.State = Constants.States.Florida Then
             acReports.Items.Add(New WinFormControls.cComboBoxItem(16, "FL VR Monthly Report (MS Word)"))
         End If
         acReports.Items.Add(New WinFormControls.cComboBoxItem(9, "Geographic Client Profile (MS Excel)"))
-        If GarvadorApp.State = GARVADORBase.eState.California Then
+        If GarvadorApp.State = Constants.States.California Then
             Dim sp As New GARVADOR.Core.cSiteProfile(GarvadorApp.DataClient)
             sp.Load()
             If sp.CenterName.Contains("Zenrolio") Then
@@ -268,15 +266,15 @@ Partial Public Class frmMain
         End If
 
         If Not GarvadorApp.IsP2P Then
-            If GarvadorApp.State = GARVADORBase.eState.NewYork Then
+            If GarvadorApp.State = Constants.States.NewYork Then
                 acReports.Items.Add(New WinFormControls.cComboBoxItem(7, "NYS ACCES-VR Report Part II (MS Word)"))
                 acReports.Items.Add(New WinFormControls.cComboBoxItem(21, "NYS ACCES-VR Report Part II Detail (MS Excel)"))
             End If
-            If GarvadorApp.State = GARVADORBase.eState.Michigan Then
+            If GarvadorApp.State = Constants.States.Michigan Then
                 ' MI and OH share code 25. The states are exclusive, so only one of them appears.
                 acReports.Items.Add(New WinFormControls.cComboBoxItem(25, "MI Quarterly Report (MS Excel)"))
             End If
-            If GarvadorApp.State = GARVADORBase.eState.Ohio Then
+            If GarvadorApp.State = Constants.States.Ohio Then
                 acReports.Items.Add(New WinFormControls.cComboBoxItem(25, "OH SPIL Report (MS Excel)"))
             End If
         End If
@@ -289,7 +287,7 @@ Partial Public Class frmMain
         acReports.Items.Add(New WinFormControls.cComboBoxItem(17, "People Report (MS Excel)"))
         acReports.Items.Add(New WinFormControls.cComboBoxItem(18, "RSA Title VII Chapter 2 (MS Word)"))
         acReports.Items.Add(New WinFormControls.cComboBoxItem(19, "RSA Title VII Chapter 2 Detail (MS Excel)"))
-        If GarvadorApp.State = GARVADORBase.eState.SouthDakota Then
+        If GarvadorApp.State = Constants.States.SouthDakota Then
             acReports.Items.Add(New WinFormControls.cComboBoxItem(20, "SD Billing Report (MS Excel)"))
             acReports.Items.Add(New WinFormControls.cComboBoxItem(23, "SD Specialist Report (MS Excel)"))
         End If

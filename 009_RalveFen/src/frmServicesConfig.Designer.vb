@@ -94,7 +94,7 @@ Partial Class frmServicesConfig
         Me.dgvData.AllowUserToAddRows = False
         Me.dgvData.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.None
         Me.dgvData.AutoSizeRowsMode = System.Windows.Forms.DataGridViewAutoSizeRowsMode.None
-        Me.dgvData.CheckForChangesMode = WinFormControls.CollectionDataGridView.CheckForChangesModeEnum.Cell
+        Me.dgvData.CheckForChangesMode = WinFormControls.CollectionDataGridView.CheckForChangesModeEnum.OnDataGridLeave
         DataGridViewCellStyle8.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
         DataGridViewCellStyle8.BackColor = System.Drawing.SystemColors.Control
         DataGridViewCellStyle8.Font = New System.Drawing.Font("Arial", 9.75!, System.Drawing.FontStyle.Bold)

@@ -133,7 +133,7 @@ Public Class frmServicesConfig
 			' otherwise focus goes to New.
 			If dgvData.DataSource.Count = 1 AndAlso dgvData.DataSource(0).IsNew Then
 			   dgvData.Focus()
-			   dgvData(0,0).Selected = True
+			   dgvData.Item(0, 0).Selected = True
 			Else
 				btnNew.Focus()
 			End If

@@ -33,16 +33,16 @@ Module modMain
                         ' A backup is attempted only when settings load, the data client is set
                         ' up, and the FTP user name and password are both non-blank. Otherwise a
                         ' single error entry is written.
-                        If GarvadorApp.GetSettings AndAlso GarvadorApp.SetupDataClient(Nothing, 0, False, True) AndAlso Not String.IsNullOrWhiteSpace(GarvadorApp.FtpUsername) AndAlso Not String.IsNullOrWhiteSpace(GarvadorApp.FtpPassword) Then
-                            If GarvadorApp.ServerType = DatabaseType.Access Then
-                                Dim frm As New frmBackup(GarvadorApp)
-                                Dim fiCurrent As New IO.FileInfo(GarvadorApp.AccessPath)
+                        If My.GarvadorApp.GetSettings AndAlso My.GarvadorApp.SetupDataClient(Nothing, 0, False, True) AndAlso Not String.IsNullOrWhiteSpace(My.GarvadorApp.FtpUsername) AndAlso Not String.IsNullOrWhiteSpace(My.GarvadorApp.FtpPassword) Then
+                            If My.GarvadorApp.ServerType = DatabaseType.Access Then
+                                Dim frm As New frmBackup(My.GarvadorApp)
+                                Dim fiCurrent As New IO.FileInfo(My.GarvadorApp.AccessPath)
                                 If fiCurrent.Exists Then
                                     Dim result As BackupResult = frm.BackupDatabase(fiCurrent, True)
                                     blnBackupSuccess = result.Success
                                     exBackup = result.Exception
                                 Else
-                                    LogEventViewer("Scheduled Database Backup:  The database file '" & GarvadorApp.AccessPath & "' was not found.  Backup did NOT succeed.", EventLogEntryType.Error)
+                                    LogEventViewer("Scheduled Database Backup:  The database file '" & My.GarvadorApp.AccessPath & "' was not found.  Backup did NOT succeed.", EventLogEntryType.Error)
                                 End If
                             Else
                                 LogEventViewer("Scheduled Database Backup:  Scheduled backups of a ZenviNix SQL database is not yet supported.", EventLogEntryType.Error)
@@ -56,9 +56,9 @@ Module modMain
                     ' An exception takes precedence over success. If there is neither, only the
                     ' message already logged above is recorded.
                     If Not exBackup Is Nothing Then
-                        LogEventViewer("An exception was caught when attempting a scheduled backup of the ZenviNix database '" & GarvadorApp.AccessPath & "'.", EventLogEntryType.Error, exBackup)
+                        LogEventViewer("An exception was caught when attempting a scheduled backup of the ZenviNix database '" & My.GarvadorApp.AccessPath & "'.", EventLogEntryType.Error, exBackup)
                     ElseIf blnBackupSuccess Then
-                        LogEventViewer("Scheduled backup of the database '" & GarvadorApp.AccessPath & "' succeeded.", EventLogEntryType.Information)
+                        LogEventViewer("Scheduled backup of the database '" & My.GarvadorApp.AccessPath & "' succeeded.", EventLogEntryType.Information)
                     End If
 
                     'Initiate a compact and repair if the task is run in the wee hours of the morning
@@ -66,19 +66,19 @@ Module modMain
                         ' This runs whether or not the backup succeeded, as long as the local hour
                         ' is before 8.
                         Try
-                            If GarvadorApp.ServerType = DatabaseType.Access Then
-                                If GarvadorApp.AccessPath.EndsWith(".accdb") Then   'We only want compact/repair with 2007+ databases as 2003 databases are read-only with the limitations of GARVADOR
-                                    GarvadorApp.DataClient.Close()   'Should release the lock on the file
+                            If My.GarvadorApp.ServerType = DatabaseType.Access Then
+                                If My.GarvadorApp.AccessPath.EndsWith(".accdb") Then   'We only want compact/repair with 2007+ databases as 2003 databases are read-only with the limitations of GARVADOR
+                                    My.GarvadorApp.DataClient.Close()   'Should release the lock on the file
                                     'Initiating repair file in such a hacked up way because the lock held by the ADODB "dataclient" object will prevent
                                     '  MS Access from compacting and repairing the file
-                                    LogEventViewer("Initiating automatic compact and repair of the database '" & GarvadorApp.AccessPath & "'.", EventLogEntryType.Information)
+                                    LogEventViewer("Initiating automatic compact and repair of the database '" & My.GarvadorApp.AccessPath & "'.", EventLogEntryType.Information)
                                     ' The started process is not awaited, so Main returns while it
                                     ' is still running.
-                                    System.Diagnostics.Process.Start(GarvadorApp.AccessPath)
+                                    System.Diagnostics.Process.Start(My.GarvadorApp.AccessPath)
                                 End If
                             End If
                         Catch ex As Exception
-                            LogEventViewer("Error attempting to initiate an automatic compact and repair for dataase '" & GarvadorApp.AccessPath & "'.", EventLogEntryType.Error, ex)
+                            LogEventViewer("Error attempting to initiate an automatic compact and repair for dataase '" & My.GarvadorApp.AccessPath & "'.", EventLogEntryType.Error, ex)
                         End Try
                     End If
                     runMain = False
@@ -87,23 +87,23 @@ Module modMain
                     Dim exBackup As Exception = Nothing
                     Dim blnBackupSuccess As Boolean = False
                     Try
-                        If GarvadorApp.GetSettings AndAlso GarvadorApp.SetupDataClient(Nothing, 0, False, True) Then
-                            If GarvadorApp.ServerType = DatabaseType.Access Then
-                                If New IO.FileInfo(GarvadorApp.AccessPath).Exists Then
+                        If My.GarvadorApp.GetSettings AndAlso My.GarvadorApp.SetupDataClient(Nothing, 0, False, True) Then
+                            If My.GarvadorApp.ServerType = DatabaseType.Access Then
+                                If New IO.FileInfo(My.GarvadorApp.AccessPath).Exists Then
                                     ' Errors from building or running the report go to DoException
                                     ' here. They do not reach the outer Catch.
                                     Try
                                         Dim bolFinal As Boolean = False
-                                        If GarvadorApp.State = 34 Then
+                                        If My.GarvadorApp.State = 34 Then
                                             bolFinal = True
                                         End If
-                                        Dim rpt As New cConsumerSummaryReport(GarvadorApp, ReportArgs(), False, False, False, bolFinal, True)
+                                        Dim rpt As New cConsumerSummaryReport(My.GarvadorApp, ReportArgs(), False, False, False, bolFinal, True)
                                         rpt.RunReport()
                                     Catch ex As Exception
                                         DoException(ex)
                                     End Try
                                 Else
-                                    LogEventViewer("Scheduled Report:  The database file '" & GarvadorApp.AccessPath & "' was not found.  Report generation did NOT succeed.", EventLogEntryType.Error)
+                                    LogEventViewer("Scheduled Report:  The database file '" & My.GarvadorApp.AccessPath & "' was not found.  Report generation did NOT succeed.", EventLogEntryType.Error)
                                 End If
                             Else
                                 LogEventViewer("Scheduled Report:  Scheduled report of a ZenviNix SQL database is not yet supported.", EventLogEntryType.Error)
@@ -115,9 +115,9 @@ Module modMain
                         exBackup = ex
                     End Try
                     If Not exBackup Is Nothing Then
-                        LogEventViewer("An exception was caught when attempting a scheduled report of the ZenviNix database '" & GarvadorApp.AccessPath & "'.", EventLogEntryType.Error, exBackup)
+                        LogEventViewer("An exception was caught when attempting a scheduled report of the ZenviNix database '" & My.GarvadorApp.AccessPath & "'.", EventLogEntryType.Error, exBackup)
                     ElseIf blnBackupSuccess Then
-                        LogEventViewer("Scheduled report generated sucessfully from the database '" & GarvadorApp.AccessPath & "' succeeded.", EventLogEntryType.Information)
+                        LogEventViewer("Scheduled report generated sucessfully from the database '" & My.GarvadorApp.AccessPath & "' succeeded.", EventLogEntryType.Information)
                     End If
 
                     runMain = False
@@ -186,10 +186,10 @@ Module modMain
                 AddHandler AppDomain.CurrentDomain.UnhandledException, AddressOf OnUnhandledException
 
                 Application.EnableVisualStyles()
-                If GarvadorApp.Init(False, Nothing, MINIMUM_USERLEVEL) Then
-                    Dim fm As New frmMain(GarvadorApp)
+                If My.GarvadorApp.Init(False, Nothing, MINIMUM_USERLEVEL) Then
+                    Dim fm As New frmMain(My.GarvadorApp)
                     fm.ShowDialog()
-                    GarvadorApp.SaveSettings()
+                    My.GarvadorApp.SaveSettings()
                 End If
             End If
         Catch ex As Exception
