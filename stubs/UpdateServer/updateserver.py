@@ -77,7 +77,7 @@ class Handler(BaseHTTPRequestHandler):
             return
         setup = os.path.join(vfolder, files[0])
         notes = os.path.join(vfolder, "notes.txt")
-        notes = open(notes, encoding="utf-8").read() if os.path.isfile(notes) else ""
+        notes = open(notes, encoding="utf-8").read().strip() if os.path.isfile(notes) else ""
         uploaded = datetime.datetime.fromtimestamp(os.path.getmtime(setup)).strftime("%Y-%m-%dT%H:%M:%S")
         rel = os.path.relpath(setup, ROOT).replace(os.sep, "/")
         xml = ("<VersionInfo><Version>%s</Version><UploadDate>%s</UploadDate><UserNotes>%s</UserNotes>"

@@ -401,7 +401,7 @@ namespace fenvibex.DEncrypt.Core.Forms
             this.chkCompressDestination.AutoSize = true;
             this.chkCompressDestination.Checked = true;
             this.chkCompressDestination.CheckState = System.Windows.Forms.CheckState.Checked;
-            this.chkCompressDestination.DataBindings.Add(new System.Windows.Forms.Binding("CheckState", this.bindingSource1, "CompressFiles", true, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged));
+            this.chkCompressDestination.DataBindings.Add(new System.Windows.Forms.Binding("Checked", this.bindingSource1, "CompressFiles", true, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged));
             this.chkCompressDestination.Dock = System.Windows.Forms.DockStyle.Fill;
             this.chkCompressDestination.Location = new System.Drawing.Point(270, 60);
             this.chkCompressDestination.Name = "chkCompressDestination";
@@ -466,7 +466,7 @@ namespace fenvibex.DEncrypt.Core.Forms
             this.chkKeepMonthly.AutoSize = true;
             this.chkKeepMonthly.Checked = true;
             this.chkKeepMonthly.CheckState = System.Windows.Forms.CheckState.Checked;
-            this.chkKeepMonthly.DataBindings.Add(new System.Windows.Forms.Binding("CheckState", this.bindingSource1, "KeepMonthlyFiles", true, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged));
+            this.chkKeepMonthly.DataBindings.Add(new System.Windows.Forms.Binding("Checked", this.bindingSource1, "KeepMonthlyFiles", true, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged));
             this.chkKeepMonthly.Dock = System.Windows.Forms.DockStyle.Fill;
             this.chkKeepMonthly.Location = new System.Drawing.Point(544, 60);
             this.chkKeepMonthly.Name = "chkKeepMonthly";
@@ -481,7 +481,7 @@ namespace fenvibex.DEncrypt.Core.Forms
             this.chkEncryptSource.AutoSize = true;
             this.chkEncryptSource.Checked = true;
             this.chkEncryptSource.CheckState = System.Windows.Forms.CheckState.Checked;
-            this.chkEncryptSource.DataBindings.Add(new System.Windows.Forms.Binding("CheckState", this.bindingSource1, "EncryptSourceFiles", true, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged));
+            this.chkEncryptSource.DataBindings.Add(new System.Windows.Forms.Binding("Checked", this.bindingSource1, "EncryptSourceFiles", true, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged));
             this.chkEncryptSource.Dock = System.Windows.Forms.DockStyle.Fill;
             this.chkEncryptSource.Location = new System.Drawing.Point(3, 60);
             this.chkEncryptSource.Name = "chkEncryptSource";
@@ -495,7 +495,7 @@ namespace fenvibex.DEncrypt.Core.Forms
             // chkRemoveSource
             // 
             this.chkRemoveSource.AutoSize = true;
-            this.chkRemoveSource.DataBindings.Add(new System.Windows.Forms.Binding("CheckState", this.bindingSource1, "RemoveSourceFiles", true, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged));
+            this.chkRemoveSource.DataBindings.Add(new System.Windows.Forms.Binding("Checked", this.bindingSource1, "RemoveSourceFiles", true, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged));
             this.chkRemoveSource.Dock = System.Windows.Forms.DockStyle.Fill;
             this.chkRemoveSource.Location = new System.Drawing.Point(3, 88);
             this.chkRemoveSource.Name = "chkRemoveSource";
@@ -721,7 +721,7 @@ namespace fenvibex.DEncrypt.Core.Forms
             this.chkRecurse.AutoSize = true;
             this.chkRecurse.Checked = true;
             this.chkRecurse.CheckState = System.Windows.Forms.CheckState.Checked;
-            this.chkRecurse.DataBindings.Add(new System.Windows.Forms.Binding("CheckState", this.bindingSource1, "RecurseSubdirectories", true, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged));
+            this.chkRecurse.DataBindings.Add(new System.Windows.Forms.Binding("Checked", this.bindingSource1, "RecurseSubdirectories", true, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged));
             this.chkRecurse.Location = new System.Drawing.Point(3, 124);
             this.chkRecurse.Name = "chkRecurse";
             this.chkRecurse.Size = new System.Drawing.Size(147, 19);
@@ -733,7 +733,7 @@ namespace fenvibex.DEncrypt.Core.Forms
             // chkCompressSingleZip
             // 
             this.chkCompressSingleZip.AutoSize = true;
-            this.chkCompressSingleZip.DataBindings.Add(new System.Windows.Forms.Binding("CheckState", this.bindingSource1, "CompressSingleZip", true));
+            this.chkCompressSingleZip.DataBindings.Add(new System.Windows.Forms.Binding("Checked", this.bindingSource1, "CompressSingleZip", true));
             this.chkCompressSingleZip.Dock = System.Windows.Forms.DockStyle.Fill;
             this.chkCompressSingleZip.Location = new System.Drawing.Point(270, 88);
             this.chkCompressSingleZip.Name = "chkCompressSingleZip";
