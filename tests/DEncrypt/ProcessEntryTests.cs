@@ -116,38 +116,83 @@ namespace DEncrypt.Tests
             }
         }
 
+        /// <summary>Starts a server of this machine and waits until it listens on the port.</summary>
+        private static Process startServer(string program, string arguments, int port)
+        {
+            Process server = Process.Start(new ProcessStartInfo(program, arguments) { UseShellExecute = false, RedirectStandardError = true });
+            for (int i = 0; i < 50; i++)
+            {
+                try { using (new TcpClient("127.0.0.1", port)) break; }
+                catch (SocketException) { Thread.Sleep(100); }
+            }
+            return server;
+        }
+
+        private static void uploadTo(FtpSite site, string ftpFolder, string uploadedFolder, TempFolder t)
+        {
+            string src = t.Sub("src"), dest = t.Sub("dest");
+            write(Path.Combine(src, "a.txt"));
+            AutomationEntry entry = new AutomationEntry(ProcessType.Encrypt, src, "secret")
+            {
+                DestinationFolder = dest,
+                FtpFiles = true,
+                FtpFolder = ftpFolder,
+                FtpSite = site
+            };
+            using (EncryptionApp app = new EncryptionApp(null))
+                Assert.Empty(entry.ProcessEntry(app, false));
+
+            Assert.Equal(File.ReadAllBytes(Path.Combine(dest, "a.txt.enc")), File.ReadAllBytes(Path.Combine(uploadedFolder, "a.txt.enc")));
+        }
+
         [Fact]
         public void UploadsToFtpSite()
         {
             using (TempFolder t = new TempFolder())
             {
-                string src = t.Sub("src"), dest = t.Sub("dest"), ftpRoot = t.Sub("ftp");
-                write(Path.Combine(src, "a.txt"));
+                string ftpRoot = t.Sub("ftp");
                 // Debian's python3-pyftpdlib on the FTP port of this machine (FtpSite.Server names no port).
-                Process server = Process.Start(new ProcessStartInfo(File.Exists("/usr/bin/python3") ? "/usr/bin/python3" : "python3",
-                    "-m pyftpdlib -i 127.0.0.1 -p 21 -w -u backup -P pass -d \"" + ftpRoot + "\"") { UseShellExecute = false, RedirectStandardError = true });
-                try
+                using (Process server = startServer(File.Exists("/usr/bin/python3") ? "/usr/bin/python3" : "python3",
+                    "-m pyftpdlib -i 127.0.0.1 -p 21 -w -u backup -P pass -d \"" + ftpRoot + "\"", 21))
                 {
-                    for (int i = 0; i < 50; i++)
+                    try
                     {
-                        try { using (new TcpClient("127.0.0.1", 21)) break; }
-                        catch (SocketException) { Thread.Sleep(100); }
+                        uploadTo(new FtpSite { Server = "127.0.0.1", UserName = "backup", Password = "pass" }, "backup/site", Path.Combine(ftpRoot, "backup", "site"), t);
                     }
-                    AutomationEntry entry = new AutomationEntry(ProcessType.Encrypt, src, "secret")
+                    finally
                     {
-                        DestinationFolder = dest,
-                        FtpFiles = true,
-                        FtpFolder = "backup/site",
-                        FtpSite = new FtpSite { Server = "127.0.0.1", UserName = "backup", Password = "pass" }
-                    };
-                    using (EncryptionApp app = new EncryptionApp(null))
-                        Assert.Empty(entry.ProcessEntry(app, false));
-
-                    Assert.Equal(File.ReadAllBytes(Path.Combine(dest, "a.txt.enc")), File.ReadAllBytes(Path.Combine(ftpRoot, "backup", "site", "a.txt.enc")));
+                        server.Kill();
+                    }
                 }
-                finally
+            }
+        }
+
+        [Fact]
+        public void UploadsToSftpSiteWithKey()
+        {
+            using (TempFolder t = new TempFolder())
+            {
+                // Debian's openssh-server on the SSH port of this machine, letting this user in with a new RSA key.
+                string keys = t.Sub("keys");
+                foreach (string key in new[] { "host -t ed25519", "client -t rsa -m PEM" })
+                    Process.Start("ssh-keygen", "-q -N \"\" -f \"" + Path.Combine(keys, key.Split(' ')[0]) + "\" " + key.Substring(key.IndexOf(' ') + 1)).WaitForExit();
+                File.Copy(Path.Combine(keys, "client.pub"), Path.Combine(keys, "authorized_keys"));
+                File.WriteAllText(Path.Combine(keys, "sshd_config"), string.Join("\n",
+                    "ListenAddress 127.0.0.1", "Port 22", "HostKey " + Path.Combine(keys, "host"), "AuthorizedKeysFile " + Path.Combine(keys, "authorized_keys"),
+                    "StrictModes no", "PasswordAuthentication no", "PubkeyAcceptedAlgorithms +ssh-rsa", "PidFile none", "Subsystem sftp internal-sftp") + "\n");
+                Directory.CreateDirectory("/run/sshd");
+                using (Process server = startServer("/usr/sbin/sshd", "-D -e -f \"" + Path.Combine(keys, "sshd_config") + "\"", 22))
                 {
-                    server.Kill();
+                    try
+                    {
+                        string remote = Path.Combine(t.Path, "sftp");
+                        FtpSite site = new FtpSite { Server = "127.0.0.1", UserName = Environment.UserName, UseSFTP = true, SshKey = File.ReadAllText(Path.Combine(keys, "client")) };
+                        uploadTo(site, remote, remote, t);
+                    }
+                    finally
+                    {
+                        server.Kill();
+                    }
                 }
             }
         }
