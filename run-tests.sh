@@ -7,7 +7,7 @@ root=$(pwd)
 
 # Debian packages the build, the run and the stand-ins need.
 need=()
-for p in mono-complete libmono-sqlite4.0-cil xvfb xauth python3-pyftpdlib hunspell-en-us; do
+for p in mono-complete libmono-sqlite4.0-cil xvfb xauth python3-pyftpdlib hunspell-en-us openssh-server; do
   dpkg -s "$p" >/dev/null 2>&1 || need+=("$p")
 done
 if [ ${#need[@]} -gt 0 ]; then
@@ -20,7 +20,8 @@ dotnet build Suite.slnx -nologo -v q -clp:ErrorsOnly
 export MONO_IOMAP=all
 work=$(mktemp -d)
 export MONO_EVENTLOG_TYPE="local:$work/eventlog"
-export GARVADOR_SQL_PORT=${GARVADOR_SQL_PORT:-14330}
+# A free port on 127.0.0.1 for the SQL Server stand-in, unless one is given.
+export GARVADOR_SQL_PORT=${GARVADOR_SQL_PORT:-$(python3 -c 'import socket; s=socket.socket(); s.bind(("127.0.0.1", 0)); print(s.getsockname()[1])')}
 pids=()
 cleanup() { for p in "${pids[@]:-}"; do [ -n "$p" ] && kill "$p" 2>/dev/null || true; done; rm -rf "$work"; }
 trap cleanup EXIT
@@ -29,6 +30,7 @@ if [ -f stubs/SqlServer/bin/SqlServerStandIn.exe ]; then
   mono stubs/SqlServer/bin/SqlServerStandIn.exe "$GARVADOR_SQL_PORT" "$work/GARVADOR.db" database/GARVADOR.sql > "$work/sqlserver.log" 2>&1 &
   pids+=($!)
   for i in $(seq 1 50); do (echo > /dev/tcp/127.0.0.1/$GARVADOR_SQL_PORT) 2>/dev/null && break; sleep 0.2; done
+  export GARVADOR_SQL_REQUIRED=1
 fi
 
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
