@@ -240,8 +240,10 @@ Public Class frmConnect
         If ConnectionIsValid() Then
             'set control settings
             If Me.rbServerAccess.Checked Then
+                m_oApp.ServerType = DatabaseType.Access
                 m_oApp.AccessPath = Me.txtAccessFilePath.Text
             Else
+                m_oApp.ServerType = DatabaseType.SQL
                 ' With Windows authentication the stored user name and password are left as they
                 ' were.
                 If Me.chkWindowsAuth.Checked Then

@@ -1,0 +1,91 @@
+Imports fenvibex.DataTools
+Imports GARVADOR.WindowsForms
+
+' The base form every screen inherits, and UpdateDb's structure upgrades on the SQL Server path.
+Public Class FormAndSchemaTests
+
+    Private Class SizedForm
+        Inherits GARVADORForm
+
+        Public Sub New(ByVal app As cApp)
+            MyBase.New(app, Nothing)
+            Me.Name = "frmSized"
+            Me.FormBorderStyle = FormBorderStyle.Sizable
+        End Sub
+
+        ''' <summary>
+        ''' Xvfb runs no window manager, so nothing activates a window: this does as one would.
+        ''' </summary>
+        Public Sub ActivateAsAWindowManagerWould()
+            OnActivated(EventArgs.Empty)
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub BaseFormRestoresTheSavedSizeAndSavesANewOne()
+        Dim app As cApp = TestApp.NewApp()
+        app.GetSettings()
+        app.DefaultFormSizes("frmSized") = New Size(500, 400)
+        Dim restored As Size
+        Dim saved As Object = Nothing
+
+        TestApp.WithWindows(
+            Sub()
+                Using f As New SizedForm(app)
+                    f.Show()
+                    f.ActivateAsAWindowManagerWould()
+                    restored = f.Size
+                    ' The new size arrives through the window system's resize event.
+                    f.Size = New Size(520, 410)
+                    Dim until As Date = Now.AddSeconds(5)
+                    Do Until app.DefaultFormSizes("frmSized") <> restored OrElse Now > until
+                        Application.DoEvents()
+                    Loop
+                    saved = app.DefaultFormSizes("frmSized")
+                End Using
+            End Sub)
+
+        Assert.Equal(New Size(500, 400), restored)
+        Assert.Equal(New Size(520, 410), saved)
+    End Sub
+
+    Private Shared Function Count(ByVal sql As String) As Integer
+        Return CInt(StandIn.NewClient().ExecuteScalar(sql))
+    End Function
+
+    ''' <summary>
+    ''' Connected, with UpdateDb's saved schema reset, after the given table is dropped.
+    ''' </summary>
+    Private Shared Function AppWithout(ByVal table As String) As cApp
+        Dim dc As CDataClient = StandIn.NewClient()
+        If dc.GetSchema().Select("TABLE_NAME = " & CDataClientBase.Quote(table)).Length > 0 Then dc.ExecuteNonQuery("DROP TABLE [" & table & "]")
+        Dim app As cApp = TestApp.StandInApp()
+        app.GetSettings()
+        Assert.True(app.SetupDataClient(Nothing, 0, False, True))
+        Return app
+    End Function
+
+    <SqlFact>
+    Public Sub AddAccessCategoriesCreatesTheTableOnce()
+        Dim app As cApp = AppWithout("Access Categories")
+
+        UpdateDb.AddAccessCategories(app)
+        UpdateDb.AddAccessCategories(app)
+
+        Assert.Equal(3, Count("SELECT COUNT(*) FROM [Access Categories]"))
+        Assert.Equal("Health Care Services", StandIn.NewClient().ExecuteScalar("SELECT [Description] FROM [Access Categories] WHERE AccessCode = 2"))
+        Assert.Single(app.DataClient.GetSchema("Columns", New String() {Nothing, Nothing, "People-Services-Referrals Junction", "AccessCode"}).Rows)
+    End Sub
+
+    <SqlFact>
+    Public Sub AddGenderTableCreatesOneRowPerGender()
+        Dim app As cApp = AppWithout("Gender Codes")
+
+        UpdateDb.AddGenderTable(app)
+        UpdateDb.AddGenderTable(app)
+
+        Assert.Equal(5, Count("SELECT COUNT(*) FROM [Gender Codes]"))
+        Assert.Equal("Female", StandIn.NewClient().ExecuteScalar("SELECT [Description] FROM [Gender Codes] WHERE GenderID = 1"))
+    End Sub
+
+End Class
