@@ -4,8 +4,8 @@ Imports GARVADOR.WindowsForms
 Public Class DialogTests
 
     ''' <summary>
-    ''' Connected without signing in, so that CheckUser asks through the login dialog (no user row
-    ''' carries this machine's user name).
+    ''' Connected without signing in. CheckUser asks through the login dialog while no user row
+    ''' carries this machine's user name (see TestApp.WithUserName).
     ''' </summary>
     Private Shared Function ConnectedApp() As cApp
         Dim app As cApp = TestApp.StandInApp()
@@ -24,7 +24,7 @@ Public Class DialogTests
         Dim app As cApp = ConnectedApp()
         Dim result As Boolean = False
 
-        Dim captions = TestApp.WithWindows(Sub() result = app.CheckUser(True), Sub(f) SignIn(f, ""))
+        TestApp.WithUserName("someone else", Sub() TestApp.WithWindows(Sub() result = app.CheckUser(True), Sub(f) SignIn(f, "")))
 
         Assert.True(result)
         Assert.Equal(1, app.User.UserID)
@@ -37,11 +37,13 @@ Public Class DialogTests
         Dim app As cApp = ConnectedApp()
         Dim result As Boolean = True
 
-        Dim captions = TestApp.WithWindows(Sub() result = app.CheckUser(True),
-                                           Sub(f)
-                                               SignIn(f, "not the password")
-                                               TestApp.Find(Of Button)(f, "btnCancel").PerformClick()
-                                           End Sub)
+        Dim captions As List(Of String) = Nothing
+        TestApp.WithUserName("someone else",
+            Sub() captions = TestApp.WithWindows(Sub() result = app.CheckUser(True),
+                                                 Sub(f)
+                                                     SignIn(f, "not the password")
+                                                     TestApp.Find(Of Button)(f, "btnCancel").PerformClick()
+                                                 End Sub))
 
         Assert.False(result)
         Assert.Equal(New String() {"Login", "Error"}, captions.Take(2))
@@ -75,7 +77,7 @@ Public Class DialogTests
         app.GetSettings()
         Dim result As Boolean = False
 
-        Dim captions = TestApp.WithWindows(
+        TestApp.WithUserName("someone else", Sub() TestApp.WithWindows(
             Sub() result = app.SetupDataClient(),
             Sub(f)
                 If TypeOf f Is frmConnect Then
@@ -88,7 +90,7 @@ Public Class DialogTests
                 Else
                     SignIn(f, "")
                 End If
-            End Sub)
+            End Sub))
 
         Assert.True(result)
         Assert.Equal("127.0.0.1," & StandIn.Port, app.SQLServer)

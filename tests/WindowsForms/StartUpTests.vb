@@ -4,31 +4,19 @@ Imports GARVADOR.WindowsForms
 ' cApp's start-up as the programs run it: settings, connection, user, site values.
 Public Class StartUpTests
 
-    ''' <summary>
-    ''' A user row named as this machine's user, for the length of one test.
-    ''' </summary>
-    Private Shared Sub WithWindowsUser(ByVal level As Integer, ByVal body As Action)
-        Dim dc As CDataClient = StandIn.NewClient()
-        dc.ExecuteNonQuery("INSERT INTO [Database Users] (FirstName, LastName, UserName, UserLevel, Active) VALUES ('Test', 'Windows User', " & CDataClientBase.Quote(Environment.UserName) & ", " & level & ", 1)")
-        Try
-            body()
-        Finally
-            dc.ExecuteNonQuery("DELETE FROM [Database Users] WHERE UserName = " & CDataClientBase.Quote(Environment.UserName))
-        End Try
-    End Sub
-
     <SqlFact>
     Public Sub InitReadsSettingsConnectsFindsTheUserAndReadsSiteValues()
         Dim app As cApp = TestApp.StandInApp()
         Dim dc As CDataClient = StandIn.NewClient()
 
-        WithWindowsUser(5, Sub() Assert.True(app.Init(True)))
+        TestApp.WithUserName(Environment.UserName, Sub() Assert.True(app.Init(True)))
 
         Assert.Equal("127.0.0.1," & StandIn.Port, app.SQLServer)
         Assert.Equal(GARVADOR.Core.DatabaseType.SQL, app.ServerType)
         Assert.NotNull(app.DataClient)
         Assert.Equal(Environment.UserName, app.User.UserName)
-        Assert.Equal(5, app.UserLevel)
+        Assert.Equal(1, app.User.UserID)
+        Assert.Equal(10, app.UserLevel)
         Assert.Equal(8, CInt(dc.ExecuteScalar("SELECT ISServiceCode FROM Services WHERE ServiceID = " & app.IandRServiceID)))
         Assert.Equal("Anonymous", dc.ExecuteScalar("SELECT LastName FROM People WHERE FirstName = 'Contact' AND PersonID = " & app.AnonPersonID))
         Assert.Equal(CInt(dc.ExecuteScalar("SELECT Top 1 StateID FROM [Site Profile]")), app.State)
@@ -41,7 +29,7 @@ Public Class StartUpTests
         Dim result As Boolean = True
         Dim captions As List(Of String) = Nothing
 
-        WithWindowsUser(5, Sub() captions = TestApp.WithWindows(Sub() result = app.Init(False, Nothing, 6)))
+        TestApp.WithUserName(Environment.UserName, Sub() captions = TestApp.WithWindows(Sub() result = app.Init(False, Nothing, 11)))
 
         Assert.False(result)
         Assert.Contains("Access Denied", captions)

@@ -90,6 +90,20 @@ Public Module TestApp
         Return captions
     End Function
 
+    ''' <summary>
+    ''' Runs body while the seeded administrator (UserID 1) carries the given user name.
+    ''' </summary>
+    Public Sub WithUserName(ByVal userName As String, ByVal body As Action)
+        Dim dc As fenvibex.DataTools.CDataClient = StandIn.NewClient()
+        Dim old As Object = dc.ExecuteScalar("SELECT UserName FROM [Database Users] WHERE UserID = 1")
+        dc.ExecuteNonQuery("UPDATE [Database Users] SET UserName = " & fenvibex.DataTools.CDataClientBase.Quote(userName) & " WHERE UserID = 1")
+        Try
+            body()
+        Finally
+            dc.ExecuteNonQuery("UPDATE [Database Users] SET UserName = " & If(IsDBNull(old), "NULL", fenvibex.DataTools.CDataClientBase.Quote(CStr(old))) & " WHERE UserID = 1")
+        End Try
+    End Sub
+
     Public Function Find(Of T As Control)(ByVal f As Form, ByVal name As String) As T
         Return CType(f.Controls.Find(name, True).Single(), T)
     End Function
