@@ -1,0 +1,104 @@
+Imports GARVADOR.Core
+
+' One test per job of the Manager, run as its Sub Main and its main window run them, over the SQL
+' Server stand-in (and the Excel stand-in for the report).
+Public Class ManagerJobTests
+
+    <SqlFact>
+    Public Sub ReportsSwitchLogsThatScheduledReportsOfASqlDatabaseAreNotSupported()
+        Start("/reports")
+        Dim entry As EventLogEntry = LastLogEntry()
+        Assert.Equal("ZenviNix Manager", entry.Source)
+        Assert.Equal(EventLogEntryType.Error, entry.EntryType)
+        Assert.Equal("Scheduled Report:  Scheduled report of a ZenviNix SQL database is not yet supported.", entry.Message)
+    End Sub
+
+    <SqlFact>
+    Public Sub BackupSwitchWithoutFtpUserLogsThatItCannotBackUp()
+        Start("/backup")
+        Dim entry As EventLogEntry = LastLogEntry()
+        Assert.Equal(EventLogEntryType.Error, entry.EntryType)
+        Assert.StartsWith("Scheduled Database Backup:  ZenviNix settings could not be retrieved to obtain the FTP username and password", entry.Message)
+        Assert.Equal(Environment.UserName, System.Text.Encoding.Unicode.GetString(entry.Data))
+    End Sub
+
+    <SqlFact>
+    Public Sub InteractiveStartShowsTheLastScheduledErrorOnceThenTheMainWindow()
+        Start("/reports")
+        Dim close As Action(Of Form) = Sub(f) f.Close()
+        Dim first As List(Of String) = WithWindows(Sub() Start(), close)
+        Dim second As List(Of String) = WithWindows(Sub() Start(), close)
+        Assert.Equal(2, first.Count)
+        Assert.Equal(" Error", first(0))
+        Assert.StartsWith("ZenviNix Manager v", first(1))
+        Assert.Equal(1, second.Count)
+        Assert.StartsWith("ZenviNix Manager v", second(0))
+    End Sub
+
+    <SqlFact>
+    Public Sub MainWindowFillsItsListsFromTheDatabase()
+        Dim app As GARVADOR.WindowsForms.cApp = NewApp()
+        Dim grant As New cGrantCode(app.DataClient)
+        grant.GrantID = CInt(app.DataClient.ExecuteScalar("SELECT COUNT(*) FROM [Grant Codes]")) + 900
+        grant.GrantName = "Grant " & Guid.NewGuid().ToString("N")
+        Assert.True(grant.Add())
+        Dim grants As New List(Of String)
+        Dim reports As Integer = 0
+        Dim config As Boolean = False
+        WithWindows(Sub()
+                        Using frm As New RalveFen.frmMain(app)
+                            frm.Show()
+                            Assert.True(WaitFor(Function() frm.Text.StartsWith("ZenviNix Manager v"), 30))
+                            For Each r As DataRowView In Find(Of ListBox)(frm, "lstGrants").Items
+                                grants.Add(CStr(r("GrantName")))
+                            Next
+                            reports = Find(Of ComboBox)(frm, "acReports").Items.Count
+                            config = Find(Of MenuStrip)(frm, "MainMenu").Items("ConfigToolStripMenuItem").Available
+                        End Using
+                    End Sub, Sub(f)
+                             End Sub)
+        Assert.Contains(grant.GrantName, grants)
+        ' Placeholder, 704, Consumer Summary, Geographic, People, RSA VII Ch. 2 and Detail, Services,
+        ' Unduplicated, Work Log: the reports every state is offered.
+        Assert.Equal(10, reports)
+        Assert.True(config)
+    End Sub
+
+    <SqlFact>
+    Public Sub GenerateReportRunsTheChosenReportThroughExcel()
+        Dim app As GARVADOR.WindowsForms.cApp = NewApp()
+        Dim output As String = ""
+        WithWindows(Sub()
+                        Using frm As New RalveFen.frmMain(app)
+                            frm.Show()
+                            Dim list As ComboBox = Find(Of ComboBox)(frm, "acReports")
+                            list.SelectedItem = list.Items.Cast(Of WinFormControls.cComboBoxItem)().First(Function(i) CInt(i.Value) = GARVADOR.Reports.ReportConstants.Reports.Services)
+                            Find(Of Button)(frm, "btnDoReport").PerformClick()
+                            Dim txt As TextBox = Find(Of TextBox)(frm, "txtOutput")
+                            WaitFor(Function() txt.Text.Contains("Report Generated") OrElse txt.Text.Contains("Report Error"), 120)
+                            output = txt.Text
+                        End Using
+                    End Sub, Sub(f)
+                             End Sub)
+        Assert.True(output.Contains("Report Generated Successfully"), output)
+    End Sub
+
+    <SqlFact>
+    Public Sub MailingListCodesScreenSavesANewCodeWhenItCloses()
+        Dim app As GARVADOR.WindowsForms.cApp = NewApp()
+        Dim name As String = "List " & Guid.NewGuid().ToString("N").Substring(0, 8)
+        WithWindows(Sub()
+                        Using frm As New RalveFen.frmMailingLists(app)
+                            frm.Show()
+                            Application.DoEvents()
+                            Find(Of Button)(frm, "btnNew").PerformClick()
+                            Dim grid As WinFormControls.CollectionDataGridView = Find(Of WinFormControls.CollectionDataGridView)(frm, "dgvData")
+                            Dim code As cMailingListCodes = CType(grid.DataSource(grid.DataSource.Count - 1), cMailingListCodes)
+                            code.MailingListName = name
+                            frm.Close()
+                        End Using
+                    End Sub, Sub(f)
+                             End Sub)
+        Assert.Equal(1, CInt(app.DataClient.ExecuteScalar("SELECT COUNT(*) FROM [Mailing List Codes] WHERE MailingListName = " & fenvibex.DataTools.CDataClientBase.Quote(name))))
+    End Sub
+End Class
