@@ -93,7 +93,7 @@
                               & " from [People-Services-Referrals Junction] psr inner join [People] on psr.personid = people.personid" _
                               & " Where ServiceID in (18,20) AND psr.enddate >= " & Me.m_oApp.DataClient.FormatDate(m_dThisStartDate, False) _
                                & " And psr.enddate < " & Me.m_oApp.DataClient.FormatDate(m_dThisStopDate, False) & " And (OutcomeScore <> -1 or OutcomeScore is Null)"
-            Dim dta As OleDb.OleDbDataAdapter
+            Dim dta As IDbDataAdapter
             Dim dt_people As New DataTable
             Dim ds As New DataSet
 
