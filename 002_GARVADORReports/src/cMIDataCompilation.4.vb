@@ -258,6 +258,137 @@ Partial Public Class cMIDataCompilation
     End Function
 
     ''' <summary>
+    ''' Fills m_oPeople with the people of contact types 0, 1, 7 and 10 (the ContactIDs every query
+    ''' of this report counts) who were active during the period, and counts them into the one
+    ''' Demographics row: consumers (types 0, 1 and 7) as PartConsumers_IndividualServices, I&amp;R
+    ''' contacts as PartConsumers_OtherConsumers, then gender, age at the stop date, primary DOL
+    ''' disability, race and Hispanic origin, as the 704 report counts them.
+    ''' </summary>
+    Private Sub CollectDemographicData()
+        RaiseEventStatusBarText("Collecting Demographic Data")
+        Dim oAll As New cColPerson(m_oApp.DataClient, m_oApp.IsReplica)
+        oAll.CollectByContactTypes(New Constants.ContactTypes() {Constants.ContactTypes.ATConsumer, Constants.ContactTypes.Consumer, Constants.ContactTypes.Inactive, Constants.ContactTypes.IandR}, "", 0, m_dThisStopDate)
+        RaiseEventStatusBarInitProgress(oAll.Count)
+
+        Dim dr As DataRow = m_dsMIDataSet.Tables("Demographics").NewRow()
+        Dim siteID As Object = m_oApp.DataClient.ExecuteScalar("SELECT Top 1 SiteID FROM SiteID")
+        If IsNumeric(siteID) Then dr("SiteID") = CInt(siteID)
+
+        For Each oPerson As cPerson In oAll
+            If oPerson.ActiveDuringPeriod(m_dThisStartDate, m_dThisStopDate, False) Then
+                m_oPeople.Add(oPerson)
+                If oPerson.ContactID = Constants.ContactTypes.IandR Then
+                    dr("PartConsumers_OtherConsumers") += 1
+                Else
+                    dr("PartConsumers_IndividualServices") += 1
+                End If
+
+                Select Case oPerson.Gender
+                    Case Constants.Gender.Female
+                        dr("Gender_Female") += 1
+                    Case Constants.Gender.Male
+                        dr("Gender_Male") += 1
+                    Case Else
+                        dr("Gender_Unknown") += 1
+                End Select
+
+                Dim iAge As Integer = -1
+                If oPerson.DOB <> Nothing Then iAge = ReportingFunctions.PersonsAgebyReportDate(m_oApp.DataClient, oPerson.DOB, m_dThisStopDate)
+                If iAge < 0 Then
+                    dr("Age_NotReported") += 1
+                ElseIf iAge < 5 Then
+                    dr("Age_Under5") += 1
+                ElseIf iAge < 20 Then
+                    dr("Age_5to19") += 1
+                ElseIf iAge < 25 Then
+                    dr("Age_20to24") += 1
+                ElseIf iAge < 60 Then
+                    dr("Age_25to59") += 1
+                Else
+                    dr("Age_60andUp") += 1
+                End If
+
+                If IsDBNull(oPerson.DisabilityID) OrElse oPerson.DisabilityID = Integer.MinValue Then
+                    dr("Disability_Unknown") += 1
+                Else
+                    Select Case oPerson.PrimaryDisabilityDOLCode()
+                        Case Constants.DOLDisabilityCodes.Cognitive
+                            dr("Disability_Cognitive") += 1
+                        Case Constants.DOLDisabilityCodes.Mental
+                            dr("Disability_Mental") += 1
+                        Case Constants.DOLDisabilityCodes.Physical
+                            dr("Disability_Physical") += 1
+                        Case Constants.DOLDisabilityCodes.Hearing
+                            dr("Disability_Hearing") += 1
+                        Case Constants.DOLDisabilityCodes.Vision
+                            dr("Disability_Vision") += 1
+                        Case Constants.DOLDisabilityCodes.Multiple
+                            dr("Disability_Multiple") += 1
+                        Case Else
+                            dr("Disability_Other") += 1
+                    End Select
+                End If
+
+                Select Case oPerson.EthnicID
+                    Case Constants.EthnicCodes.Black
+                        dr("Ethnicity_AfricanAmerican") += 1
+                    Case Constants.EthnicCodes.IndianOrAlaskan
+                        dr("Ethnicity_AmerIndian") += 1
+                    Case Constants.EthnicCodes.Asian
+                        dr("Ethnicity_Asian") += 1
+                    Case Constants.EthnicCodes.HawaiiOrPacific
+                        dr("Ethnicity_Pacific") += 1
+                    Case Constants.EthnicCodes.White
+                        dr("Ethnicity_White") += 1
+                    Case Else
+                        dr("Ethnicity_Unknown") += 1
+                End Select
+                If oPerson.Hispanic Then
+                    dr("Ethnicity_Hispanic") += 1
+                Else
+                    dr("Ethnicity_NonHispanic") += 1
+                End If
+            End If
+            RaiseEventStatusBarIncreaseProgress()
+        Next
+        m_dsMIDataSet.Tables("Demographics").Rows.Add(dr)
+    End Sub
+
+    ''' <summary>
+    ''' Writes each table of the data set to one worksheet, as a list of column names and their
+    ''' values under the table's name. xlApp is the Excel to write into, or Nothing for a new one;
+    ''' the workbook is saved as outputFileName, or Nothing for "MI Data Compilation.xlsx" in the
+    ''' temp folder, and Excel is shown unless hidden is True.
+    ''' </summary>
+    Private Sub ExcelDump(ByVal outputFileName As String, ByVal hidden As Boolean, ByVal xlApp As Object, ByVal xlBook As Object)
+        RaiseEventStatusBarText("Creating Report")
+        If xlApp Is Nothing Then xlApp = CreateObject("Excel.Application")
+        ExcelWorkBook = xlApp
+        If xlBook Is Nothing Then xlBook = xlApp.Workbooks.Add()
+        Dim sheet As Object = xlApp.ActiveSheet
+        sheet.Cells(1, 1) = "MI Data Compilation " & m_dThisStartDate.ToShortDateString() & " - " & m_dThisStopDate.AddDays(-1).ToShortDateString()
+        Dim iRow As Integer = 3
+        For Each dt As DataTable In m_dsMIDataSet.Tables
+            sheet.Cells(iRow, 1) = dt.TableName
+            sheet.Rows(iRow).Font.Bold = True
+            iRow += 1
+            For Each dc As DataColumn In dt.Columns
+                sheet.Cells(iRow, 1) = dc.ColumnName
+                For i As Integer = 0 To dt.Rows.Count - 1
+                    sheet.Cells(iRow, i + 2) = dt.Rows(i)(dc)
+                Next
+                iRow += 1
+            Next
+            iRow += 1
+        Next
+        If outputFileName Is Nothing Then outputFileName = IO.Path.Combine(IO.Path.GetTempPath(), "MI Data Compilation.xlsx")
+        If IO.File.Exists(outputFileName) Then IO.File.Delete(outputFileName)
+        xlBook.SaveAs(outputFileName)
+        m_sReportFileName = outputFileName
+        If Not hidden Then xlApp.Visible = True
+    End Sub
+
+    ''' <summary>
     ''' Runs the six steps in order. An exception in any step stops the rest, so nothing is exported
     ''' or transmitted.
     ''' </summary>

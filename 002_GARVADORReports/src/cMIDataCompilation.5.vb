@@ -16,12 +16,24 @@ Partial Public Class cMIDataCompilation
     End Sub
 
     ''' <summary>
+    ''' The server of the central Michigan database: the MIDataServer application setting, or this
+    ''' site's own SQL Server when the setting is absent.
+    ''' </summary>
+    Private ReadOnly Property MIDataServer() As String
+        Get
+            Dim server As String = Configuration.ConfigurationManager.AppSettings("MIDataServer")
+            If String.IsNullOrEmpty(server) Then server = m_oApp.SQLServer
+            Return server
+        End Get
+    End Property
+
+    ''' <summary>
     ''' The order matters: check for an earlier upload, optionally delete it, insert the history
     ''' row, read back its ReportID, then add the detail records that carry that ID.
     ''' </summary>
     Public Sub TransmitData()
         Dim _strSql As String
-        Dim _Client As CDataClientBase = New CDataClient("172.16.20.2", "MiZenviNix", "DB_USER", "DB_PASSWORD", Nothing, Nothing)
+        Dim _Client As CDataClientBase = New CDataClient(MIDataServer, "MiZenviNix", "DB_USER", "DB_PASSWORD", Nothing, Nothing)
 
         '' Timeout
         _Client.CommandTimeout = 300

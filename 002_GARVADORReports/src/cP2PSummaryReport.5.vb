@@ -360,4 +360,26 @@ Partial Public Class cP2PSummaryReport
            RaiseEventReportStatusMessage("P2P Summary Report Finished")
 	End Sub
 	
+	''' <summary>
+	''' Writes every section table of dsP2PSummary to a new Word document, in the order the
+	''' tables were built: the table name as a heading, a tab-separated line of its column names,
+	''' then one line for each row. The document stays open in Word for the user to save.
+	''' </summary>
+	Private Sub WordDump()
+		Dim text As New System.Text.StringBuilder
+		text.Append("P2P Summary Report" & vbCr & m_dThisStartDate.ToShortDateString() & " - " & m_dThisStopDate.AddDays(-1).ToShortDateString() & vbCr & vbCr)
+		For Each dt As DataTable In m_dsP2PSummary.Tables
+			text.Append(dt.TableName & vbCr)
+			text.Append(String.Join(vbTab, dt.Columns.Cast(Of DataColumn)().Select(Function(c) c.ColumnName)) & vbCr)
+			For Each dr As DataRow In dt.Rows
+				text.Append(String.Join(vbTab, dr.ItemArray.Select(Function(v) Convert.ToString(v))) & vbCr)
+			Next
+			text.Append(vbCr)
+		Next
+		WordApp = CreateObject("Word.Application")
+		WordApp.Documents.Add()
+		WordApp.Selection.TypeText(text.ToString())
+		WordApp.Visible = True
+	End Sub
+
 End Class
