@@ -107,8 +107,37 @@ Public Module Harness
 
     Private ReadOnly m_oRandom As New Random()
 
-    ''' <summary>A month of its own in the distant past, so other tests' rows stay outside it.</summary>
+    ''' <summary>A month of its own, years away from today and from other tests' months (and from
+    ''' the year before it, which reports compare with), so only the test's own rows fall in it.</summary>
     Public Function FreshMonth() As Date
-        Return New Date(1900 + m_oRandom.Next(0, 100), m_oRandom.Next(1, 13), 1)
+        Return New Date(1800 + m_oRandom.Next(0, 7000), m_oRandom.Next(2, 12), 1)
+    End Function
+
+    ''' <summary>A name no earlier run has used.</summary>
+    Public Function Unique(prefix As String) As String
+        Return prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
+    End Function
+
+    ''' <summary>The workbook a report wrote (the stand-in writes it when Excel is shown).</summary>
+    Public Function Workbook(report As cReportBase) As ClosedXML.Excel.XLWorkbook
+        Return New ClosedXML.Excel.XLWorkbook(New MemoryStream(File.ReadAllBytes(report.ReportFileName)))
+    End Function
+
+    ''' <summary>The first used row of the sheet with a cell holding the text.</summary>
+    Public Function RowWith(sheet As ClosedXML.Excel.IXLWorksheet, text As String) As ClosedXML.Excel.IXLRow
+        Return sheet.RowsUsed().First(Function(r) r.CellsUsed().Any(Function(c) c.GetString() = text))
+    End Function
+
+    ''' <summary>
+    ''' What a Word report typed at a bookmark: the text of the bookmark's paragraph after the
+    ''' template's "Name: " label.
+    ''' </summary>
+    Public Function Bookmark(report As cReportBase, name As String) As String
+        Using doc = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Open(New MemoryStream(File.ReadAllBytes(report.ReportFileName)), False)
+            Dim start = doc.MainDocumentPart.Document.Descendants(Of DocumentFormat.OpenXml.Wordprocessing.BookmarkStart)().First(Function(b) b.Name.Value = name)
+            Dim text As String = start.Parent.InnerText
+            If text.StartsWith(name & ": ") Then text = text.Substring(name.Length + 2)
+            Return text
+        End Using
     End Function
 End Module

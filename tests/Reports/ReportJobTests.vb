@@ -1,35 +1,194 @@
 Imports ClosedXML.Excel
 
-' One test per report the Manager offers: the report runs as frmMain runs it, through the Excel
-' and Word stand-ins, on rows the test adds; its output holds the figures worked out by hand.
+' One test per report the Manager offers: the report runs as frmMain runs it (constructor, then
+' RunReport on its own thread), through the Excel and Word stand-ins, on rows the test adds in a
+' month of its own; its output holds the figures worked out by hand for those rows.
 Public Class ReportJobTests
 
-    Private Shared Function Workbook(report As cReportBase) As XLWorkbook
-        Using fs As New FileStream(report.ReportFileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-            Dim ms As New MemoryStream()
-            fs.CopyTo(ms)
-            ms.Position = 0
-            Return New XLWorkbook(ms)
-        End Using
+    Private Shared Function Period(month As Date) As NameValueCollection
+        Return Args(month, month.AddMonths(1).AddDays(-1))
     End Function
 
     <SqlFact>
     Public Sub ServicesReportMarksEachServiceAConsumerGotFromStaff()
         Dim month As Date = FreshMonth()
-        Dim svc As cService = Seed.Service(Guid.NewGuid().ToString("N").Substring(0, 8))
-        Dim last As String = "Svc" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim last As String = Unique("Svc")
         Dim p As cPerson = Seed.Person(last)
         Seed.History(p, month.AddDays(3), svc.ServiceID)
         Seed.History(p, month.AddDays(5), svc.ServiceID)
 
-        Dim report As New cServicesReport(App.Value, Args(month, month.AddMonths(1).AddDays(-1)))
+        Dim report As New cServicesReport(App.Value, Args(month, month.AddMonths(1)))
         Run(report)
 
         Dim ws As IXLWorksheet = Workbook(report).Worksheet("Services")
         Dim col As Integer = ws.Row(2).CellsUsed().First(Function(c) c.GetString() = svc.Service).Address.ColumnNumber
-        Dim row As IXLRow = ws.RowsUsed().First(Function(r) r.Cell(2).GetString() = last)
-        Assert.Equal("X", row.Cell(col).GetString())
-        Dim total As IXLRow = ws.RowsUsed().First(Function(r) r.Cell(1).GetString() = "Total")
-        Assert.Equal("2", total.Cell(col).GetString())
+        Assert.Equal("X", RowWith(ws, last).Cell(col).GetString())
+        Assert.Equal("2", RowWith(ws, "Total").Cell(col).GetString())
+    End Sub
+
+    <SqlFact>
+    Public Sub Report704CountsCarriedOverAndNewConsumers()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim carried As cPerson = Seed.Person(Unique("Old"))
+        Seed.History(carried, month.AddMonths(-3), svc.ServiceID)
+        Seed.History(carried, month.AddDays(2), svc.ServiceID)
+        Dim fresh As cPerson = Seed.Person(Unique("New"))
+        Seed.History(fresh, month.AddDays(9), svc.ServiceID)
+
+        Dim report As New c704Report(App.Value, "704 Report.docx", Period(month))
+        Run(report)
+
+        Assert.Equal("1", Bookmark(report, "SecA1"))
+        Assert.Equal("1", Bookmark(report, "SecA2"))
+        Assert.Equal("2", Bookmark(report, "SecA3"))
+    End Sub
+
+    <SqlFact>
+    Public Sub ConsumerSummaryListsEachConsumerWithTheHoursOfThePeriod()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim last As String = Unique("Sum")
+        Dim p As cPerson = Seed.Person(last)
+        Seed.History(p, month.AddDays(1), svc.ServiceID, 1.5D)
+        Seed.History(p, month.AddDays(20), svc.ServiceID, 2D)
+        Seed.History(p, month.AddMonths(1).AddDays(1), svc.ServiceID, 4D)
+
+        Dim report As New cConsumerSummaryReport(App.Value, Period(month), False, False, False, False, False)
+        Run(report)
+
+        ' TotalServiceHours is the 24th column of the Demographics sheet.
+        Dim ws As IXLWorksheet = Workbook(report).Worksheet("Demographics")
+        Assert.Equal(3.5D, RowWith(ws, last & ", Ada").Cell(24).GetValue(Of Decimal)())
+    End Sub
+
+    <SqlFact>
+    Public Sub GeographicClientProfileCountsPeopleServedByZip()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim zip As String = Unique("Z")
+        For i As Integer = 1 To 2
+            Dim p As cPerson = Seed.Person(Unique("Geo"), details:=Sub(x) x.ZipCode = zip)
+            Seed.History(p, month.AddDays(i), svc.ServiceID)
+        Next
+        Dim idle As cPerson = Seed.Person(Unique("Geo"), details:=Sub(x) x.ZipCode = zip)
+
+        Dim report As New cGeographicClientProfile(App.Value, Period(month))
+        Run(report)
+
+        Dim row As IXLRow = RowWith(Workbook(report).Worksheet("GeoData"), zip)
+        Assert.Equal("2", row.Cell(4).GetString())
+    End Sub
+
+    <SqlFact>
+    Public Sub PeopleReportListsContactsAndHoursOfEachPerson()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim last As String = Unique("Ppl")
+        Dim p As cPerson = Seed.Person(last)
+        Seed.History(p, month.AddDays(1), svc.ServiceID, 0.5D)
+        Seed.History(p, month.AddDays(2), svc.ServiceID, 0.75D)
+
+        Dim report As New cPeopleReport(App.Value, Period(month))
+        Run(report)
+
+        Dim detail As DataTable = report.DataSet.Tables("Detail")
+        Dim row As IXLRow = RowWith(Workbook(report).Worksheet("Demographics"), CStr(p.PersonID))
+        Assert.Equal("2", row.Cell(detail.Columns("TotalContacts").Ordinal + 1).GetString())
+        Assert.Equal("1.25", row.Cell(detail.Columns("TotalServiceHours").Ordinal + 1).GetString())
+    End Sub
+
+    <SqlFact>
+    Public Sub UnduplicatedPeopleServedListsEachActivePersonOnce()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim p As cPerson = Seed.Person(Unique("Und"))
+        Seed.History(p, month.AddDays(1), svc.ServiceID, 1D)
+        Seed.History(p, month.AddDays(2), svc.ServiceID, 2D)
+
+        Dim report As New cUnduplicatedPeopleServed(App.Value, Period(month))
+        Run(report)
+
+        Dim ws As IXLWorksheet = Workbook(report).Worksheet(1)
+        Dim rows = ws.RowsUsed().Where(Function(r) r.Cell(1).GetString() = CStr(p.PersonID)).ToList()
+        Assert.Single(rows)
+        Assert.Equal("2", rows(0).Cell(7).GetString())
+        Assert.Equal("3", rows(0).Cell(8).GetString())
+    End Sub
+
+    <SqlFact>
+    Public Sub RsaTitleVIIChapter2CountsNewConsumersServedUnderTheBfsGrant()
+        Dim month As Date = FreshMonth()
+        Dim grant As Integer = Seed.BfsGrant()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim p As cPerson = Seed.Person(Unique("Bfs"))
+        Seed.History(p, month.AddDays(4), svc.ServiceID, grantID:=grant)
+        Dim other As cPerson = Seed.Person(Unique("Oth"))
+        Seed.History(other, month.AddDays(4), svc.ServiceID)
+
+        Dim report As New c752Report(App.Value, "RSA Title VII Ch 2.docx", Period(month))
+        Run(report)
+
+        Assert.Equal("0", Bookmark(report, "PartIIIA1"))
+        Assert.Equal("1", Bookmark(report, "PartIIIA2"))
+        Assert.Equal("1", Bookmark(report, "PartIIIA3"))
+    End Sub
+
+    <SqlFact>
+    Public Sub RsaTitleVIIChapter2DetailListsOnlyBfsConsumers()
+        Dim month As Date = FreshMonth()
+        Dim grant As Integer = Seed.BfsGrant()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim bfs As String = Unique("Bfs")
+        Seed.History(Seed.Person(bfs), month.AddDays(4), svc.ServiceID, 2D, grantID:=grant)
+        Dim other As String = Unique("Oth")
+        Seed.History(Seed.Person(other), month.AddDays(4), svc.ServiceID)
+
+        Dim report As New cConsumerSummaryReport(App.Value, Period(month), True, False, False, False, False)
+        Run(report)
+
+        Dim ws As IXLWorksheet = Workbook(report).Worksheet("Demographics")
+        Assert.Equal(2D, RowWith(ws, bfs & ", Ada").Cell(24).GetValue(Of Decimal)())
+        Assert.DoesNotContain(ws.RowsUsed(), Function(r) r.Cell(2).GetString() = other & ", Ada")
+    End Sub
+
+    <SqlFact>
+    Public Sub BfsMonthlyReportCountsConsumersByCauseAndImpairment()
+        Dim month As Date = FreshMonth()
+        Dim grant As Integer = Seed.BfsGrant()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        For Each cause In {Constants.BFSCauses.Glaucoma, Constants.BFSCauses.Glaucoma, Constants.BFSCauses.Cataracts}
+            Dim p As cPerson = Seed.Person(Unique("Bfs"))
+            Seed.History(p, month.AddDays(3), svc.ServiceID, grantID:=grant)
+            Seed.BfsInfo(p, cause, Constants.BFSImpairments.Hearing)
+        Next
+
+        Dim report As New cBFSReport(App.Value, Period(month))
+        Run(report)
+
+        Dim listing As DataTable = report.DataSet.Tables("Listing")
+        Assert.Equal(2, CInt(listing.Select("Name = 'Glaucoma'")(0)("Count")))
+        Assert.Equal(1, CInt(listing.Select("Name = 'Cataracts'")(0)("Count")))
+        Assert.Equal(3, CInt(listing.Select("Name = 'Hearing'")(0)("Count")))
+    End Sub
+
+    <SqlFact>
+    Public Sub HivServiceReportPutsUnitsOfEachServiceUnderItsMonth()
+        ' The report year runs from March; its rows are fixed services (row 21 is ServiceID 9,
+        ' row 30 ServiceID 10, counted in hours rather than quarter-hour units).
+        Dim march As New Date(FreshMonth().Year, 3, 1)
+        Dim p As cPerson = Seed.Person(Unique("Hiv"))
+        Seed.History(p, march.AddMonths(1).AddDays(9), 9, 1.1D)
+        Seed.History(p, march.AddMonths(1).AddDays(12), 9, 0.3D)
+        Seed.History(p, march.AddDays(4), 10, 0.6D)
+
+        Dim report As New clsSDHIVServiceReport(App.Value, Args(march, march.AddMonths(2).AddDays(-1)))
+        Run(report)
+
+        Dim ws As IXLWorksheet = Workbook(report).Worksheet("MPR Data")
+        ' 1.4 hours round to 1.5, four units an hour: 6 in April (column 4).
+        Assert.Equal(6, ws.Cell(21, 4).GetValue(Of Decimal)())
+        Assert.Equal(0.5D, ws.Cell(30, 3).GetValue(Of Decimal)())
     End Sub
 End Class

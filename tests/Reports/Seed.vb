@@ -9,12 +9,13 @@ Public Module Seed
         End Get
     End Property
 
-    Public Function Person(lastName As String, Optional contact As Constants.ContactTypes = Constants.ContactTypes.Consumer) As cPerson
+    Public Function Person(lastName As String, Optional contact As Constants.ContactTypes = Constants.ContactTypes.Consumer, Optional details As Action(Of cPerson) = Nothing) As cPerson
         Dim p As New cPerson(Dc, False)
         p.FirstName = "Ada"
         p.LastName = lastName
         p.ContactID = contact
         p.UserID = 1
+        If details IsNot Nothing Then details(p)
         Assert.True(p.Add())
         Return p
     End Function
@@ -32,13 +33,40 @@ Public Module Seed
     End Function
 
     ''' <summary>A Consumer History entry: a service given (serviceID &gt; 0) or a history event.</summary>
-    Public Function History(person As cPerson, day As Date, Optional serviceID As Integer = 0, Optional hours As Decimal = 1D, Optional code As Constants.HistoryCodes = Constants.HistoryCodes.GeneralCaseNote) As cConsumerHistory
+    Public Function History(person As cPerson, day As Date, Optional serviceID As Integer = 0, Optional hours As Decimal = 1D, Optional code As Constants.HistoryCodes = Constants.HistoryCodes.GeneralCaseNote, Optional grantID As Integer = 0) As cConsumerHistory
         Dim h As New cConsumerHistory(Dc, False, person.PersonID, 1)
         h.Date = day
         h.HistoryCodeID = code
         h.Hours = hours
         If serviceID > 0 Then h.ServiceID = serviceID
+        If grantID > 0 Then h.GrantID = grantID
         Assert.True(h.Add())
         Return h
     End Function
+
+    ''' <summary>The grant coded BFS that the RSA Title VII Chapter 2 and BFS reports count under.</summary>
+    Public Function BfsGrant() As Integer
+        Dim id As Integer = ReportingFunctions.getBFSGrantID(Dc)
+        If id = 0 Then
+            Dim g As New cGrantCode(Dc)
+            g.GrantCode = "BFS"
+            g.GrantName = "BFS"
+            Assert.True(g.Add())
+            id = g.GrantID
+        End If
+        Return id
+    End Function
+
+    ''' <summary>A [BFS Info] row, as the Manager's BFS screen stores it.</summary>
+    Public Sub BfsInfo(person As cPerson, cause As Constants.BFSCauses, impairment As Constants.BFSImpairments)
+        Using cn As New SqlClient.SqlConnection("Data Source=127.0.0.1," & StandIn.Port & ";Initial Catalog=GARVADOR;User ID=sa;Password=sa")
+            cn.Open()
+            Using cmd As New SqlClient.SqlCommand("INSERT INTO [BFS Info] (personID, CauseID, ImpairmentID) VALUES (@p, @c, @i)", cn)
+                cmd.Parameters.AddWithValue("@p", person.PersonID)
+                cmd.Parameters.AddWithValue("@c", CInt(cause))
+                cmd.Parameters.AddWithValue("@i", CInt(impairment))
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
 End Module
