@@ -191,4 +191,51 @@ Public Class ReportJobTests
         Assert.Equal(6, ws.Cell(21, 4).GetValue(Of Decimal)())
         Assert.Equal(0.5D, ws.Cell(30, 3).GetValue(Of Decimal)())
     End Sub
+
+    <SqlFact>
+    Public Sub WorkLogReportListsTheEntriesOfThePeriod()
+        Dim month As Date = FreshMonth()
+        Dim inside As String = Unique("Met the council ")
+        Dim outside As String = Unique("Later ")
+        Seed.WorkLog(month.AddDays(6), 2.5D, inside)
+        Seed.WorkLog(month.AddMonths(1).AddDays(1), 1D, outside)
+
+        Dim report As New cWorkLogReport(App.Value, Period(month), False)
+        Run(report)
+
+        Dim ws As IXLWorksheet = Workbook(report).Worksheet("WorkLog")
+        Assert.Equal(2.5D, RowWith(ws, inside).Cell(2).GetValue(Of Decimal)())
+        Assert.DoesNotContain(ws.RowsUsed(), Function(r) r.CellsUsed().Any(Function(c) c.GetString() = outside))
+    End Sub
+
+    <SqlFact>
+    Public Sub ParentMatchesListsTheMatchesCompletedInThePeriod()
+        Dim month As Date = FreshMonth()
+        Dim parent As cPerson = Seed.Person(Unique("Par"))
+        Dim other As cPerson = Seed.Person(Unique("Par"))
+        Seed.Referral(parent, 1, month.AddDays(3), New Dictionary(Of String, Object) From {{"PersonID2", other.PersonID}, {"Age", 7}, {"Gender", 1}})
+        Seed.Referral(parent, 1, month.AddDays(4), New Dictionary(Of String, Object) From {{"Age", 11}, {"Gender", 2}})
+
+        Dim report As New cParentMatches(App.Value, Period(month))
+        Run(report)
+
+        Dim rows = Workbook(report).Worksheet("Parent Matches").RowsUsed().Where(Function(r) r.Cell(3).GetString() = "7" OrElse r.Cell(3).GetString() = "11").ToList()
+        Assert.Single(rows)
+        Assert.Equal("Female", rows(0).Cell(4).GetString())
+    End Sub
+
+    <SqlFact>
+    Public Sub NewSupportParentsListsTrainedParentsOfThePeriod()
+        Dim month As Date = FreshMonth()
+        Dim parent As cPerson = Seed.Person(Unique("Nsp"))
+        Seed.Referral(parent, 18, month.AddDays(3), New Dictionary(Of String, Object) From {{"Age", 9}, {"Gender", 2}})
+        Seed.Referral(Seed.Person(Unique("Nsp")), 18, month.AddDays(5), New Dictionary(Of String, Object) From {{"Age", 10}, {"Gender", 1}, {"OutcomeScore", -1}})
+
+        Dim report As New cP2PNewSupportParent(App.Value, Period(month))
+        Run(report)
+
+        Dim rows = Workbook(report).Worksheet("New Support Parents").RowsUsed().Where(Function(r) r.Cell(3).GetString() = "9" OrElse r.Cell(3).GetString() = "10").ToList()
+        Assert.Single(rows)
+        Assert.Equal("Male", rows(0).Cell(4).GetString())
+    End Sub
 End Class

@@ -57,16 +57,48 @@ Public Module Seed
         Return id
     End Function
 
-    ''' <summary>A [BFS Info] row, as the Manager's BFS screen stores it.</summary>
-    Public Sub BfsInfo(person As cPerson, cause As Constants.BFSCauses, impairment As Constants.BFSImpairments)
-        Using cn As New SqlClient.SqlConnection("Data Source=127.0.0.1," & StandIn.Port & ";Initial Catalog=GARVADOR;User ID=sa;Password=sa")
-            cn.Open()
-            Using cmd As New SqlClient.SqlCommand("INSERT INTO [BFS Info] (personID, CauseID, ImpairmentID) VALUES (@p, @c, @i)", cn)
-                cmd.Parameters.AddWithValue("@p", person.PersonID)
-                cmd.Parameters.AddWithValue("@c", CInt(cause))
-                cmd.Parameters.AddWithValue("@i", CInt(impairment))
-                cmd.ExecuteNonQuery()
-            End Using
+    Private Function Connection() As SqlClient.SqlConnection
+        Dim cn As New SqlClient.SqlConnection("Data Source=127.0.0.1," & StandIn.Port & ";Initial Catalog=GARVADOR;User ID=sa;Password=sa")
+        cn.Open()
+        Return cn
+    End Function
+
+    ''' <summary>
+    ''' A [People-Services-Referrals Junction] row with the P2P columns (Age, Gender, PersonID2 ...)
+    ''' that Core's cServiceReferral does not carry; values go in as parameters.
+    ''' </summary>
+    Public Sub Referral(person As cPerson, serviceID As Integer, endDate As Date, columns As Dictionary(Of String, Object))
+        Dim names As New List(Of String) From {"PersonID", "ServiceID", "RequestDate", "EndDate", "UserID"}
+        Dim values As New List(Of Object) From {person.PersonID, serviceID, endDate.AddDays(-1), endDate, 1}
+        For Each kv In columns
+            names.Add(kv.Key)
+            values.Add(kv.Value)
+        Next
+        Using cn = Connection(), cmd As New SqlClient.SqlCommand("INSERT INTO [People-Services-Referrals Junction] (" & String.Join(", ", names) & ") VALUES (" & String.Join(", ", names.Select(Function(n) "@" & n)) & ")", cn)
+            For i As Integer = 0 To names.Count - 1
+                cmd.Parameters.AddWithValue("@" & names(i), values(i))
+            Next
+            cmd.ExecuteNonQuery()
         End Using
     End Sub
+
+    ''' <summary>A [BFS Info] row, as the Manager's BFS screen stores it.</summary>
+    Public Sub BfsInfo(person As cPerson, cause As Constants.BFSCauses, impairment As Constants.BFSImpairments)
+        Using cn = Connection(), cmd As New SqlClient.SqlCommand("INSERT INTO [BFS Info] (personID, CauseID, ImpairmentID) VALUES (@p, @c, @i)", cn)
+            cmd.Parameters.AddWithValue("@p", person.PersonID)
+            cmd.Parameters.AddWithValue("@c", CInt(cause))
+            cmd.Parameters.AddWithValue("@i", CInt(impairment))
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Public Function WorkLog(day As Date, hours As Decimal, notes As String) As cWorkLog
+        Dim w As New cWorkLog(Dc, False, 1)
+        w.Date = day
+        w.Hours = hours
+        w.Notes = notes
+        w.UserID = 1
+        Assert.True(w.Add())
+        Return w
+    End Function
 End Module
