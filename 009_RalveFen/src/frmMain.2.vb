@@ -72,7 +72,7 @@ Partial Public Class frmMain
                 Case ReportConstants.Reports.BFSReport
                     oReport = New cBFSReport(GarvadorApp, ReportArgs)
                 Case ReportConstants.Reports.BFSMonthlyReport
-                    oReport = New cBFSMonthlyReport(GarvadorApp, ReportArgs)
+                    oReport = New cBFSReport(GarvadorApp, ReportArgs)
                 Case ReportConstants.Reports.NYVESIDPartII
                     sReportPath = GetWordDocPath("NY ACCES-VR Part 2.docx")
 
