@@ -92,6 +92,15 @@ Public Module Manager
         Return captions
     End Function
 
+    ''' <summary>Answers a message box with Yes (or OK); leaves other windows alone.</summary>
+    Public Sub SayYes(ByVal f As Form)
+        If f.GetType().Name.Contains("MessageBox") Then
+            Dim b As Button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(x) x.Text.Replace("&", "") = "Yes")
+            If b Is Nothing Then b = f.Controls.OfType(Of Button)().FirstOrDefault(Function(x) x.Text.Replace("&", "") = "OK")
+            If b IsNot Nothing Then b.PerformClick() Else f.Close()
+        End If
+    End Sub
+
     Public Function Find(Of T As Control)(ByVal f As Form, ByVal name As String) As T
         Return CType(f.Controls.Find(name, True).Single(), T)
     End Function

@@ -14,11 +14,12 @@ Public Class ManagerJobTests
     End Sub
 
     <SqlFact>
-    Public Sub BackupSwitchWithoutFtpUserLogsThatItCannotBackUp()
+    Public Sub BackupSwitchLogsThatScheduledBackupsOfASqlDatabaseAreNotSupported()
+        StandIn.NewClient().ExecuteNonQuery("UPDATE SiteID SET FTPUser = 'site', FTPPass = 'pw'")
         Start("/backup")
         Dim entry As EventLogEntry = LastLogEntry()
         Assert.Equal(EventLogEntryType.Error, entry.EntryType)
-        Assert.StartsWith("Scheduled Database Backup:  ZenviNix settings could not be retrieved to obtain the FTP username and password", entry.Message)
+        Assert.Equal("Scheduled Database Backup:  Scheduled backups of a ZenviNix SQL database is not yet supported.", entry.Message)
         Assert.Equal(Environment.UserName, System.Text.Encoding.Unicode.GetString(entry.Data))
     End Sub
 

@@ -1,0 +1,74 @@
+Imports GARVADOR.Core
+
+' The Config menu's jobs, each through its own screen as the main window opens it.
+Public Class ConfigScreenTests
+
+    <SqlFact>
+    Public Sub FtpConfigSavesTheSiteIdAndTheFtpLoginOnOk()
+        Dim app As GARVADOR.WindowsForms.cApp = NewApp()
+        Dim user As String = "ftp" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        WithWindows(Sub()
+                        Using frm As New RalveFen.frmFTPConfig(app)
+                            frm.Show()
+                            Application.DoEvents()
+                            Find(Of TextBox)(frm, "txtSiteID").Text = "42"
+                            Find(Of TextBox)(frm, "txtFTPUsername").Text = user
+                            Find(Of TextBox)(frm, "txtPassword").Text = "pw"
+                            frm.DialogResult = DialogResult.OK
+                            frm.Close()
+                        End Using
+                    End Sub, Sub(f)
+                             End Sub)
+        Dim dc As fenvibex.DataTools.CDataClient = StandIn.NewClient()
+        Assert.Equal(42, CInt(dc.ExecuteScalar("SELECT SiteID FROM SiteID")))
+        Assert.Equal(user, CStr(dc.ExecuteScalar("SELECT FTPUser FROM SiteID")))
+        Assert.Equal("pw", CStr(dc.ExecuteScalar("SELECT FTPPass FROM SiteID")))
+    End Sub
+
+    <SqlFact>
+    Public Sub CombinePeopleMovesTheHistoryToThePersonKeptAndDeletesTheOther()
+        Dim app As GARVADOR.WindowsForms.cApp = NewApp()
+        Dim dc As fenvibex.DataTools.CDataClient = StandIn.NewClient()
+        Dim ids As New List(Of Integer)
+        For Each name As String In {"Keep", "Remove"}
+            Dim p As New cPerson(dc, False)
+            p.FirstName = name
+            p.LastName = "Combine" & Guid.NewGuid().ToString("N").Substring(0, 6)
+            Assert.True(p.Add())
+            ids.Add(p.PersonID)
+            dc.ExecuteNonQuery("INSERT INTO [Consumer History] (PersonID, HistoryCodeID, [Date]) VALUES (" & p.PersonID & ", 2, " & dc.FormatDate(Date.Today, False) & ")")
+        Next
+        WithWindows(Sub()
+                        Using frm As New RalveFen.frmCombinePeople(app)
+                            frm.Show()
+                            Application.DoEvents()
+                            Find(Of ComboBox)(frm, "acPersonToKeep").SelectedValue = ids(0)
+                            Find(Of ComboBox)(frm, "acPersonToRemove").SelectedValue = ids(1)
+                            Find(Of Button)(frm, "btnCombineData").PerformClick()
+                        End Using
+                    End Sub, AddressOf SayYes)
+        Assert.Equal(0, CInt(dc.ExecuteScalar("SELECT COUNT(*) FROM People WHERE PersonID = " & ids(1))))
+        Assert.Equal(2, CInt(dc.ExecuteScalar("SELECT COUNT(*) FROM [Consumer History] WHERE HistoryCodeID = 2 AND PersonID = " & ids(0))))
+    End Sub
+
+    <SqlFact>
+    Public Sub QcReportChecksAndRepairsTheReportConfigurationBeforeItStarts()
+        Dim app As GARVADOR.WindowsForms.cApp = NewApp()
+        Dim output As String = ""
+        WithWindows(Sub()
+                        Using frm As New RalveFen.frmMain(app)
+                            frm.Show()
+                            Application.DoEvents()
+                            Dim menu As MenuStrip = Find(Of MenuStrip)(frm, "MainMenu")
+                            Dim qc As ToolStripItem = CType(menu.Items("ConfigToolStripMenuItem"), ToolStripMenuItem).DropDownItems("QCReportToolStripMenuItem")
+                            qc.PerformClick()
+                            Dim txt As TextBox = Find(Of TextBox)(frm, "txtOutput")
+                            WaitFor(Function() txt.Text.Contains("Report Generated") OrElse txt.Text.Contains("Report Error"), 120)
+                            output = txt.Text
+                        End Using
+                    End Sub, AddressOf SayYes)
+        Assert.True(output.Contains("Checking Outcome Scores...") AndAlso output.IndexOf("Checking Outcome Scores...") < output.IndexOf("QC Report"), output)
+        Dim dc As fenvibex.DataTools.CDataClient = StandIn.NewClient()
+        Assert.Equal(5, CInt(dc.ExecuteScalar("SELECT COUNT(*) FROM [History Codes] WHERE HistoryCodeID BETWEEN 101 AND 105")))
+    End Sub
+End Class
