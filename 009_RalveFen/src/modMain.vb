@@ -226,7 +226,7 @@ Module modMain
         r.Add("StartDate", CStr(dteStart))
         r.Add("StopDate", CStr(dteStop))
         r.Add("CountyID", CStr(0))
-        r.Add("GrantID", CStr(0))
+        r.Add("GrantIDs", CStr(0))
 
         Return r
     End Function
