@@ -238,4 +238,37 @@ Public Class ReportJobTests
         Assert.Single(rows)
         Assert.Equal("Male", rows(0).Cell(4).GetString())
     End Sub
+
+    <SqlFact>
+    Public Sub MichiganQuarterlyReportCountsConsumersPerServiceInTheQuarter()
+        ' The report year starts on 1 October; a stop in December is the first quarter.
+        Dim october As New Date(FreshMonth().Year, 10, 1)
+        Dim skills As cService = Seed.Service(Unique("Skills"), Constants.ISServiceCodes.SkillsTraining)
+        For i As Integer = 1 To 2
+            Seed.History(Seed.Person(Unique("Mi")), october.AddDays(30 + i), skills.ServiceID)
+        Next
+        ' Only consumers count for a skills service, not I&R contacts.
+        Seed.History(Seed.Person(Unique("Mi"), Constants.ContactTypes.IandR), october.AddDays(40), skills.ServiceID)
+
+        Dim report As New clsMichiganQuarterlyReport(App.Value, Args(october, october.AddMonths(3).AddDays(-1)))
+        Run(report)
+
+        Assert.Equal(2, Workbook(report).Worksheet("Sheet1").Cell(39, 8).GetValue(Of Integer)())
+    End Sub
+
+    <SqlFact>
+    Public Sub NyAccesDetailExportsOneLinePerServiceGiven()
+        Dim month As Date = FreshMonth()
+        Dim housing As cService = Seed.Service(Unique("Housing"), stateCode:=Constants.NYServiceCodes.Housing)
+        Dim p As cPerson = Seed.Person(Unique("Ny"), details:=Sub(x) x.Gender = Constants.Gender.Female)
+        Seed.History(p, month.AddDays(8), housing.ServiceID)
+        Seed.History(p, month.AddDays(9), housing.ServiceID)
+
+        Dim report As New cNYACCESExport(App.Value, Period(month))
+        Run(report)
+
+        Dim lines = File.ReadAllLines(report.ReportFileName).Select(Function(l) l.Split(","c)).Where(Function(f) f(0) = CStr(p.PersonID)).ToList()
+        Assert.Equal(2, lines.Count)
+        Assert.All(lines, Sub(f) Assert.Equal("Female", f(10)))
+    End Sub
 End Class
