@@ -271,4 +271,37 @@ Public Class ReportJobTests
         Assert.Equal(2, lines.Count)
         Assert.All(lines, Sub(f) Assert.Equal("Female", f(10)))
     End Sub
+
+    <SqlFact>
+    Public Sub NyAccesPartIICountsConsumersServedByAge()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"), stateCode:=Constants.NYServiceCodes.ILSkills)
+        Dim p As cPerson = Seed.Person(Unique("Ny"), details:=Sub(x) x.DOB = month.AddYears(-30))
+        Seed.History(p, month.AddDays(8), svc.ServiceID)
+
+        Dim report As New cVESIDReport(App.Value, "NY ACCES-VR Part 2.docx", Period(month))
+        Run(report)
+
+        ' Section A counts by age: 30 is in the 23 to 54 band (SecA4).
+        Assert.Equal("1", Bookmark(report, "SecA4"))
+        Assert.Equal("1", Bookmark(report, "SecATotal"))
+    End Sub
+
+    <SqlFact>
+    Public Sub P2PFormIVCountsPeopleServedUnderEachGrant()
+        Dim month As Date = FreshMonth()
+        ' P2P individual services are ServiceIDs 2, 6, 19 and 21 under grant 1; grant 2 (MSC)
+        ' counts service 2 only.
+        Dim a As cPerson = Seed.Person(Unique("P2p"))
+        Seed.History(a, month.AddDays(1), 2, grantID:=1)
+        Seed.History(a, month.AddDays(2), 2, grantID:=1)
+        Seed.History(Seed.Person(Unique("P2p")), month.AddDays(3), 19, grantID:=1)
+        Seed.History(Seed.Person(Unique("P2p")), month.AddDays(4), 2, grantID:=2)
+
+        Dim report As New cP2PFormIVReport(App.Value, "P2P Form IV.docx", Period(month))
+        Run(report)
+
+        Assert.Equal("2", Bookmark(report, "IRPeopleP2P"))
+        Assert.Equal("1", Bookmark(report, "IRPeopleMSC"))
+    End Sub
 End Class
