@@ -304,4 +304,37 @@ Public Class ReportJobTests
         Assert.Equal("2", Bookmark(report, "IRPeopleP2P"))
         Assert.Equal("1", Bookmark(report, "IRPeopleMSC"))
     End Sub
+
+    <SqlFact>
+    Public Sub SouthDakotaBillingBillsEachStaffMembersServicesToConsumers()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"), stateCode:=3)
+        Dim p As cPerson = Seed.Person(Unique("Sd"))
+        Seed.History(p, month.AddDays(9), code:=Constants.HistoryCodes.PersonBecomesConsumer, hours:=0D)
+        ' Before the person became a consumer only state service 3 bills, a quarter hour at most.
+        Seed.History(p, month.AddDays(4), svc.ServiceID, 1.5D)
+        Seed.History(p, month.AddDays(11), svc.ServiceID, 2D)
+
+        Dim report As New clsSouthDakotaBilling(App.Value, Period(month), False)
+        Run(report)
+
+        ' User 1's sheet is named by the initials SA.
+        Dim billed = Workbook(report).Worksheet("SA").RowsUsed().Where(Function(r) r.Cell(2).GetString() = CStr(p.PersonID)).Select(Function(r) r.Cell(5).GetValue(Of Decimal)()).ToList()
+        Assert.Equal({0.25D, 2D}, billed)
+    End Sub
+
+    <SqlFact>
+    Public Sub SouthDakotaSpecialistListsEachStaffMembersServices()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"), stateCode:=1)
+        Dim p As cPerson = Seed.Person(Unique("Sd"))
+        Seed.History(p, month.AddDays(4), svc.ServiceID, 1.5D)
+
+        Dim report As New clsSouthDakotaSpecialist(App.Value, Period(month), False)
+        Run(report)
+
+        Dim rows = Workbook(report).Worksheet("SA").RowsUsed().Where(Function(r) r.Cell(2).GetString() = CStr(p.PersonID)).ToList()
+        Assert.Single(rows)
+        Assert.Equal(1.5D, rows(0).Cell(5).GetValue(Of Decimal)())
+    End Sub
 End Class
