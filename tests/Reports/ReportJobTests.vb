@@ -337,4 +337,22 @@ Public Class ReportJobTests
         Assert.Single(rows)
         Assert.Equal(1.5D, rows(0).Cell(5).GetValue(Of Decimal)())
     End Sub
+
+    <SqlFact>
+    Public Sub P2PSpreadsheetPutsPeopleAndUnitsOfEachGrantInItsRow()
+        Dim month As Date = FreshMonth()
+        Dim a As cPerson = Seed.Person(Unique("P2p"))
+        Seed.History(a, month.AddDays(1), 2, 1D, grantID:=1)
+        Seed.History(a, month.AddDays(2), 6, 0.5D, grantID:=1)
+        Seed.History(Seed.Person(Unique("P2p")), month.AddDays(3), 2, 1D, grantID:=2)
+
+        Dim report As New cP2PSpreadsheetReport(App.Value, Period(month))
+        Run(report)
+
+        ' Row 9 is the P2P grant, row 10 MSC; column 2 units (hours), column 3 people.
+        Dim ws As IXLWorksheet = Workbook(report).Worksheet("Data")
+        Assert.Equal(1.5D, ws.Cell(9, 2).GetValue(Of Decimal)())
+        Assert.Equal(1, ws.Cell(9, 3).GetValue(Of Integer)())
+        Assert.Equal(1, ws.Cell(10, 3).GetValue(Of Integer)())
+    End Sub
 End Class
