@@ -328,6 +328,7 @@ Public Class ReportJobTests
         Dim month As Date = FreshMonth()
         Dim svc As cService = Seed.Service(Unique("Svc"), stateCode:=1)
         Dim p As cPerson = Seed.Person(Unique("Sd"))
+        Seed.History(p, month.AddDays(1), code:=Constants.HistoryCodes.PersonBecomesConsumer, hours:=0D)
         Seed.History(p, month.AddDays(4), svc.ServiceID, 1.5D)
 
         Dim report As New clsSouthDakotaSpecialist(App.Value, Period(month), False)
@@ -354,5 +355,37 @@ Public Class ReportJobTests
         Assert.Equal(1.5D, ws.Cell(9, 2).GetValue(Of Decimal)())
         Assert.Equal(1, ws.Cell(9, 3).GetValue(Of Integer)())
         Assert.Equal(1, ws.Cell(10, 3).GetValue(Of Integer)())
+    End Sub
+
+    <SqlFact>
+    Public Sub P2PSummaryGroupsContactsAndTimeByServiceUnderEachGrant()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim p As cPerson = Seed.Person(Unique("P2p"))
+        Seed.History(p, month.AddDays(1), svc.ServiceID, 1D, grantID:=1)
+        Seed.History(p, month.AddDays(2), svc.ServiceID, 0.5D, grantID:=1)
+
+        Dim report As New cP2PSummaryReport(App.Value, "P2P Summary.docx", Period(month))
+        Run(report)
+
+        Dim row As DataRow = report.dsP2PSummary.Tables("SectionA1P2P").Select("Topic = '" & svc.Service & "'").Single()
+        Assert.Equal(2, CInt(row("Contacts")))
+        Assert.Equal(1.5D, CDec(row("Time")))
+    End Sub
+
+    <SqlFact>
+    Public Sub IandRRecordIsExportedToWord()
+        Dim p As cPerson = Seed.Person(Unique("Ir"), Constants.ContactTypes.IandR)
+        Dim ir As New cServiceReferral(App.Value.DataClient, False, 1)
+        ir.PersonID = p.PersonID
+        ir.ServiceID = 1
+        ir.RequestDate = Date.Now
+        ir.Hours = 0.25D
+        ir.Notes = "asked about ramps"
+        Assert.True(ir.Add())
+
+        Dim args As New NameValueCollection
+        args.Add("HID", CStr(ir.HID))
+        Run(New IandR(App.Value, args))
     End Sub
 End Class
