@@ -64,7 +64,7 @@ Public Class TestApp
     End Property
     Public Property ServerType As DatabaseType = DatabaseType.SQL Implements IApplication.ServerType
     Public Property AccessPath As String = Path.Combine(Path.GetTempPath(), "GARVADOR.mdb") Implements IApplication.AccessPath
-    Public Property SQLServer As String Implements IApplication.SQLServer
+    Public Property SQLServer As String = "127.0.0.1," & StandIn.Port Implements IApplication.SQLServer
     Public Property SQLDb As String = "GARVADOR" Implements IApplication.SQLDb
 End Class
 
@@ -104,6 +104,44 @@ Public Module Harness
         Assert.True(finished(0).Success)
         Return finished(0)
     End Function
+
+    ''' <summary>
+    ''' Answers each message box the report shows from its thread (the QC report asks before it
+    ''' repairs) with its first button, Yes or OK, as a user would; until the returned object is
+    ''' disposed.
+    ''' </summary>
+    Public Function AnswerMessageBoxes() As IDisposable
+        Dim stopped As Boolean = False
+        Dim watcher As New Thread(Sub()
+                                      While Not stopped
+                                          Dim forms = System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().ToList()
+                                          For Each f In forms
+                                              Dim first = f.Controls.OfType(Of System.Windows.Forms.Button)().OrderBy(Function(b) b.Left).FirstOrDefault()
+                                              If first IsNot Nothing AndAlso f.IsHandleCreated Then
+                                                  Try
+                                                      f.Invoke(New Action(Sub() first.PerformClick()))
+                                                  Catch ex As Exception
+                                                  End Try
+                                              End If
+                                          Next
+                                          Thread.Sleep(100)
+                                      End While
+                                  End Sub)
+        watcher.IsBackground = True
+        watcher.Start()
+        Return New Stopper(Sub() stopped = True)
+    End Function
+
+    Private Class Stopper
+        Implements IDisposable
+        Private ReadOnly m_a As Action
+        Public Sub New(a As Action)
+            m_a = a
+        End Sub
+        Public Sub Dispose() Implements IDisposable.Dispose
+            m_a()
+        End Sub
+    End Class
 
     Private ReadOnly m_oRandom As New Random()
 

@@ -388,4 +388,18 @@ Public Class ReportJobTests
         args.Add("HID", CStr(ir.HID))
         Run(New IandR(App.Value, args))
     End Sub
+
+    <SqlFact>
+    Public Sub QCReportRepairsAPersonWithoutAContactType()
+        Dim p As cPerson = Seed.Person(Unique("Qc"))
+        Seed.Execute("UPDATE People SET ContactID = NULL WHERE PersonID = @p0", p.PersonID)
+
+        Using AnswerMessageBoxes()
+            Run(New cQCReport(App.Value, Period(FreshMonth())))
+        End Using
+
+        Dim again As New cPerson(App.Value.DataClient, False)
+        again.Load(p.PersonID)
+        Assert.Equal(CInt(Constants.ContactTypes.IandR), again.ContactID)
+    End Sub
 End Class

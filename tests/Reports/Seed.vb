@@ -82,6 +82,16 @@ Public Module Seed
         End Using
     End Sub
 
+    ''' <summary>Runs one statement with its values as parameters (for rows Core cannot write, e.g. a null ContactID).</summary>
+    Public Sub Execute(sql As String, ParamArray values() As Object)
+        Using cn = Connection(), cmd As New SqlClient.SqlCommand(sql, cn)
+            For i As Integer = 0 To values.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, values(i))
+            Next
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
     ''' <summary>A [BFS Info] row, as the Manager's BFS screen stores it.</summary>
     Public Sub BfsInfo(person As cPerson, cause As Constants.BFSCauses, impairment As Constants.BFSImpairments)
         Using cn = Connection(), cmd As New SqlClient.SqlCommand("INSERT INTO [BFS Info] (personID, CauseID, ImpairmentID) VALUES (@p, @c, @i)", cn)
