@@ -37,6 +37,19 @@ Public Class txtPhoneInput
         End Set
     End Property
 
+    ''' <summary>
+    ''' The text without prompts and literals, as the fixed TextMaskFormat gives it on .NET; Mono's
+    ''' MaskedTextBox.Text ignores TextMaskFormat and keeps them.
+    ''' </summary>
+    Public Overrides Property Text() As String
+        Get
+            Return MaskedTextProvider.ToString(False, False)
+        End Get
+        Set(ByVal value As String)
+            MyBase.Text = value
+        End Set
+    End Property
+
     Public ReadOnly Property FormattedText As String
         Get
             ' Text holds digits only, so the formatter receives e.g. "5551234567" rather than

@@ -60,6 +60,19 @@ Public Class txtSocialInput
     'PURPOSE: Override the UnmaskedText property so that it
     '         returns the text without literals.
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
+    ''' <summary>
+    ''' The text without prompts and literals, as the fixed TextMaskFormat gives it on .NET; Mono's
+    ''' MaskedTextBox.Text ignores TextMaskFormat and keeps them.
+    ''' </summary>
+    Public Overrides Property Text() As String
+        Get
+            Return MaskedTextProvider.ToString(False, False)
+        End Get
+        Set(ByVal value As String)
+            MyBase.Text = value
+        End Set
+    End Property
+
     Public Shadows Property UnmaskedText() As String
         Get
             ' This returns Text, which already has no literals because of the fixed
