@@ -862,7 +862,7 @@ Public Class CollectionDataGridView
             ' Delete row/object from db
             If DbObject.IsNew = False Then DbObject.Delete()
             ' Always remove from the datasource layer.  Did not add record as it is deleted.
-            Me.dgv.Rows.RemoveAt(currRowIndex)
+            Me.BindingSource.RemoveAt(currRowIndex)
 
             ' Set the last records as current if there are any records (and if necessary)
             If currRowIndex > Me.dgv.Rows.Count - 1 And Me.dgv.Rows.Count > 0 Then
@@ -1234,6 +1234,18 @@ Public Class CollectionDataGridView
         Dim currRowIndex As Integer = Me.dgv.Rows.IndexOf(e.Row)
         Me.Delete(CType(Me.BindingSource(currRowIndex), IDatabaseObject))
     End Sub
+    ''' <summary>
+    ''' Mono's grid deletes the selected rows on the Delete key without raising UserDeletingRow, so
+    ''' the key is taken here and the current row goes through the same handler.
+    ''' </summary>
+    Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
+        If keyData = Keys.Delete AndAlso Me.dgv.Focused AndAlso Me.dgv.AllowUserToDeleteRows AndAlso Me.dgv.CurrentRow IsNot Nothing Then
+            dgv_UserDeletingRow(Me.dgv, New DataGridViewRowCancelEventArgs(Me.dgv.CurrentRow))
+            Return True
+        End If
+        Return MyBase.ProcessCmdKey(msg, keyData)
+    End Function
+
     Private Sub dgv_RowHeightInfoNeeded(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowHeightInfoNeededEventArgs) Handles dgv.RowHeightInfoNeeded
         ' Used to change static data row heights
         If Not Me.dgv.RowTemplate Is Nothing Then

@@ -50,7 +50,7 @@ Public Class DataGridViewNumberTextCell
         ' stored as given.
         If IsNumeric(value) Then
             Return MyBase.SetValue(rowIndex, value)
-        ElseIf (Me.Style.NullValue = value) OrElse (Me.Style.DataSourceNullValue = value) Then
+        ElseIf Object.Equals(Me.Style.NullValue, value) OrElse Object.Equals(Me.Style.DataSourceNullValue, value) Then
             ' When the user clears the cell, the value matches the style's NullValue. It is stored
             ' as DataSourceNullValue so the bound source receives its own empty representation
             ' rather than the display text.

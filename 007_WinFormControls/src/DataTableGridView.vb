@@ -486,6 +486,18 @@ Public Property [ReadOnly]() As Boolean
     End If
   End Sub
 
+  ''' <summary>
+  ''' Mono's grid deletes the selected rows on the Delete key without raising UserDeletingRow, so
+  ''' the key is taken here and the current row goes through the same handler.
+  ''' </summary>
+  Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
+    If keyData = Keys.Delete AndAlso Me.dgv.Focused AndAlso Me.dgv.AllowUserToDeleteRows AndAlso Me.dgv.CurrentRow IsNot Nothing Then
+      dgv_UserDeletingRow(Me.dgv, New DataGridViewRowCancelEventArgs(Me.dgv.CurrentRow))
+      Return True
+    End If
+    Return MyBase.ProcessCmdKey(msg, keyData)
+  End Function
+
   Private Sub dgv_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgv.DoubleClick
     Me.OnDoubleClick(e)
   End Sub

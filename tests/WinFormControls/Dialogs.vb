@@ -24,6 +24,14 @@ Public Module Dialogs
     End Sub
 
     ''' <summary>
+    ''' Clicks the button with the given text in the next message box (MessageBox.Show).
+    ''' </summary>
+    Public Sub AnswerMessageBox(ByVal button As String)
+        AnswerNext(Of Form)(Sub(m) Find(Of Button)(m, Function(b) b.Text.Replace("&", "") = button).PerformClick(),
+                            Function(m) m.GetType().Name = "MessageBoxForm")
+    End Sub
+
+    ''' <summary>
     ''' The first control of type C inside the parent, searched in depth.
     ''' </summary>
     Public Function Find(Of C As Control)(ByVal parent As Control, Optional ByVal predicate As Func(Of C, Boolean) = Nothing) As C
