@@ -72,6 +72,8 @@ Public Class FlatDateTimePicker
     Shared Sub New()
         ' Measured once per process. The 17 above is used only until this runs, and the 2 extra
         ' pixels are added to the measured button width.
+        ' Mono has no user32 combo-box info to measure; the 17 above stays there.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then Return
         DropDownButtonWidth = ComboInfoHelper.GetComboDropDownWidth() + 2
     End Sub
 
@@ -490,6 +492,8 @@ Public Class FlatDateTimePicker
 
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
 
+        ' Mono has no user32 window DC to draw the flat look on, so it paints the picker itself.
+        If (m.Msg = WM_NC_PAINT OrElse m.Msg = WM_PAINT) AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then MyBase.WndProc(m) : Return
         Dim hDC As IntPtr = IntPtr.Zero, gr As Graphics = Nothing
         Select Case m.Msg
             ' The border is drawn here on the window DC and the base is not called, so the default

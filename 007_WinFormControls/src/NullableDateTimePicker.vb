@@ -61,6 +61,8 @@ Partial Public Class NullableDateTimePicker
     Shared Sub New()
         ' This is computed once per process: the width of the native drop-down button plus 2
         ' pixels.
+        ' Mono has no user32 combo-box info to measure; the 17 above stays there.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then Return
         DropDownButtonWidth = ComboInfoHelper.GetComboDropDownWidth() + 2
     End Sub
 
@@ -387,6 +389,8 @@ Partial Public Class NullableDateTimePicker
 
     Protected Overrides Sub WndProc(ByRef m As Message)
 
+        ' Mono has no user32 window DC to draw the flat look on, so it paints the picker itself.
+        If (m.Msg = WM_NC_PAINT OrElse m.Msg = WM_PAINT) AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then MyBase.WndProc(m) : Return
         Dim hdc As IntPtr = IntPtr.Zero
         Dim desktopGraphics As Graphics = Nothing
 
