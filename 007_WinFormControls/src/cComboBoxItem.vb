@@ -1,19 +1,19 @@
 Imports fenvibex.DataTools
 
 ''' <summary>
-''' A list item with an integer value and the text shown for it. Bound lists use
-''' ValueMember "Value" and DisplayMember "Display".
+''' A list item: a value and the text shown for it. Bound lists use ValueMember "Value" and
+''' DisplayMember "Display".
 ''' </summary>
-Public Class cComboBoxItem
-    Private m_Value As Integer
+Public MustInherit Class cComboBoxItemBase(Of T)
+    Private m_Value As T
     Private m_Display As String
 
-    Public Sub New(ByVal value As Integer, ByVal display As String)
+    Protected Sub New(ByVal value As T, ByVal display As String)
         m_Value = value
         m_Display = display
     End Sub
 
-    Public ReadOnly Property Value() As Integer
+    Public ReadOnly Property Value() As T
         Get
             Return m_Value
         End Get
@@ -28,6 +28,17 @@ Public Class cComboBoxItem
     Public Overrides Function ToString() As String
         Return m_Display
     End Function
+End Class
+
+''' <summary>
+''' A list item with an integer value, such as a record's ID.
+''' </summary>
+Public Class cComboBoxItem
+    Inherits cComboBoxItemBase(Of Integer)
+
+    Public Sub New(ByVal value As Integer, ByVal display As String)
+        MyBase.New(value, display)
+    End Sub
 
     ''' <summary>
     ''' One item per row of the query, taking the value and the text from the named columns. The
@@ -44,30 +55,12 @@ Public Class cComboBoxItem
 End Class
 
 ''' <summary>
-''' A list item with a decimal value, such as hours, and the text shown for it.
+''' A list item with a decimal value, such as hours.
 ''' </summary>
 Public Class cComboBoxDecimalItem
-    Private m_Value As Decimal
-    Private m_Display As String
+    Inherits cComboBoxItemBase(Of Decimal)
 
     Public Sub New(ByVal value As Decimal, ByVal display As String)
-        m_Value = value
-        m_Display = display
+        MyBase.New(value, display)
     End Sub
-
-    Public ReadOnly Property Value() As Decimal
-        Get
-            Return m_Value
-        End Get
-    End Property
-
-    Public ReadOnly Property Display() As String
-        Get
-            Return m_Display
-        End Get
-    End Property
-
-    Public Overrides Function ToString() As String
-        Return m_Display
-    End Function
 End Class
