@@ -21,14 +21,15 @@ Public Class ComboTests
                       Using f As New Form, ac As New AutoCompleteComboBox
                           f.Controls.Add(ac)
                           f.Show()
-                          ac.Fill(dc, "SELECT ID, Name FROM " & table & " ORDER BY Name", True, -1, "(none)")
+                          ' The text column is an unnamed expression, as in the login form's user list.
+                          ac.Fill(dc, "SELECT ID, 'Dr ' + Name FROM " & table & " ORDER BY Name", True, -1, "(none)")
 
-                          Assert.Equal({"(none)", "Adams", "Baker"}, ac.Items.Cast(Of Object).Select(Function(i) ac.GetItemText(i)).ToArray())
+                          Assert.Equal({"(none)", "Dr Adams", "Dr Baker"}, ac.Items.Cast(Of Object).Select(Function(i) ac.GetItemText(i)).ToArray())
                           ' frmLogin looks the saved user up as a UInt32.
                           Assert.Equal(2, ac.FindByValue(Convert.ToUInt32(7)))
                           Assert.Equal(-1, ac.FindByValue(99))
                           ac.SelectedValue = 3
-                          Assert.Equal("Adams", ac.Text)
+                          Assert.Equal("Dr Adams", ac.Text)
                           ac.SelectedIndex = 0
                           Assert.Equal(-1, ac.SelectedValue)
 
