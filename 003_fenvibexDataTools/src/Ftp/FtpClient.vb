@@ -518,7 +518,18 @@ Public Class FtpClient
         ' The buffer capacity is passed as its length, so the native call writes at most that many
         ' characters.
         Dim szTransfer As New StringBuilder(11)
-        StrFormatByteSize(sizeInBytes, szTransfer, szTransfer.Capacity)
+        Try
+            StrFormatByteSize(sizeInBytes, szTransfer, szTransfer.Capacity)
+        Catch ex As DllNotFoundException
+            ' No Shlwapi (Mono): bytes, else KB, MB, GB or TB with three significant digits, as Shlwapi writes them.
+            Dim units() As String = {"bytes", "KB", "MB", "GB", "TB"}
+            Dim size As Double = sizeInBytes, u As Integer = 0
+            While size >= 1024 AndAlso u < units.Length - 1
+                size /= 1024
+                u += 1
+            End While
+            Return If(u = 0, sizeInBytes & " bytes", size.ToString(If(size < 10, "0.00", If(size < 100, "0.0", "0"))) & " " & units(u))
+        End Try
         Return szTransfer.ToString
     End Function
 
