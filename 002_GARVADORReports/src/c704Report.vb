@@ -382,7 +382,10 @@ Partial Public Class c704Report
 			RaiseEventStatusBarText("Calculating Demographics...")
 			RaiseEventStatusBarInitProgress(People.Count)
 
-			For Each oConsumer As Consumer In People
+			For ioConsumer As Integer = 0 To People.Count - 1
+				' Consumer is a Structure: the copy is put back at the end so that a cleared
+				' mailing-list flag reaches CreateMailingList.
+				Dim oConsumer As Consumer = People(ioConsumer)
 				Dim oPerson As cPerson = oConsumer.Person
 
 				If oPerson.BecameInactiveDuringPeriod(StartDate, StopDate) Then
@@ -530,6 +533,7 @@ Partial Public Class c704Report
 
 
 				RaiseEventStatusBarIncreaseProgress()
+				People(ioConsumer) = oConsumer
 			Next
 
 			' As with ConsumersServed, the Demographics row joins the table only after every

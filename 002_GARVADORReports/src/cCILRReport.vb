@@ -408,7 +408,10 @@ Public Class cCILRReport
 
             RaiseEventStatusBarText("Calculating Demographics")
             RaiseEventStatusBarInitProgress(Me.People.Count)
-            For Each reportConsumer As cReportBase.Consumer In Me.People
+            For ireportConsumer As Integer = 0 To Me.People.Count - 1
+                ' Consumer is a Structure: the copy is put back at the end so that a cleared
+                ' mailing-list flag reaches CreateMailingList.
+                Dim reportConsumer As cReportBase.Consumer = Me.People(ireportConsumer)
 
                 oConsumer = reportConsumer.Person
 
@@ -587,6 +590,7 @@ Public Class cCILRReport
                 End If
 
                 Me.RaiseEventStatusBarIncreaseProgress()
+                Me.People(ireportConsumer) = reportConsumer
             Next
 
             ' Rows are added only after the loop, so each table ends with a single row that

@@ -527,7 +527,10 @@ Partial Public Class cVESIDReport
             ' Demographics run over People, not over every active person counted above.
             RaiseEventStatusBarInitProgress(People.Count)
 
-            For Each oConsumer As cReportBase.Consumer In People
+            For ioConsumer As Integer = 0 To People.Count - 1
+                ' Consumer is a Structure: the copy is put back at the end so that a cleared
+                ' mailing-list flag reaches CreateMailingList.
+                Dim oConsumer As cReportBase.Consumer = People(ioConsumer)
                 oPerson = oConsumer.Person
 
                 ' -------------------------------------------------------------------------
@@ -668,6 +671,7 @@ Partial Public Class cVESIDReport
                 End If
 
                 RaiseEventStatusBarIncreaseProgress()
+                People(ioConsumer) = oConsumer
             Next
             ' -------------------------------------------------------------------------
             m_dsVESIDDataSet.Tables("PeopleServed").Rows.Add(drPeopleServed)

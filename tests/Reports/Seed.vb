@@ -33,13 +33,14 @@ Public Module Seed
     End Function
 
     ''' <summary>A Consumer History entry: a service given (serviceID &gt; 0) or a history event.</summary>
-    Public Function History(person As cPerson, day As Date, Optional serviceID As Integer = 0, Optional hours As Decimal = 1D, Optional code As Constants.HistoryCodes = Constants.HistoryCodes.GeneralCaseNote, Optional grantID As Integer = 0) As cConsumerHistory
+    Public Function History(person As cPerson, day As Date, Optional serviceID As Integer = 0, Optional hours As Decimal = 1D, Optional code As Constants.HistoryCodes = Constants.HistoryCodes.GeneralCaseNote, Optional grantID As Integer = 0, Optional inactive As Constants.InactiveCodes = 0) As cConsumerHistory
         Dim h As New cConsumerHistory(Dc, False, person.PersonID, 1)
         h.Date = day
         h.HistoryCodeID = code
         h.Hours = hours
         If serviceID > 0 Then h.ServiceID = serviceID
         If grantID > 0 Then h.GrantID = grantID
+        If inactive > 0 Then h.InactiveID = inactive
         Assert.True(h.Add())
         Return h
     End Function

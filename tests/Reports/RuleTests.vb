@@ -1,0 +1,127 @@
+Imports ClosedXML.Excel
+
+' The rules the reports rest on: which services count as given in a period, which arguments
+' choose the people, the mailing list a report leaves behind, and how a failed report ends.
+Public Class RuleTests
+
+    Private Shared Function Period(month As Date) As NameValueCollection
+        Return Args(month, month.AddMonths(1).AddDays(-1))
+    End Function
+
+    <SqlFact>
+    Public Sub AReferralCountsAsRequestedWhileOpenAndAsCompletedWhenItEndsInThePeriod()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"), Constants.ISServiceCodes.Housing)
+        Dim open As cPerson = Seed.Person(Unique("Open"))
+        Seed.Referral(open, svc.ServiceID, month.AddMonths(2), New Dictionary(Of String, Object))
+        Seed.Execute("UPDATE [People-Services-Referrals Junction] SET RequestDate = @p0 WHERE PersonID = @p1", month.AddMonths(-1), open.PersonID)
+        Dim ended As cPerson = Seed.Person(Unique("Ended"))
+        Seed.Referral(ended, svc.ServiceID, month.AddDays(10), New Dictionary(Of String, Object))
+
+        Dim dc As CDataClientBase = App.Value.DataClient
+        Dim count = Function(opt As ReportingFunctions.GetPeopleByServiceOptions) ReportingFunctions.GetDistinctPeopleByServiceCount(dc, month, month.AddMonths(1), Constants.ISServiceCodes.Housing, opt)
+        ' Requested: asked before the period ends and still open (or ended) in it: both people.
+        Assert.Equal(2, count(ReportingFunctions.GetPeopleByServiceOptions.ServicesRequested))
+        ' Completed: ended within the period: only the second.
+        Assert.Equal(1, count(ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted))
+    End Sub
+
+    <SqlFact>
+    Public Sub TheLastDayOfThePeriodCountsAndTheDayAfterDoesNot()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim lastDay As cPerson = Seed.Person(Unique("Last"))
+        Seed.History(lastDay, month.AddMonths(1).AddDays(-1).AddHours(15), svc.ServiceID)
+        Dim dayAfter As cPerson = Seed.Person(Unique("After"))
+        Seed.History(dayAfter, month.AddMonths(1), svc.ServiceID)
+
+        Dim report As New c704Report(App.Value, "704 Report.docx", Period(month))
+        Run(report)
+
+        Assert.Equal("1", Bookmark(report, "SecA3"))
+    End Sub
+
+    <SqlFact>
+    Public Sub ChosenGrantsLimitTheReportToPeopleWithAnIntakeUnderTheFirst()
+        Dim month As Date = FreshMonth()
+        Dim grant As New cGrantCode(App.Value.DataClient)
+        grant.GrantCode = Unique("G")
+        grant.GrantName = grant.GrantCode
+        Assert.True(grant.Add())
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim inGrant As cPerson = Seed.Person(Unique("In"))
+        Seed.History(inGrant, month.AddDays(3), svc.ServiceID)
+        Seed.Execute("INSERT INTO [Intake History] (PersonID, GrantID, StartDate) VALUES (@p0, @p1, @p2)", inGrant.PersonID, grant.GrantID, month.AddMonths(-2))
+        Seed.History(Seed.Person(Unique("Out")), month.AddDays(3), svc.ServiceID)
+
+        Dim args As NameValueCollection = Period(month)
+        args.Set("GrantIDs", grant.GrantID & ",999999")
+        Dim report As New c704Report(App.Value, "704 Report.docx", args)
+        Run(report)
+
+        Assert.Equal("1", Bookmark(report, "SecA3"))
+    End Sub
+
+    <SqlFact>
+    Public Sub AChosenLetterQueuesTheConsumersOfAMailingListReportButNotTheDead()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim reader As cPerson = Seed.Person(Unique("Mail"), details:=Sub(x)
+                                                                         x.Address = "1 Main St"
+                                                                         x.CommFormatID = 1
+                                                                     End Sub)
+        Seed.History(reader, month.AddDays(2), svc.ServiceID)
+        Dim died As cPerson = Seed.Person(Unique("Mail"), Constants.ContactTypes.Inactive, Sub(x)
+                                                                                                  x.Address = "2 Main St"
+                                                                                                  x.CommFormatID = 1
+                                                                                              End Sub)
+        Seed.History(died, month.AddDays(2), svc.ServiceID)
+        Seed.History(died, month.AddDays(5), code:=Constants.HistoryCodes.ConsumerBecomesInactive, inactive:=Constants.InactiveCodes.Died)
+
+        Dim args As NameValueCollection = Period(month)
+        args.Add("LetterID", "5")
+        Run(New c704Report(App.Value, "704 Report.docx", args))
+
+        Dim queued As New DataSet
+        App.Value.DataClient.DataAdapter("SELECT PersonID, LetterID, CommFormatID FROM [Letters Queue]").Fill(queued)
+        Dim rows = queued.Tables(0).Rows.Cast(Of DataRow)().ToList()
+        Assert.Equal({reader.PersonID}, rows.Select(Function(r) CInt(r("PersonID"))).ToArray())
+        Assert.Equal(5, CInt(rows(0)("LetterID")))
+    End Sub
+
+    <SqlFact>
+    Public Sub AReportThatFailsEndsOnceUnsuccessfullyWithItsError()
+        Dim args As New NameValueCollection
+        args.Add("HID", "-1")
+        Dim report As New IandR(App.Value, args)
+        Dim finished As New List(Of ReportFinishedEventArgs)
+        AddHandler report.ReportFinished, Sub(s, e) finished.Add(e)
+
+        report.RunReport(False)
+
+        Dim result As ReportFinishedEventArgs = Assert.Single(finished)
+        Assert.False(result.Success)
+        Assert.False(result.Cancelled)
+        Assert.IsType(Of ArgumentException)(result.Exception)
+    End Sub
+
+    <Fact>
+    Public Sub ATableIsExportedToAWorkbookWithItsColumnNamesOnTop()
+        ' As the I&R log's Export to Excel hands over its grid.
+        Dim dt As New DataTable
+        dt.Columns.Add("Caller")
+        dt.Columns.Add("Hours", GetType(Decimal))
+        dt.Rows.Add("Ada", 0.25D)
+        dt.Rows.Add("Grace", DBNull.Value)
+        Dim file As String = Path.Combine(Path.GetTempPath(), Unique("IRLogSummary") & ".xlsx")
+
+        OfficeAutomation.ExportDataToExcel(dt, file)
+
+        Dim ws As IXLWorksheet = New XLWorkbook(file).Worksheet(1)
+        Assert.Equal("Caller", ws.Cell(1, 1).GetString())
+        Assert.Equal("Hours", ws.Cell(1, 2).GetString())
+        Assert.Equal(0.25D, ws.Cell(2, 2).GetValue(Of Decimal)())
+        Assert.Equal("Grace", ws.Cell(3, 1).GetString())
+        Assert.True(ws.Cell(3, 2).IsEmpty())
+    End Sub
+End Class
