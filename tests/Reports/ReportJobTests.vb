@@ -402,4 +402,28 @@ Public Class ReportJobTests
         again.Load(p.PersonID)
         Assert.Equal(CInt(Constants.ContactTypes.IandR), again.ContactID)
     End Sub
+
+    <SqlFact>
+    Public Sub ScheduledConsumerSummarySavesBesideTheDatabase()
+        ' The /reports switch: the arguments modMain builds, the report saved in the Reports
+        ' folder beside the database, Excel left hidden.
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim last As String = Unique("Sched")
+        Seed.History(Seed.Person(last), month.AddDays(1), svc.ServiceID, 2D)
+        Dim folder As String = Path.Combine(Path.GetDirectoryName(App.Value.AccessPath), "Reports")
+        Directory.CreateDirectory(folder)
+        Dim saved As String = Path.Combine(folder, "Consumer Summary.xls")
+        If File.Exists(saved) Then File.Delete(saved)
+        Dim args As New NameValueCollection
+        args.Add("StartDate", CStr(month))
+        args.Add("StopDate", CStr(month.AddMonths(1).AddDays(-1)))
+        args.Add("CountyID", "0")
+        args.Add("GrantID", "0")
+
+        Run(New cConsumerSummaryReport(App.Value, args, False, False, False, False, True))
+
+        Dim ws As IXLWorksheet = New XLWorkbook(New MemoryStream(File.ReadAllBytes(saved))).Worksheet("Demographics")
+        Assert.Equal(2D, RowWith(ws, last & ", Ada").Cell(24).GetValue(Of Decimal)())
+    End Sub
 End Class
