@@ -105,6 +105,22 @@ Public Class RuleTests
         Assert.IsType(Of ArgumentException)(result.Exception)
     End Sub
 
+    <SqlFact>
+    Public Sub AReportWhoseThreadIsAbortedEndsOnceAsCancelled()
+        ' The Manager's Cancel aborts the report's thread; here it is aborted as the report starts.
+        Dim report As New cServicesReport(App.Value, Period(FreshMonth()))
+        Dim finished As New List(Of ReportFinishedEventArgs)
+        AddHandler report.ReportStarted, Sub() System.Threading.Thread.CurrentThread.Abort()
+        AddHandler report.ReportFinished, Sub(s, e) finished.Add(e)
+        Dim t As New System.Threading.Thread(New System.Threading.ParameterizedThreadStart(AddressOf report.RunReport))
+        t.Start(True)
+        Assert.True(t.Join(TimeSpan.FromMinutes(1)))
+
+        Dim result As ReportFinishedEventArgs = Assert.Single(finished)
+        Assert.False(result.Success)
+        Assert.True(result.Cancelled)
+    End Sub
+
     <Fact>
     Public Sub ATableIsExportedToAWorkbookWithItsColumnNamesOnTop()
         ' As the I&R log's Export to Excel hands over its grid.
