@@ -390,9 +390,11 @@ Public Class ReportJobTests
     End Sub
 
     <SqlFact>
-    Public Sub QCReportRepairsAPersonWithoutAContactType()
+    Public Sub QCReportRepairsAPersonWithoutAContactTypeAndDropsHistoryWithoutAPerson()
         Dim p As cPerson = Seed.Person(Unique("Qc"))
         Seed.Execute("UPDATE People SET ContactID = NULL WHERE PersonID = @p0", p.PersonID)
+        Dim orphan As String = Unique("Orphan")
+        Seed.Execute("INSERT INTO [Consumer History] (PersonID, Notes, Date) VALUES (NULL, @p0, @p1)", orphan, Date.Now)
 
         Using AnswerMessageBoxes()
             Run(New cQCReport(App.Value, Period(FreshMonth())))
@@ -401,6 +403,8 @@ Public Class ReportJobTests
         Dim again As New cPerson(App.Value.DataClient, False)
         again.Load(p.PersonID)
         Assert.Equal(CInt(Constants.ContactTypes.IandR), again.ContactID)
+        Dim left As Object = App.Value.DataClient.ExecuteScalar("SELECT COUNT(*) FROM [Consumer History] WHERE PersonID IS NULL")
+        Assert.Equal(0, CInt(left))
     End Sub
 
     <SqlFact>
