@@ -47,7 +47,7 @@ namespace SqlServerStandIn
 
         public Session()
         {
-            conn = Open(FilePath);
+            lock (DbLock) conn = Open(FilePath);
             Exec("ATTACH DATABASE ':memory:' AS INFORMATION_SCHEMA");
             Exec("CREATE TABLE INFORMATION_SCHEMA.TABLES (TABLE_CATALOG nvarchar(128) COLLATE NOCASE, TABLE_SCHEMA nvarchar(128) COLLATE NOCASE, TABLE_NAME nvarchar(128) COLLATE NOCASE, TABLE_TYPE varchar(10) COLLATE NOCASE)");
             Exec("CREATE TABLE INFORMATION_SCHEMA.COLUMNS (TABLE_CATALOG nvarchar(128) COLLATE NOCASE, TABLE_SCHEMA nvarchar(128) COLLATE NOCASE, TABLE_NAME nvarchar(128) COLLATE NOCASE, COLUMN_NAME nvarchar(128) COLLATE NOCASE, ORDINAL_POSITION int, COLUMN_DEFAULT nvarchar(4000), IS_NULLABLE varchar(3), DATA_TYPE nvarchar(128), CHARACTER_MAXIMUM_LENGTH int, CHARACTER_OCTET_LENGTH int, NUMERIC_PRECISION tinyint, NUMERIC_PRECISION_RADIX smallint, NUMERIC_SCALE int, DATETIME_PRECISION smallint, CHARACTER_SET_CATALOG nvarchar(128), CHARACTER_SET_SCHEMA nvarchar(128), CHARACTER_SET_NAME nvarchar(128), COLLATION_CATALOG nvarchar(128), COLLATION_SCHEMA nvarchar(128), COLLATION_NAME nvarchar(128), DOMAIN_CATALOG nvarchar(128), DOMAIN_SCHEMA nvarchar(128), DOMAIN_NAME nvarchar(128))");
@@ -55,41 +55,65 @@ namespace SqlServerStandIn
 
         static Session() { SqliteFunction.RegisterFunction(typeof(StrFunction)); }
 
+        // WAL: readers go on while one connection holds a transaction
         static SqliteConnection Open(string path)
         {
-            var c = new SqliteConnection("Data Source=" + path + ";Version=3;");
+            var c = new SqliteConnection("Data Source=" + path + ";Version=3;Default Timeout=0;Journal Mode=WAL;");
             c.Open();
             return c;
         }
 
-        void Exec(string sql) { using (var cmd = conn.CreateCommand()) { cmd.CommandText = sql; cmd.ExecuteNonQuery(); } }
+        // CommandTimeout 0: a locked file fails at once here, and Locked() tries again outside the lock
+        void Exec(string sql) { using (var cmd = conn.CreateCommand()) { cmd.CommandText = sql; cmd.CommandTimeout = 0; cmd.ExecuteNonQuery(); } }
 
-        public void Dispose() { try { conn.Dispose(); } catch { } }
+        public void Dispose()
+        {
+            lock (DbLock)
+            {
+                try { conn.Dispose(); } catch { }
+                InTransaction = false;
+                if (owner == this) owner = null;
+                Monitor.PulseAll(DbLock);
+            }
+        }
 
-        // Runs f under the shared lock; while another connection holds SQLite's write lock, the lock is
-        // let go between tries so that connection can finish its transaction.
-        T Locked<T>(Func<T> f)
+        // Statements run one at a time under the shared lock. A client transaction owns the file until
+        // it ends: other connections may read meanwhile (WAL), but their writes wait for it.
+        static Session owner;
+
+        T Locked<T>(bool write, Func<T> f)
         {
             var until = DateTime.UtcNow.AddSeconds(30);
-            while (true)
+            lock (DbLock)
             {
-                lock (DbLock)
+                while (true)
                 {
-                    try { return f(); }
-                    catch (SqliteException e) when ((e.ErrorCode == SQLiteErrorCode.Busy || e.ErrorCode == SQLiteErrorCode.Locked) && DateTime.UtcNow < until) { }
+                    if (!write || owner == null || owner == this)
+                    {
+                        try { return f(); }
+                        catch (SqliteException e) when ((e.ErrorCode == SQLiteErrorCode.Busy || e.ErrorCode == SQLiteErrorCode.Locked) && DateTime.UtcNow < until) { }
+                        finally
+                        {
+                            if (owner == this && !InTransaction) owner = null;
+                            if (owner == null && InTransaction) owner = this;
+                            Monitor.PulseAll(DbLock);
+                        }
+                    }
+                    var left = until - DateTime.UtcNow;
+                    if (left <= TimeSpan.Zero) throw new SqlError(1222, "Lock request time out period exceeded.");
+                    Monitor.Wait(DbLock, left < TimeSpan.FromMilliseconds(50) ? left : TimeSpan.FromMilliseconds(50));
                 }
-                Thread.Sleep(20);
             }
         }
 
         // ---------- transactions (TDS transaction-manager requests) ----------
-        public void Begin() { Locked(() => { Exec("BEGIN IMMEDIATE"); InTransaction = true; return 0; }); }
-        public void Commit() { NeedTran(); Locked(() => { Exec("COMMIT"); InTransaction = false; return 0; }); }
-        public void Save(string name) { NeedTran(); Locked(() => { Exec("SAVEPOINT " + Quote(name)); return 0; }); }
+        public void Begin() { Locked(true, () => { Exec("BEGIN IMMEDIATE"); InTransaction = true; return 0; }); }
+        public void Commit() { NeedTran(); Locked(true, () => { Exec("COMMIT"); InTransaction = false; return 0; }); }
+        public void Save(string name) { NeedTran(); Locked(true, () => { Exec("SAVEPOINT " + Quote(name)); return 0; }); }
         public void Rollback(string name)
         {
             NeedTran();
-            Locked(() =>
+            Locked(true, () =>
             {
                 if (string.IsNullOrEmpty(name)) { Exec("ROLLBACK"); InTransaction = false; }
                 else Exec("ROLLBACK TO " + Quote(name));
@@ -97,7 +121,7 @@ namespace SqlServerStandIn
             });
         }
         void NeedTran() { if (!InTransaction) throw new SqlError(3903, "The ROLLBACK/COMMIT request has no corresponding BEGIN TRANSACTION."); }
-        public void Reset() { if (InTransaction) { try { Locked(() => { Exec("ROLLBACK"); return 0; }); } catch { } InTransaction = false; } }
+        public void Reset() { if (InTransaction) { try { Locked(true, () => { Exec("ROLLBACK"); InTransaction = false; return 0; }); } catch { } } }
         static string Quote(string name) { return "\"" + name.Replace("\"", "\"\"") + "\""; }
 
         // ---------- statements ----------
@@ -108,7 +132,7 @@ namespace SqlServerStandIn
             {
                 string first = FirstWord(stmt);
                 if (first == "SET" || first == "USE" || first == "GO" || first == "PRINT") { results.Add(new Result()); continue; }
-                results.Add(Locked(() => RunOne(stmt, first, parameters)));
+                results.Add(Locked(first != "SELECT", () => RunOne(stmt, first, parameters)));
             }
             if (results.Count == 0) results.Add(new Result());
             return results;
@@ -339,12 +363,7 @@ namespace SqlServerStandIn
 
         public static void LoadBitColumns()
         {
-            // WAL (kept in the file): readers go on while one connection holds a transaction
-            using (var c = Open(FilePath))
-            {
-                using (var cmd = c.CreateCommand()) { cmd.CommandText = "PRAGMA journal_mode=WAL"; cmd.ExecuteNonQuery(); }
-                Ddl.LoadBitColumns(c);
-            }
+            using (var c = Open(FilePath)) Ddl.LoadBitColumns(c);
         }
     }
 
