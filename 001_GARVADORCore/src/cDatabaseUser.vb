@@ -94,7 +94,7 @@ Public Class cDatabaseUser
 	''' Hashes the ToString text, so two objects with the same field values hash alike. Only fields
 	''' listed in ToString take part in the change check in Update.
 	''' </summary>
-	Public Overloads Function GetHashCode() As Integer
+	Public Overloads Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
 		Return ToString.GetHashCode
 	End Function
 
@@ -534,9 +534,14 @@ Public Class cDatabaseUser
 
 			sUserName = New [String](" "c, 100)
 			Dim lSize As Int32 = 100
-			GetUserName(sUserName, lSize)
-			' If the buffer holds no null character, IndexOf returns -1 and Substring throws.
-			m_sUserName = sUserName.Substring(0, sUserName.IndexOf(Microsoft.VisualBasic.ChrW(0)))
+			Try
+				GetUserName(sUserName, lSize)
+				' If the buffer holds no null character, IndexOf returns -1 and Substring throws.
+				m_sUserName = sUserName.Substring(0, sUserName.IndexOf(Microsoft.VisualBasic.ChrW(0)))
+			Catch ex As Exception When TypeOf ex Is DllNotFoundException OrElse TypeOf ex Is EntryPointNotFoundException OrElse TypeOf ex Is Runtime.InteropServices.MarshalDirectiveException
+				' No advapi32 here (Mono off Windows): the platform's own login name.
+				m_sUserName = Environment.UserName
+			End Try
 			If m_sUserName <> "" Then
 				bRetVal = True
 			End If
@@ -572,7 +577,7 @@ Public Class cDatabaseUser
 	''' Returns False and leaves the fields as they were when no row matches. Null columns are
 	''' skipped, so earlier values survive unless Clear ran first.
 	''' </summary>
-	Public Function Load(ByVal _UserID As Int32) As Boolean
+	Public Function Load(ByVal _UserID As Int32) As Boolean Implements IDatabaseObject.Load
 		Dim bRetVal As Boolean = False
 
 		Dim sSQL As String
@@ -698,7 +703,7 @@ Public Class cDatabaseUser
 		Return bRetVal
 	End Function
 
-	Public Overrides Function ToString() As String
+	Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
 		Dim sInfo As String
 
 		sInfo = "GARVADOR.Core::cDatabaseUser" & Environment.NewLine & _
@@ -727,7 +732,7 @@ Public Class cDatabaseUser
 		Return sInfo
 	End Function
 
-	Public Sub Clear()
+	Public Sub Clear() Implements IDatabaseObject.Clear
 		If (m_UpdateHash.Count > 0) Then
 			m_UpdateHash.Clear()
 		End If
@@ -763,7 +768,7 @@ Public Class cDatabaseUser
 	''' Returns False with no database call when nothing has changed. Passing False skips the
 	''' concurrency check.
 	''' </summary>
-	Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean
+	Public Function Update(Optional ByVal CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
 		Dim bRetVal As Boolean = False
 
 		Dim cNewLoad As cDatabaseUser
@@ -831,7 +836,7 @@ Public Class cDatabaseUser
 		Return bRetVal
 	End Function
 
-	Public Function Delete() As Boolean
+	Public Function Delete() As Boolean Implements IDatabaseObject.Delete
 		'NOTE:  We shouldn't need to delete users.  We should just inactivate them.
 		Dim bRetVal As Boolean = False
 
@@ -852,7 +857,7 @@ Public Class cDatabaseUser
 		Return bRetVal
 	End Function
 
-	Public Function Add() As Boolean
+	Public Function Add() As Boolean Implements IDatabaseObject.Add
 		Dim bRetVal As Boolean = False
 
 		Dim sSQL As String
