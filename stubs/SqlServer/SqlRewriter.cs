@@ -229,7 +229,7 @@ namespace SqlServerStandIn
                 if (p < 0 || q >= l.Count || l[q].Kind != K.Num || l[q].Text != "1") continue;
                 if (!(l[p].Kind == K.Word || l[p].Kind == K.Brk)) continue;
                 string name = l[p].Text.Trim('[', ']').ToLowerInvariant();
-                if (!BitColumns.Contains(name)) continue;
+                if (!BitColumns.Contains(name) || InSetClause(l, p)) continue;
                 l[i] = new Node(K.Op, l[i].IsOp("=") ? "<>" : "=");
                 l[q] = new Node(K.Num, "0");
             }
@@ -260,8 +260,9 @@ namespace SqlServerStandIn
                 if (n == null) continue;
                 int end = q;
                 int r = Next(l, q);
-                if (r < l.Count && l[r].IsWord("percent")) end = r;
+                if (r < l.Count && l[r].IsWord("percent")) { end = r; if (n == "100") n = null; }
                 l.RemoveRange(i, end - i + 1);
+                if (n == null) continue;
                 // the LIMIT goes at the end of this SELECT: before a UNION at this level, else at the end
                 int at = l.Count;
                 for (int j = i; j < l.Count; j++) if (l[j].IsWord("union") || l[j].IsWord("except") || l[j].IsWord("intersect")) { at = j; break; }
@@ -269,6 +270,18 @@ namespace SqlServerStandIn
                 l.Insert(at, new Node(K.Word, " LIMIT " + n));
             }
             return l;
+        }
+
+        // true when index p stands in the SET list of an UPDATE (an assignment, not a comparison)
+        static bool InSetClause(List<Node> l, int p)
+        {
+            for (int j = p - 1; j >= 0; j--)
+            {
+                if (l[j].Kind != K.Word) continue;
+                if (l[j].IsWord("set")) return true;
+                if (l[j].IsWord("where") || l[j].IsWord("on") || l[j].IsWord("having") || l[j].IsWord("when") || l[j].IsWord("select")) return false;
+            }
+            return false;
         }
 
         static bool IsSetOp(List<Node> l, int p)
