@@ -51,6 +51,8 @@ namespace SqlServerStandIn
             Exec("ATTACH DATABASE ':memory:' AS INFORMATION_SCHEMA");
             Exec("CREATE TABLE INFORMATION_SCHEMA.TABLES (TABLE_CATALOG nvarchar(128) COLLATE NOCASE, TABLE_SCHEMA nvarchar(128) COLLATE NOCASE, TABLE_NAME nvarchar(128) COLLATE NOCASE, TABLE_TYPE varchar(10) COLLATE NOCASE)");
             Exec("CREATE TABLE INFORMATION_SCHEMA.COLUMNS (TABLE_CATALOG nvarchar(128) COLLATE NOCASE, TABLE_SCHEMA nvarchar(128) COLLATE NOCASE, TABLE_NAME nvarchar(128) COLLATE NOCASE, COLUMN_NAME nvarchar(128) COLLATE NOCASE, ORDINAL_POSITION int, COLUMN_DEFAULT nvarchar(4000), IS_NULLABLE varchar(3), DATA_TYPE nvarchar(128), CHARACTER_MAXIMUM_LENGTH int, CHARACTER_OCTET_LENGTH int, NUMERIC_PRECISION tinyint, NUMERIC_PRECISION_RADIX smallint, NUMERIC_SCALE int, DATETIME_PRECISION smallint, CHARACTER_SET_CATALOG nvarchar(128), CHARACTER_SET_SCHEMA nvarchar(128), CHARACTER_SET_NAME nvarchar(128), COLLATION_CATALOG nvarchar(128), COLLATION_SCHEMA nvarchar(128), COLLATION_NAME nvarchar(128), DOMAIN_CATALOG nvarchar(128), DOMAIN_SCHEMA nvarchar(128), DOMAIN_NAME nvarchar(128))");
+            Exec("CREATE TABLE INFORMATION_SCHEMA.TABLE_CONSTRAINTS (CONSTRAINT_CATALOG nvarchar(128) COLLATE NOCASE, CONSTRAINT_SCHEMA nvarchar(128) COLLATE NOCASE, CONSTRAINT_NAME nvarchar(128) COLLATE NOCASE, TABLE_CATALOG nvarchar(128) COLLATE NOCASE, TABLE_SCHEMA nvarchar(128) COLLATE NOCASE, TABLE_NAME nvarchar(128) COLLATE NOCASE, CONSTRAINT_TYPE varchar(11) COLLATE NOCASE, IS_DEFERRABLE varchar(2), INITIALLY_DEFERRED varchar(2))");
+            Exec("CREATE TABLE INFORMATION_SCHEMA.KEY_COLUMN_USAGE (CONSTRAINT_CATALOG nvarchar(128) COLLATE NOCASE, CONSTRAINT_SCHEMA nvarchar(128) COLLATE NOCASE, CONSTRAINT_NAME nvarchar(128) COLLATE NOCASE, TABLE_CATALOG nvarchar(128) COLLATE NOCASE, TABLE_SCHEMA nvarchar(128) COLLATE NOCASE, TABLE_NAME nvarchar(128) COLLATE NOCASE, COLUMN_NAME nvarchar(128) COLLATE NOCASE, ORDINAL_POSITION int)");
         }
 
         static Session() { SqliteFunction.RegisterFunction(typeof(StrFunction)); }
@@ -282,6 +284,8 @@ namespace SqlServerStandIn
         {
             Exec("DELETE FROM INFORMATION_SCHEMA.TABLES");
             Exec("DELETE FROM INFORMATION_SCHEMA.COLUMNS");
+            Exec("DELETE FROM INFORMATION_SCHEMA.TABLE_CONSTRAINTS");
+            Exec("DELETE FROM INFORMATION_SCHEMA.KEY_COLUMN_USAGE");
             var tables = new List<KeyValuePair<string, string>>();
             using (var cmd = conn.CreateCommand())
             {
@@ -294,10 +298,16 @@ namespace SqlServerStandIn
                 var cols = new List<object[]>();
                 using (var cmd = conn.CreateCommand())
                 {
-                    cmd.CommandText = "SELECT cid, name, type, \"notnull\", dflt_value FROM pragma_table_info(@t)";
+                    cmd.CommandText = "SELECT cid, name, type, \"notnull\", dflt_value, pk FROM pragma_table_info(@t)";
                     cmd.Parameters.Add(new SqliteParameter("@t", t.Key));
-                    using (var r = cmd.ExecuteReader()) while (r.Read()) cols.Add(new object[] { r.GetValue(0), r.GetValue(1), r.GetValue(2), r.GetValue(3), r.GetValue(4) });
+                    using (var r = cmd.ExecuteReader()) while (r.Read()) cols.Add(new object[] { r.GetValue(0), r.GetValue(1), r.GetValue(2), r.GetValue(3), r.GetValue(4), r.GetValue(5) });
                 }
+                // the primary key, as PK_<table>
+                string pk = "PK_" + t.Key;
+                var keys = cols.Where(x => System.Convert.ToInt64(x[5]) > 0).OrderBy(x => System.Convert.ToInt64(x[5])).ToList();
+                if (keys.Count > 0) Insert("INSERT INTO INFORMATION_SCHEMA.TABLE_CONSTRAINTS VALUES (@c, 'dbo', @n, @c, 'dbo', @t, 'PRIMARY KEY', 'NO', 'NO')", "@c", Catalog, "@n", pk, "@t", t.Key);
+                foreach (var col in keys)
+                    Insert("INSERT INTO INFORMATION_SCHEMA.KEY_COLUMN_USAGE VALUES (@c, 'dbo', @n, @c, 'dbo', @t, @col, @o)", "@c", Catalog, "@n", pk, "@t", t.Key, "@col", col[1], "@o", col[5]);
                 foreach (var col in cols)
                 {
                     string type = System.Convert.ToString(col[2]).Trim();
