@@ -65,7 +65,7 @@ namespace SqlServerStandIn
             return c;
         }
 
-        // CommandTimeout 0: a locked file fails at once here, and Locked() tries again outside the lock
+        // CommandTimeout 0: a locked file fails at once here, and Locked() tries again after a short wait
         void Exec(string sql) { using (var cmd = conn.CreateCommand()) { cmd.CommandText = sql; cmd.CommandTimeout = 0; cmd.ExecuteNonQuery(); } }
 
         public void Dispose()
@@ -117,8 +117,16 @@ namespace SqlServerStandIn
             NeedTran();
             Locked(true, () =>
             {
-                if (string.IsNullOrEmpty(name)) { Exec("ROLLBACK"); InTransaction = false; }
-                else Exec("ROLLBACK TO " + Quote(name));
+                try
+                {
+                    if (string.IsNullOrEmpty(name)) { Exec("ROLLBACK"); InTransaction = false; }
+                    else Exec("ROLLBACK TO " + Quote(name));
+                }
+                catch (SqliteException e) when (e.Message.Contains("no transaction is active"))
+                {
+                    InTransaction = false;
+                    throw new SqlError(3903, "The ROLLBACK TRANSACTION request has no corresponding BEGIN TRANSACTION.");
+                }
                 return 0;
             });
         }
