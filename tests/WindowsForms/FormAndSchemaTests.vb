@@ -1,7 +1,8 @@
 Imports fenvibex.DataTools
 Imports GARVADOR.WindowsForms
 
-' The base form every screen inherits, and UpdateDb's structure upgrades on the SQL Server path.
+' The base form every screen inherits, the spell check through Word, and UpdateDb's structure
+' upgrades on the SQL Server path.
 Public Class FormAndSchemaTests
 
     Private Class SizedForm
@@ -47,6 +48,16 @@ Public Class FormAndSchemaTests
 
         Assert.Equal(New Size(500, 400), restored)
         Assert.Equal(New Size(520, 410), saved)
+    End Sub
+
+    <Fact>
+    Public Sub SpellCheckReturnsTheTextWordCorrected()
+        Dim app As cApp = TestApp.NewApp()
+        Dim result As String = Nothing
+
+        TestApp.WithWindows(Sub() result = app.SpellCheck("We recieved the letter"))
+
+        Assert.Equal("We received the letter", result)
     End Sub
 
     Private Shared Function Count(ByVal sql As String) As Integer
