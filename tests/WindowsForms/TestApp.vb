@@ -85,7 +85,14 @@ Public Module TestApp
             End Sub)
         t.SetApartmentState(ApartmentState.STA)
         t.Start()
-        If Not t.Join(60000) Then Throw New TimeoutException("A window stayed open: " & String.Join(", ", captions))
+        If Not t.Join(30000) Then
+            ' Closes what stayed open, so that the next test's windows open on a free display.
+            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                f.BeginInvoke(New Action(AddressOf f.Close))
+            Next
+            t.Join(10000)
+            Throw New TimeoutException("A window stayed open: " & String.Join(", ", captions))
+        End If
         If failure IsNot Nothing Then Throw New Exception("Failed on the UI thread", failure)
         Return captions
     End Function
