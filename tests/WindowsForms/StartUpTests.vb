@@ -24,6 +24,24 @@ Public Class StartUpTests
     End Sub
 
     <SqlFact>
+    Public Sub GetValuesAddsTheAnonymousContactWhenMissing()
+        Dim dc As CDataClient = StandIn.NewClient()
+        dc.ExecuteNonQuery("DELETE FROM People WHERE FirstName = 'Contact' AND LastName = 'Anonymous'")
+        Dim app As cApp = TestApp.StandInApp()
+        app.GetSettings()
+
+        Assert.True(app.SetupDataClient(Nothing, 0, False, True))
+
+        Using r As IDataReader = dc.ExecuteReader("SELECT ContactID, Gender, EthnicID FROM People WHERE FirstName = 'Contact' AND LastName = 'Anonymous' AND PersonID = " & app.AnonPersonID)
+            Assert.True(r.Read())
+            Assert.Equal(10, CInt(r(0)))
+            Assert.Equal(3, CInt(r(1)))
+            ' The empty ethnic code is stored as Null.
+            Assert.True(r.IsDBNull(2))
+        End Using
+    End Sub
+
+    <SqlFact>
     Public Sub CheckUserRefusesAUserBelowTheMinimumLevel()
         Dim app As cApp = TestApp.StandInApp()
         Dim result As Boolean = True
