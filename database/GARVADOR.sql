@@ -116,6 +116,7 @@ INSERT INTO [Database Users] ([UserName], [FirstName], [LastName], [Initials], [
 -- StateServiceCode must be set and not 1 for cApp's first I&R lookup to match.
 INSERT INTO [Services] ([ServiceID], [Service], [ISServiceCode], [StateServiceCode], [Active]) VALUES (1, 'Information and Referral', 8, 8, 1);
 INSERT INTO [People] ([FirstName], [LastName], [ContactID], [UserID], [Gender], [Notes], [CommFormatID], [EZFlag], [Severe], [Hispanic], [Veteran], [Voter], [EmployedFlag], [ILPCheck], [ILPWaiver], [EnglishP], [rNew], [rChange], [EstimatedDOB], [cHomeless]) VALUES ('Contact', 'Anonymous', 10, 1, 3, 'Do not delete this record.', 1, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0);
+-- Washington (47), named in UpdateDb's comments, takes none of the state-specific paths (5, 22, 34, 41).
 INSERT INTO [Site Profile] ([CenterName], [StateID]) VALUES ('Independent Living Center', 47);
 INSERT INTO [SiteID] ([SiteID], [Version]) VALUES (1, '4.0');
 INSERT INTO [Access Categories] ([AccessCode], [Description]) VALUES (1, 'Assistive Technology');
