@@ -15,9 +15,9 @@ Public Class CILRTests
         Run(report)
 
         Dim book As XLWorkbook = Workbook(report)
-        ' Row 7 of each sheet holds the figures of the period.
-        Assert.Equal(3, book.Worksheet("Consumers Served").Cell(7, 4).GetValue(Of Integer)())
-        Assert.Equal(2, book.Worksheet("Gender").Cell(7, 2).GetValue(Of Integer)())
-        Assert.Equal(1, book.Worksheet("Gender").Cell(7, 3).GetValue(Of Integer)())
+        ' Row 9 of each sheet holds the figures of the period.
+        Assert.Equal(3, book.Worksheet("Consumers Served").Cell(9, 4).GetValue(Of Integer)())
+        Assert.Equal(2, book.Worksheet("Gender").Cell(9, 2).GetValue(Of Integer)())
+        Assert.Equal(1, book.Worksheet("Gender").Cell(9, 3).GetValue(Of Integer)())
     End Sub
 End Class

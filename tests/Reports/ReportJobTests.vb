@@ -430,4 +430,25 @@ Public Class ReportJobTests
         Dim ws As IXLWorksheet = New XLWorkbook(New MemoryStream(File.ReadAllBytes(saved))).Worksheet("Demographics")
         Assert.Equal(2D, RowWith(ws, last & ", Ada").Cell(24).GetValue(Of Decimal)())
     End Sub
+
+    <SqlFact>
+    Public Sub MIDataCompilationCountsDemographicsAndSendsThemToTheCentralDatabase()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Seed.History(Seed.Person(Unique("Mi"), details:=Sub(x) x.Gender = Constants.Gender.Female), month.AddDays(2), svc.ServiceID)
+        Seed.History(Seed.Person(Unique("Mi"), Constants.ContactTypes.IandR, Sub(x) x.Gender = Constants.Gender.Male), month.AddDays(3), svc.ServiceID)
+
+        Dim report As New cMIDataCompilation(App.Value, Period(month))
+        ' The report asks whether to send its figures; the answer is Yes.
+        Using AnswerMessageBoxes()
+            Run(report)
+        End Using
+
+        Dim demo As DataRow = report.DataSet.Tables("Demographics").Rows(0)
+        Assert.Equal(1, CInt(demo("PartConsumers_IndividualServices")))
+        Assert.Equal(1, CInt(demo("PartConsumers_OtherConsumers")))
+        Assert.Equal(1, CInt(demo("Gender_Female")))
+        Dim sent As Object = App.Value.DataClient.ExecuteScalar("SELECT COUNT(*) FROM ReportHistory WHERE ReportTypeID = 8 AND ReportStartDate = " & App.Value.DataClient.FormatDate(month, False))
+        Assert.Equal(1, CInt(sent))
+    End Sub
 End Class
