@@ -1,13 +1,16 @@
 Imports GARVADOR.Core
-Imports fenvibex.DataTools
 
 ''' <summary>
-''' One Information and Referral record (ReportArgs "HID", from the I&amp;R log's detail window)
-''' written to a new Word document: the caller, the request and where it was referred.
+''' One information and referral record (report argument "HID") typed into a copy of the IandR.doc
+''' template in Word: the person, the request and whom it was referred to. IRLog's detail form
+''' exports its record through this report.
 ''' </summary>
-<CLSCompliant(False)> _
 Public Class IandR
     Inherits cReportBase
+
+    Public Sub New(ByVal _oApp As IApplication, ByVal _oReportArgs As System.Collections.Specialized.NameValueCollection)
+        MyBase.New(_oApp, _oReportArgs)
+    End Sub
 
     Public Overrides ReadOnly Property MailingListSupported() As Boolean
         Get
@@ -15,43 +18,66 @@ Public Class IandR
         End Get
     End Property
 
-    Public Sub New(ByVal _oApp As IApplication, ByVal _oReportArgs As Specialized.NameValueCollection)
-        MyBase.New(_oApp, _oReportArgs)
-    End Sub
-
     Protected Overrides Sub DoReport()
-        Dim oReferral As New cServiceReferral(m_oApp.DataClient, m_oApp.IsReplica)
-        If Not oReferral.Load(CInt(m_oReportArgs.Get("HID"))) Then
-            Throw New ArgumentException("No Information and Referral record has the HID " & m_oReportArgs.Get("HID") & ".")
+        Dim oIandR As New cServiceReferral(m_oApp.DataClient, m_oApp.IsReplica)
+        If Not oIandR.Load(CType(m_oReportArgs.Get("HID"), Integer)) Then
+            Throw New Exception("The I&R record " & m_oReportArgs.Get("HID") & " was not found.")
         End If
         Dim oPerson As New cPerson(m_oApp.DataClient, m_oApp.IsReplica)
-        oPerson.Load(oReferral.PersonID)
+        oPerson.Load(oIandR.PersonID)
 
-        Dim text As New System.Text.StringBuilder
-        text.Append("Information and Referral" & vbCr & vbCr)
-        text.Append("Name:" & vbTab & oPerson.FirstName & " " & oPerson.LastName & vbCr)
-        text.Append("Address:" & vbTab & oPerson.Address & vbCr)
-        text.Append(vbTab & oPerson.City & " " & oPerson.ZipCode & vbCr)
-        text.Append("Phone:" & vbTab & StringFormatting.PhoneNumber(oPerson.HomePhone) & vbCr)
-        text.Append("Email:" & vbTab & oPerson.Email & vbCr & vbCr)
-        text.Append("Requested:" & vbTab & oReferral.RequestDate.ToString("g") & vbCr)
-        text.Append("Service:" & vbTab & oReferral.Service & vbCr)
-        text.Append("Hours:" & vbTab & oReferral.Hours.ToString("0.00") & vbCr)
-        text.Append("Notes:" & vbTab & oReferral.Notes & vbCr & vbCr)
-        text.Append("Referred to staff:" & vbCr)
-        For Each dr As DataRow In oReferral.ReferredToStaff.Rows
-            text.Append(vbTab & cDatabaseUser.GetName(m_oApp.DataClient, CInt(dr("PersonID")), False) & vbCr)
+        ' The primary referral first, then the additional staff referrals.
+        Dim staff As New List(Of String)
+        If oIandR.ReferralID <> 0 Then staff.Add(oIandR.ReferredToName)
+        For Each row As DataRow In oIandR.ReferredToStaff.Rows
+            staff.Add(cDatabaseUser.GetName(m_oApp.DataClient, CInt(row("PersonID"))))
         Next
-        text.Append("Referred to organizations:" & vbCr)
-        For Each dr As DataRow In oReferral.ReferredToOrgs.Rows
-            Dim oOrg As New cOrganization(m_oApp.DataClient, m_oApp.IsReplica)
-            If oOrg.Load(CInt(dr("OrganizationID"))) Then text.Append(vbTab & oOrg.OrgName & vbCr)
+        Dim orgs As New List(Of String)
+        For Each row As DataRow In oIandR.ReferredToOrgs.Rows
+            orgs.Add(cOrganization.GetName(m_oApp.DataClient, CInt(row("OrganizationID"))))
         Next
 
-        WordApp = CreateObject("Word.Application")
-        WordApp.Documents.Add()
-        WordApp.Selection.TypeText(text.ToString())
-        WordApp.Visible = True
+        Me.RaiseEventReportStatusMessage("Creating Report")
+        Dim sFile As String = Me.CreateTemplateCopy("IandR.doc", Nothing, True)
+        Me.WordApp = CreateObject("Word.Application")
+
+        ' As in the other Word reports: from Office 2013 on, reading mode is turned off before the
+        ' read-only copy opens.
+        Dim useReadingMode As Decimal = 0
+        Dim accessVersion As Object = AccessInterop.GetAccessVersionNumber(AccessInterop.GetAccessClassName)
+        If Not IsNothing(accessVersion) AndAlso Not IsDBNull(accessVersion) AndAlso IsNumeric(accessVersion) Then
+            useReadingMode = CType(accessVersion, Decimal)
+        End If
+        If (useReadingMode > 14) Then
+            Me.WordApp.Application.Options.AllowReadingMode = False
+        End If
+
+        Me.WordApp.Documents.Open(sFile)
+
+        TypeAtBookmark("Name", oPerson.FullName)
+        TypeAtBookmark("Address", Trim(oPerson.Address & " " & oPerson.Address2))
+        TypeAtBookmark("CityStateZip", oPerson.CityStateZip)
+        TypeAtBookmark("HomePhone", oPerson.HomePhone)
+        TypeAtBookmark("CellPhone", oPerson.CellPhone)
+        TypeAtBookmark("Email", oPerson.Email)
+        TypeAtBookmark("RequestDate", oIandR.RequestDate.ToString("g"))
+        TypeAtBookmark("Service", oIandR.Service)
+        TypeAtBookmark("ReferralSource", oIandR.ReferralSource)
+        TypeAtBookmark("FromOrganization", oIandR.FromOrganization)
+        TypeAtBookmark("ReferredToStaff", String.Join(", ", staff))
+        TypeAtBookmark("ReferredToOrgs", String.Join(", ", orgs))
+        TypeAtBookmark("Hours", oIandR.Hours.ToString("0.00"))
+        TypeAtBookmark("Staff", cDatabaseUser.GetName(m_oApp.DataClient, oIandR.UserID))
+        TypeAtBookmark("Notes", oIandR.Notes)
+
+        ' Word is shown only after every value has been typed.
+        Me.WordApp.Visible = True
+    End Sub
+
+    Private Sub TypeAtBookmark(ByVal bookmark As String, ByVal text As String)
+        ' -1 is wdGoToBookmark.
+        Me.WordApp.Selection.GoTo(-1, , , bookmark)
+        Me.WordApp.Selection.TypeText(If(text, String.Empty))
     End Sub
 
 End Class

@@ -386,7 +386,11 @@ Public Class ReportJobTests
 
         Dim args As New NameValueCollection
         args.Add("HID", CStr(ir.HID))
-        Run(New IandR(App.Value, args))
+        Dim report As New IandR(App.Value, args)
+        Run(report)
+
+        Assert.Equal("asked about ramps", Bookmark(report, "Notes"))
+        Assert.Equal("0.25", Bookmark(report, "Hours"))
     End Sub
 
     <SqlFact>

@@ -102,7 +102,7 @@ Public Class RuleTests
         Dim result As ReportFinishedEventArgs = Assert.Single(finished)
         Assert.False(result.Success)
         Assert.False(result.Cancelled)
-        Assert.IsType(Of ArgumentException)(result.Exception)
+        Assert.Contains("-1", result.Exception.Message)
     End Sub
 
     <SqlFact>
