@@ -119,6 +119,7 @@ INSERT INTO [People] ([FirstName], [LastName], [ContactID], [UserID], [Gender], 
 -- Washington (47), named in UpdateDb's comments, takes none of the state-specific paths (5, 22, 34, 41).
 INSERT INTO [Site Profile] ([CenterName], [StateID]) VALUES ('Independent Living Center', 47);
 INSERT INTO [SiteID] ([SiteID], [Version]) VALUES (1, '4.0');
+INSERT INTO [Version] ([VersionDate], [VersionNumber]) VALUES ('2012-01-01', '4.0');
 INSERT INTO [Access Categories] ([AccessCode], [Description]) VALUES (1, 'Assistive Technology');
 INSERT INTO [Access Categories] ([AccessCode], [Description]) VALUES (2, 'Health Care Services');
 INSERT INTO [Access Categories] ([AccessCode], [Description]) VALUES (3, 'Transportation');

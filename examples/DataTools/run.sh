@@ -8,7 +8,7 @@ need=()
 for p in unixodbc libsqliteodbc python3-aiosmtpd; do dpkg -s "$p" >/dev/null 2>&1 || need+=("$p"); done
 [ ${#need[@]} -eq 0 ] || { apt-get update -qq; DEBIAN_FRONTEND=noninteractive apt-get install -y -qq "${need[@]}" >/dev/null; }
 dotnet build Suite.slnx -nologo -v q -clp:ErrorsOnly
-work=$(mktemp -d); port=14331
+work=$(mktemp -d); port=$(python3 -c 'import socket; s=socket.socket(); s.bind(("127.0.0.1", 0)); print(s.getsockname()[1])')
 mono stubs/SqlServer/bin/SqlServerStandIn.exe $port "$work/GARVADOR.db" database/GARVADOR.sql > "$work/sql.log" 2>&1 & sql=$!
 /usr/bin/python3 -m aiosmtpd -n -l 127.0.0.1:2525 > "$work/mail.log" 2>&1 & mail=$!
 trap 'kill $sql $mail 2>/dev/null; rm -rf "$work"' EXIT
