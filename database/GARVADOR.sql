@@ -233,6 +233,9 @@ INSERT INTO [ISService Codes] ([ISServiceCodeID], [ISDescription]) VALUES (20, '
 INSERT INTO [ISService Codes] ([ISServiceCodeID], [ISDescription]) VALUES (21, 'Youth');
 INSERT INTO [ISService Codes] ([ISServiceCodeID], [ISDescription]) VALUES (22, 'Vocational');
 INSERT INTO [ISService Codes] ([ISServiceCodeID], [ISDescription]) VALUES (23, 'Other');
+INSERT INTO [State Disability Codes] ([StateDisabilityID], [DisabilityName]) VALUES (1, 'TBI');
+INSERT INTO [State Disability Codes] ([StateDisabilityID], [DisabilityName]) VALUES (2, 'LD');
+INSERT INTO [State Disability Codes] ([StateDisabilityID], [DisabilityName]) VALUES (3, 'DD');
 INSERT INTO [DOL Disability Codes] ([DOLCodeID], [DisabilityName]) VALUES (0, 'Other');
 INSERT INTO [DOL Disability Codes] ([DOLCodeID], [DisabilityName]) VALUES (1, 'Cognitive');
 INSERT INTO [DOL Disability Codes] ([DOLCodeID], [DisabilityName]) VALUES (2, 'Mental/Emotional');

@@ -173,6 +173,15 @@ Public Class Constants
         Multiple = 6
     End Enum
 
+    ''' <summary>
+    ''' The state disability codes ([State Disability Codes]) that the CILR report counts apart.
+    ''' </summary>
+    Public Enum StateDisabilityCodes
+        TBI = 1
+        LD = 2
+        DD = 3
+    End Enum
+
     Public Enum EducationLevels
         BelowEighthGrade = 1
         NinthtoEleventhGrade

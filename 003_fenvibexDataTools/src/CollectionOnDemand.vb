@@ -56,7 +56,7 @@ Public MustInherit Class CollectionOnDemand(Of myObject As IDatabaseObject)
 	''' Returns an object.
 	''' </summary>
 	''' <param name="_index">Index of object in list.</param>
-	Public Property Item(ByVal _index As Integer) As Object Implements IList.Item
+	Default Public Property Item(ByVal _index As Integer) As Object Implements IList.Item
 		Get
 			Dim o As IDatabaseObject = Nothing
 

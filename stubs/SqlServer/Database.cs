@@ -215,7 +215,7 @@ namespace SqlServerStandIn
             res.Columns = new Column[n];
             for (int i = 0; i < n; i++)
             {
-                string name = r.GetName(i);
+                string name = Regex.Replace(r.GetName(i), @":\d+$", ""); // SQLite names a repeated column "UserID:1"
                 res.Columns[i] = new Column { Name = name };
                 string d = null;
                 try { d = r.GetDataTypeName(i); } catch { }

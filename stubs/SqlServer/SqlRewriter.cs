@@ -40,6 +40,8 @@ namespace SqlServerStandIn
         static readonly HashSet<string> Keywords = new HashSet<string>(StringComparer.OrdinalIgnoreCase) {
             "select","from","where","and","or","not","on","set","when","then","else","by","in","like","is","as",
             "values","case","return","top","distinct","all","having","between","union","join","into","end" };
+        static readonly HashSet<string> ClauseWords = new HashSet<string>(StringComparer.OrdinalIgnoreCase) {
+            "where","group","order","inner","left","right","full","cross","join","on","union","having","limit" };
 
         // ---------- tokens ----------
         public static List<Node> Tokenize(string sql)
@@ -155,6 +157,17 @@ namespace SqlServerStandIn
                 || (x.Kind == K.Word && !Keywords.Contains(x.Text));
         }
 
+        // The first T of a T.column among the first n nodes, looking into parentheses too.
+        static Node Qualifier(List<Node> l, int n)
+        {
+            for (int j = 0; j < n; j++)
+            {
+                if (l[j].Kind == K.Group) { var g = Qualifier(l[j].Kids, l[j].Kids.Count); if (g != null) return g; }
+                else if ((l[j].Kind == K.Word || l[j].Kind == K.Brk) && !Keywords.Contains(l[j].Text) && Next(l, j) < n && l[Next(l, j)].IsOp(".")) return l[j];
+            }
+            return null;
+        }
+
         static List<Node> RewriteList(List<Node> l)
         {
             // inner groups first
@@ -232,6 +245,20 @@ namespace SqlServerStandIn
                 if (!BitColumns.Contains(name) || InSetClause(l, p)) continue;
                 l[i] = new Node(K.Op, l[i].IsOp("=") ? "<>" : "=");
                 l[q] = new Node(K.Num, "0");
+            }
+
+            // SELECT T.x ... FROM (SELECT ...) with no alias: Access lets the outer query name the derived
+            // table's columns by their source table T, so the derived table gets T as its alias.
+            for (int i = 0; i < l.Count; i++)
+            {
+                if (!IsSelectGroup(l[i])) continue;
+                int p = Prev(l, i), q = Next(l, i);
+                if (p < 0 || !(l[p].IsWord("from") || l[p].IsWord("join"))) continue;
+                if (q < l.Count && (l[q].Kind == K.Brk || (l[q].Kind == K.Word && !ClauseWords.Contains(l[q].Text)))) continue;
+                var t = Qualifier(l, p);
+                if (t == null) continue;
+                l.Insert(i + 1, new Node(K.Ws, " "));
+                l.Insert(i + 2, new Node(K.Brk, t.Kind == K.Brk ? t.Text : "[" + t.Text + "]"));
             }
 
             // DELETE * FROM -> DELETE FROM
