@@ -26,7 +26,7 @@ CREATE TABLE [Contact Codes] ([ContactID] int NOT NULL PRIMARY KEY, [Description
 CREATE TABLE [Counties] ([CountyID] int NOT NULL PRIMARY KEY, [County] nvarchar(255) NULL, [StateID] int NULL);
 CREATE TABLE [Database Users] ([UserID] int IDENTITY(1,1) NOT NULL PRIMARY KEY, [Active] bit NULL, [BillRate] money NULL, [DateEntered] datetime NULL, [DefaultFormID] int NULL, [Dept] nvarchar(255) NULL, [Designation] nvarchar(255) NULL, [Email] nvarchar(255) NULL, [EmployeeID] nvarchar(255) NULL, [FirstName] nvarchar(255) NULL, [Flags] int NULL, [GrantID] int NULL, [HighContrast] bit NULL, [Initials] nvarchar(255) NULL, [LastName] nvarchar(255) NULL, [Office] nvarchar(255) NULL, [OfficePhone] nvarchar(255) NULL, [SSAID] nvarchar(255) NULL, [Title] nvarchar(255) NULL, [UserLevel] int NULL, [UserName] nvarchar(255) NULL, [ScreenReaderUser] bit NULL);
 CREATE TABLE [Disabilities] ([HID] int IDENTITY(1,1) NOT NULL PRIMARY KEY, [DisabilityID] int NULL, [DisOrder] int NULL, [Notes] ntext NULL, [PersonID] int NULL, [rChange] bit NULL, [rNew] bit NULL, [Severe] bit NULL, [SiteID] int NULL, [UserID] int NULL, [Date] datetime NULL);
-CREATE TABLE [Disability Codes] ([DisabilityID] int NOT NULL PRIMARY KEY, [Active] bit NULL, [BFSDisabilityID] int NULL, [Cognitive] nvarchar(255) NULL, [Disability] nvarchar(255) NULL, [DisabilityName] nvarchar(255) NULL, [DOLCode] int NULL, [HUDCode] int NULL, [NCDSCode] nvarchar(255) NULL, [SSACode] int NULL, [StateCode] int NULL, [VESIDCode] int NULL);
+CREATE TABLE [Disability Codes] ([DisabilityID] int NOT NULL PRIMARY KEY, [Active] bit NULL, [BFSDisabilityID] int NULL, [Cognitive] nvarchar(255) NULL, [DisabilityName] nvarchar(255) NULL, [DOLCode] int NULL, [HUDCode] int NULL, [NCDSCode] nvarchar(255) NULL, [SSACode] int NULL, [StateCode] int NULL, [VESIDCode] int NULL);
 CREATE TABLE [DOL Disability Codes] ([DOLCodeID] int NOT NULL PRIMARY KEY, [DisabilityName] nvarchar(255) NULL);
 CREATE TABLE [Domestic Status History] ([HID] int IDENTITY(1,1) NOT NULL PRIMARY KEY, [HeadOfHousehold] bit NULL, [Household] int NULL, [Notes] ntext NULL, [PersonID] int NULL, [rChange] bit NULL, [rNew] bit NULL, [SiteID] int NULL, [StatusID] int NULL, [UserID] int NULL, [Date] datetime NULL);
 CREATE TABLE [Education History] ([HID] int IDENTITY(1,1) NOT NULL PRIMARY KEY, [EducationLevelID] int NULL, [GrantID] int NULL, [Notes] ntext NULL, [PersonID] int NULL, [rChange] bit NULL, [rNew] bit NULL, [SiteID] int NULL, [UserID] int NULL, [Date] datetime NULL);
@@ -68,7 +68,7 @@ CREATE TABLE [People-Organization-Position Junction] ([OrganizationID] int NULL,
 CREATE TABLE [People-Outreach Junction] ([HID] int NULL, [UserID] int NULL);
 CREATE TABLE [People-People Junction] ([PersonID] int NULL);
 CREATE TABLE [People-Referrals-Orgs Junction] ([PKID] int IDENTITY(1,1) NOT NULL PRIMARY KEY, [EndDate] datetime NULL, [HID] int NULL, [OrganizationID] int NULL, [PersonID] int NULL, [rChange] bit NULL, [RequestDate] datetime NULL, [rNew] bit NULL);
-CREATE TABLE [People-Services-Referrals Junction] ([HID] int IDENTITY(1,1) NOT NULL PRIMARY KEY, [AccessCode] int NULL, [EndDate] datetime NULL, [FromOrganizationID] int NULL, [GrantID] int NULL, [Hours] float NULL, [IncentiveID] int NULL, [Notes] ntext NULL, [OrganizationID] int NULL, [OutcomeScore] int NULL, [PersonID] int NULL, [PriorityAreaID] int NULL, [ProvisionID] int NULL, [rChange] bit NULL, [ReasonID] int NULL, [ReceiveInfo] bit NULL, [ReferralID] int NULL, [ReferralName] nvarchar(255) NULL, [ReferralSourceID] int NULL, [RequestDate] datetime NULL, [rNew] bit NULL, [ServiceID] int NULL, [SiteID] int NULL, [UserID] int NULL, [DisabilityID] int NULL, [Age] int NULL, [Gender] int NULL, [PersonID2] int NULL);
+CREATE TABLE [People-Services-Referrals Junction] ([HID] int IDENTITY(1,1) NOT NULL PRIMARY KEY, [AccessCode] int NULL, [EndDate] datetime NULL, [FromOrganizationID] int NULL, [GrantID] int NULL, [Hours] float NULL, [IncentiveID] int NULL, [Notes] ntext NULL, [OrganizationID] int NULL, [OutcomeScore] int NULL, [PersonID] int NULL, [PriorityAreaID] int NULL, [ProvisionID] int NULL, [rChange] bit NULL, [ReasonID] int NULL, [ReceiveInfo] bit NULL, [ReferralID] int NULL, [ReferralName] nvarchar(255) NULL, [ReferralSourceID] int NULL, [RequestDate] datetime NULL, [rNew] bit NULL, [ServiceID] int NULL, [SiteID] int NULL, [UserID] int NULL, [DisabilityID] int NULL, [Age] int NULL, [Gender] int NULL, [PersonID2] int NULL, [PWSNID] int NULL);
 CREATE TABLE [Personal Assistance Log] ([Notes] ntext NULL, [SiteID] int NULL);
 CREATE TABLE [Priority Areas] ([PriorityAreaID] int NOT NULL PRIMARY KEY, [PriorityArea] nvarchar(255) NULL);
 CREATE TABLE [Project GTE] ([ProjectGoalTaskID] int NOT NULL PRIMARY KEY, [ProjectGoalTaskName] nvarchar(255) NULL);
@@ -116,8 +116,10 @@ INSERT INTO [Database Users] ([UserName], [FirstName], [LastName], [Initials], [
 -- StateServiceCode must be set and not 1 for cApp's first I&R lookup to match.
 INSERT INTO [Services] ([ServiceID], [Service], [ISServiceCode], [StateServiceCode], [Active]) VALUES (1, 'Information and Referral', 8, 8, 1);
 INSERT INTO [People] ([FirstName], [LastName], [ContactID], [UserID], [Gender], [Notes], [CommFormatID], [EZFlag], [Severe], [Hispanic], [Veteran], [Voter], [EmployedFlag], [ILPCheck], [ILPWaiver], [EnglishP], [rNew], [rChange], [EstimatedDOB], [cHomeless]) VALUES ('Contact', 'Anonymous', 10, 1, 3, 'Do not delete this record.', 1, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0);
+-- Washington (47), named in UpdateDb's comments, takes none of the state-specific paths (5, 22, 34, 41).
 INSERT INTO [Site Profile] ([CenterName], [StateID]) VALUES ('Independent Living Center', 47);
 INSERT INTO [SiteID] ([SiteID], [Version]) VALUES (1, '4.0');
+INSERT INTO [Version] ([VersionDate], [VersionNumber]) VALUES ('2012-01-01', '4.0');
 INSERT INTO [Access Categories] ([AccessCode], [Description]) VALUES (1, 'Assistive Technology');
 INSERT INTO [Access Categories] ([AccessCode], [Description]) VALUES (2, 'Health Care Services');
 INSERT INTO [Access Categories] ([AccessCode], [Description]) VALUES (3, 'Transportation');
@@ -231,6 +233,9 @@ INSERT INTO [ISService Codes] ([ISServiceCodeID], [ISDescription]) VALUES (20, '
 INSERT INTO [ISService Codes] ([ISServiceCodeID], [ISDescription]) VALUES (21, 'Youth');
 INSERT INTO [ISService Codes] ([ISServiceCodeID], [ISDescription]) VALUES (22, 'Vocational');
 INSERT INTO [ISService Codes] ([ISServiceCodeID], [ISDescription]) VALUES (23, 'Other');
+INSERT INTO [State Disability Codes] ([StateDisabilityID], [DisabilityName]) VALUES (1, 'TBI');
+INSERT INTO [State Disability Codes] ([StateDisabilityID], [DisabilityName]) VALUES (2, 'LD');
+INSERT INTO [State Disability Codes] ([StateDisabilityID], [DisabilityName]) VALUES (3, 'DD');
 INSERT INTO [DOL Disability Codes] ([DOLCodeID], [DisabilityName]) VALUES (0, 'Other');
 INSERT INTO [DOL Disability Codes] ([DOLCodeID], [DisabilityName]) VALUES (1, 'Cognitive');
 INSERT INTO [DOL Disability Codes] ([DOLCodeID], [DisabilityName]) VALUES (2, 'Mental/Emotional');

@@ -33,13 +33,14 @@ Public Module Seed
     End Function
 
     ''' <summary>A Consumer History entry: a service given (serviceID &gt; 0) or a history event.</summary>
-    Public Function History(person As cPerson, day As Date, Optional serviceID As Integer = 0, Optional hours As Decimal = 1D, Optional code As Constants.HistoryCodes = Constants.HistoryCodes.GeneralCaseNote, Optional grantID As Integer = 0) As cConsumerHistory
+    Public Function History(person As cPerson, day As Date, Optional serviceID As Integer = 0, Optional hours As Decimal = 1D, Optional code As Constants.HistoryCodes = Constants.HistoryCodes.GeneralCaseNote, Optional grantID As Integer = 0, Optional inactive As Constants.InactiveCodes = 0) As cConsumerHistory
         Dim h As New cConsumerHistory(Dc, False, person.PersonID, 1)
         h.Date = day
         h.HistoryCodeID = code
         h.Hours = hours
         If serviceID > 0 Then h.ServiceID = serviceID
         If grantID > 0 Then h.GrantID = grantID
+        If inactive > 0 Then h.InactiveID = inactive
         Assert.True(h.Add())
         Return h
     End Function
@@ -77,6 +78,16 @@ Public Module Seed
         Using cn = Connection(), cmd As New SqlClient.SqlCommand("INSERT INTO [People-Services-Referrals Junction] (" & String.Join(", ", names) & ") VALUES (" & String.Join(", ", names.Select(Function(n) "@" & n)) & ")", cn)
             For i As Integer = 0 To names.Count - 1
                 cmd.Parameters.AddWithValue("@" & names(i), values(i))
+            Next
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ''' <summary>Runs one statement with its values as parameters (for rows Core cannot write, e.g. a null ContactID).</summary>
+    Public Sub Execute(sql As String, ParamArray values() As Object)
+        Using cn = Connection(), cmd As New SqlClient.SqlCommand(sql, cn)
+            For i As Integer = 0 To values.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, values(i))
             Next
             cmd.ExecuteNonQuery()
         End Using
