@@ -26,6 +26,25 @@ Public Class ConfigScreenTests
     End Sub
 
     <SqlFact>
+    Public Sub GrantsScreenSavesANewGrantWhenItCloses()
+        Dim app As GARVADOR.WindowsForms.cApp = NewApp()
+        Dim name As String = "Grant " & Guid.NewGuid().ToString("N").Substring(0, 8)
+        WithWindows(Sub()
+                        Using frm As New RalveFen.frmGrants(app)
+                            frm.Show()
+                            Application.DoEvents()
+                            Find(Of Button)(frm, "btnNew").PerformClick()
+                            Dim grid As WinFormControls.CollectionDataGridView = Find(Of WinFormControls.CollectionDataGridView)(frm, "dgvData")
+                            Dim grant As cGrantCode = CType(grid.DataSource(grid.DataSource.Count - 1), cGrantCode)
+                            grant.GrantName = name
+                            frm.Close()
+                        End Using
+                    End Sub, Sub(f)
+                             End Sub)
+        Assert.Equal(1, CInt(app.DataClient.ExecuteScalar("SELECT COUNT(*) FROM [Grant Codes] WHERE GrantName = " & fenvibex.DataTools.CDataClientBase.Quote(name))))
+    End Sub
+
+    <SqlFact>
     Public Sub CombinePeopleMovesTheHistoryToThePersonKeptAndDeletesTheOther()
         Dim app As GARVADOR.WindowsForms.cApp = NewApp()
         Dim dc As fenvibex.DataTools.CDataClient = StandIn.NewClient()
