@@ -2,7 +2,8 @@
 # Builds and starts ZenviNix Manager on the current display, with the stand-ins it needs on this
 # machine: the SQL Server stand-in (port 14330, the Server of the default config.xml) over a
 # database file kept in the user's data folder, so work persists between runs, and the update
-# server stand-in (port 18080, VersionCheckUrl in App.config). Switches pass through:
+# server stand-in (port 18080, VersionCheckUrl in App.config) with the versions it publishes.
+# Switches pass through:
 #   009_RalveFen/run.sh [/backup] [/reports]
 set -euo pipefail
 cd "$(dirname "$0")/.."
@@ -17,11 +18,12 @@ if [ ${#need[@]} -gt 0 ]; then
 fi
 
 dotnet build stubs/SqlServer/SqlServerStandIn.csproj -nologo -v q -clp:ErrorsOnly -clp:NoSummary
+dotnet build stubs/UpdateServer/RemoteHelp/RemoteHelp.csproj -nologo -v q -clp:ErrorsOnly -clp:NoSummary
 dotnet build 009_RalveFen/src/RalveFen.vbproj -nologo -v q -clp:ErrorsOnly -clp:NoSummary
 
 data="${XDG_DATA_HOME:-$HOME/.local/share}/ZenviNix Manager"
 # Mono's local event log holds a log once its folder exists; Windows always has the Application log.
-mkdir -p "$data/eventlog/Application" "$data/versions"
+mkdir -p "$data/eventlog/Application"
 export MONO_IOMAP=all
 export MONO_EVENTLOG_TYPE="local:$data/eventlog"
 
@@ -36,7 +38,7 @@ if ! (echo > /dev/tcp/127.0.0.1/$port) 2>/dev/null; then
   for i in $(seq 1 50); do (echo > /dev/tcp/127.0.0.1/$port) 2>/dev/null && break; sleep 0.2; done
 fi
 if ! (echo > /dev/tcp/127.0.0.1/18080) 2>/dev/null; then
-  python3 stubs/UpdateServer/updateserver.py 18080 "$data/versions" > "$data/updateserver.log" 2>&1 &
+  python3 stubs/UpdateServer/updateserver.py 18080 > "$data/updateserver.log" 2>&1 &
   pids+=($!)
 fi
 
