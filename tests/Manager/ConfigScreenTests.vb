@@ -86,7 +86,9 @@ Public Class ConfigScreenTests
                             output = txt.Text
                         End Using
                     End Sub, AddressOf SayYes)
-        Assert.True(output.Contains("Checking Outcome Scores...") AndAlso output.IndexOf("Checking Outcome Scores...") < output.IndexOf("QC Report"), output)
+        ' The check ends either having corrected the tables ("Finished!") or finding them right.
+        Dim checked As Integer = Math.Max(output.IndexOf("Finished!"), output.IndexOf("Finished Checking Data"))
+        Assert.True(checked >= 0 AndAlso checked < output.IndexOf("QC Report"), output)
         Dim dc As fenvibex.DataTools.CDataClient = StandIn.NewClient()
         Assert.Equal(5, CInt(dc.ExecuteScalar("SELECT COUNT(*) FROM [History Codes] WHERE HistoryCodeID BETWEEN 101 AND 105")))
     End Sub
