@@ -92,12 +92,19 @@ Public Module Manager
         Return captions
     End Function
 
-    ''' <summary>Answers a message box with Yes (or OK); leaves other windows alone.</summary>
+    ''' <summary>
+    ''' Answers a message box with Yes (or OK) and a save dialog with Save, in the temp folder;
+    ''' leaves other windows alone.
+    ''' </summary>
     Public Sub SayYes(ByVal f As Form)
+        Dim buttons As List(Of Button) = f.Controls.OfType(Of Button)().ToList()
         If f.GetType().Name.Contains("MessageBox") Then
-            Dim b As Button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(x) x.Text.Replace("&", "") = "Yes")
-            If b Is Nothing Then b = f.Controls.OfType(Of Button)().FirstOrDefault(Function(x) x.Text.Replace("&", "") = "OK")
+            Dim b As Button = If(buttons.FirstOrDefault(Function(x) x.Text.Replace("&", "") = "Yes"), buttons.FirstOrDefault(Function(x) x.Text.Replace("&", "") = "OK"))
             If b IsNot Nothing Then b.PerformClick() Else f.Close()
+        ElseIf f.GetType().FullName.Contains("CommonDialog") Then
+            Dim name As ComboBox = f.Controls.OfType(Of ComboBox)().First(Function(c) c.Text.EndsWith(".docx"))
+            name.Text = Path.Combine(Path.GetTempPath(), name.Text)
+            buttons.First(Function(x) x.Text.Replace("&", "") = "Save").PerformClick()
         End If
     End Sub
 
@@ -115,3 +122,12 @@ Public Module Manager
         Return done()
     End Function
 End Module
+
+''' <summary>A theory that needs the SQL Server stand-in, skipped as SqlFact is skipped.</summary>
+Public Class SqlTheoryAttribute
+    Inherits Xunit.TheoryAttribute
+
+    Public Sub New()
+        Skip = New SqlFactAttribute().Skip
+    End Sub
+End Class

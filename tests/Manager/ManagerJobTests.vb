@@ -65,22 +65,35 @@ Public Class ManagerJobTests
         Assert.True(config)
     End Sub
 
-    <SqlFact>
-    Public Sub GenerateReportRunsTheChosenReportThroughExcel()
+    ''' <summary>
+    ''' Each report code the main window offers (for some state or kind of centre) runs its report
+    ''' through the Excel or Word stand-in; the Word reports first ask where to save.
+    ''' </summary>
+    <SqlTheory>
+    <InlineData(1)> <InlineData(2)> <InlineData(3)> <InlineData(4)> <InlineData(6)> <InlineData(7)>
+    <InlineData(9)> <InlineData(10)> <InlineData(12)> <InlineData(13)> <InlineData(14)> <InlineData(15)>
+    <InlineData(17)> <InlineData(18)> <InlineData(19)> <InlineData(20)> <InlineData(21)> <InlineData(22)>
+    <InlineData(23)> <InlineData(24)> <InlineData(25)> <InlineData(27)>
+    Public Sub GenerateReportRunsTheReportOfEachCode(ByVal code As Integer)
         Dim app As GARVADOR.WindowsForms.cApp = NewApp()
         Dim output As String = ""
         WithWindows(Sub()
                         Using frm As New RalveFen.frmMain(app)
                             frm.Show()
                             Dim list As ComboBox = Find(Of ComboBox)(frm, "acReports")
-                            list.SelectedItem = list.Items.Cast(Of WinFormControls.cComboBoxItem)().First(Function(i) CInt(i.Value) = GARVADOR.Reports.ReportConstants.Reports.Services)
+                            Dim item As Object = list.Items.Cast(Of WinFormControls.cComboBoxItem)().FirstOrDefault(Function(i) CInt(i.Value) = code)
+                            ' A report of another state or kind of centre: listed as BuildReportList lists it there.
+                            If item Is Nothing Then
+                                item = New WinFormControls.cComboBoxItem(code, "Report " & code)
+                                list.Items.Add(item)
+                            End If
+                            list.SelectedItem = item
                             Find(Of Button)(frm, "btnDoReport").PerformClick()
                             Dim txt As TextBox = Find(Of TextBox)(frm, "txtOutput")
                             WaitFor(Function() txt.Text.Contains("Report Generated") OrElse txt.Text.Contains("Report Error"), 120)
                             output = txt.Text
                         End Using
-                    End Sub, Sub(f)
-                             End Sub)
+                    End Sub, AddressOf SayYes)
         Assert.True(output.Contains("Report Generated Successfully"), output)
     End Sub
 
