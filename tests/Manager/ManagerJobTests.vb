@@ -1,7 +1,7 @@
 Imports GARVADOR.Core
 
 ' One test per job of the Manager, run as its Sub Main and its main window run them, over the SQL
-' Server stand-in (and the Excel stand-in for the report).
+' Server stand-in (and the Excel and Word stand-ins for the reports).
 Public Class ManagerJobTests
 
     <SqlFact>
