@@ -64,9 +64,9 @@ Partial Public Class frmIRDetail
 
         listItems = New ArrayList()
 
-        listItems.Add(New cComboBoxItem(constGenders.Female, "Female"))
-        listItems.Add(New cComboBoxItem(constGenders.Male, "Male"))
-        listItems.Add(New cComboBoxItem(constGenders.Other, "Other"))
+        listItems.Add(New cComboBoxItem(Gender.Female, "Female"))
+        listItems.Add(New cComboBoxItem(Gender.Male, "Male"))
+        listItems.Add(New cComboBoxItem(Gender.Other, "Other"))
 
 
         acGender.DataSource = listItems

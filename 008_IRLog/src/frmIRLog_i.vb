@@ -172,7 +172,7 @@ GarvadorApp.DataClient.IsNullCheck("[HomePhone]", Chr(34) & Chr(34)) & ")) AS Se
             dgSummary.Rows(e.RowIndex).Selected = True
             ' Cell 0 is the hidden HID column. It is passed as the log ID with -1 for the person,
             ' which opens an existing referral.
-            ShowDetail(-1, dgSummary(0, e.RowIndex).Value)
+            ShowDetail(-1, dgSummary.Item(0, e.RowIndex).Value)
         End If
     End Sub
     Private Sub DoSearch(Optional ByVal HomePhone As String = "", Optional ByVal PersonID As Long = -1, Optional ByVal LastName As String = "")
