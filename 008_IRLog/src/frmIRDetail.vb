@@ -636,7 +636,7 @@ Partial Public Class frmIRDetail
         ' always loses focus here.
         txtFirstName.Focus()
 
-        If prompt AndAlso m_oPerson.IsNew Or m_oIandR.IsNew Or m_oPerson.HasChanges Or m_oIandR.HasChanges Then
+        If prompt AndAlso (m_oPerson.IsNew Or m_oIandR.IsNew Or m_oPerson.HasChanges Or m_oIandR.HasChanges) Then
             If closeAfterSaveOrNot Then
                 bChanges = (MessageBox.Show(Me, "Do you wish to save your changes?", "Save Changes?", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes)
             Else
