@@ -140,7 +140,8 @@ Public Class JobTests
         Using frm As New frmIRDetail(App, -1, entry.HID), answers As New DialogAnswers("No")
             frm.Show()
             frm.btnExportToWord.PerformClick()
-            Assert.True(PumpUntil(Function() File.Exists(doc) AndAlso PackageText(doc).Contains("Flo " & last) AndAlso PackageText(doc).Contains(entry.Notes)))
+            ' The form takes the report's end back (its cursor returns) before it closes.
+            Assert.True(PumpUntil(Function() frm.Cursor Is Cursors.Default AndAlso PackageText(doc).Contains("Flo " & last) AndAlso PackageText(doc).Contains(entry.Notes)))
         End Using
     End Sub
 
