@@ -15,8 +15,8 @@ if [ ${#need[@]} -gt 0 ]; then
   DEBIAN_FRONTEND=noninteractive apt-get install -y -qq "${need[@]}" >/dev/null
 fi
 
-dotnet build stubs/SqlServer/SqlServerStandIn.csproj -nologo -v q -clp:ErrorsOnly -clp:NoSummary
-dotnet build 008_IRLog/src/IRLog.vbproj -nologo -v q -clp:ErrorsOnly -clp:NoSummary
+dotnet build stubs/SqlServer/SqlServerStandIn.csproj -nologo -v q -clp:ErrorsOnly
+dotnet build 008_IRLog/src/IRLog.vbproj -nologo -v q -clp:ErrorsOnly
 
 data="${XDG_DATA_HOME:-$HOME/.local/share}/IRLog"
 mkdir -p "$data/eventlog" "$data/versions"
