@@ -2,7 +2,7 @@
 # Builds and starts IRLog on the current display, with the stand-ins it needs on this machine:
 # the SQL Server stand-in (port 14330, the Server of the default config.xml) over a database file
 # kept in the user's data folder, so work persists between runs, and the update server stand-in
-# (port 18080, VersionCheckUrl in App.config).
+# (port 18080, VersionCheckUrl in App.config) over its folder of published versions.
 set -euo pipefail
 cd "$(dirname "$0")/.."
 
@@ -16,10 +16,11 @@ if [ ${#need[@]} -gt 0 ]; then
 fi
 
 dotnet build stubs/SqlServer/SqlServerStandIn.csproj -nologo -v q -clp:ErrorsOnly
+dotnet build stubs/UpdateServer/RemoteHelp/RemoteHelp.csproj -nologo -v q -clp:ErrorsOnly
 dotnet build 008_IRLog/src/IRLog.vbproj -nologo -v q -clp:ErrorsOnly
 
 data="${XDG_DATA_HOME:-$HOME/.local/share}/IRLog"
-mkdir -p "$data/eventlog" "$data/versions"
+mkdir -p "$data/eventlog"
 export MONO_IOMAP=all
 export MONO_EVENTLOG_TYPE="local:$data/eventlog"
 
@@ -34,7 +35,7 @@ if ! (echo > /dev/tcp/127.0.0.1/$port) 2>/dev/null; then
   for i in $(seq 1 50); do (echo > /dev/tcp/127.0.0.1/$port) 2>/dev/null && break; sleep 0.2; done
 fi
 if ! (echo > /dev/tcp/127.0.0.1/18080) 2>/dev/null; then
-  python3 stubs/UpdateServer/updateserver.py 18080 "$data/versions" > "$data/updateserver.log" 2>&1 &
+  python3 stubs/UpdateServer/updateserver.py 18080 > "$data/updateserver.log" 2>&1 &
   pids+=($!)
 fi
 

@@ -8,21 +8,29 @@ Public Module Session
     Private m_bSignedIn As Boolean
 
     ''' <summary>
-    ''' IRLog's own cApp (My.GarvadorApp), signed in once per run as modMain does. cApp reads its
-    ''' default settings from the entry assembly, which here is the test runner, so IRLog's
-    ''' config.xml is handed to it, pointed at the stand-in's port; the user's copy goes to a
-    ''' folder of this run.
+    ''' Does nothing: running it once makes this assembly, which embeds IRLog's config.xml, the
+    ''' entry assembly of the test domain, where cApp reads its default settings.
+    ''' </summary>
+    Public Sub Main()
+    End Sub
+
+    ''' <summary>
+    ''' IRLog's own cApp (My.GarvadorApp), signed in once per run as modMain does, with the user's
+    ''' copy of the settings in a folder of this run, pointing it at the stand-in's port.
     ''' </summary>
     Public Function App() As cApp
         Dim oApp As cApp = Global.IRLog.My.GarvadorApp
         If Not m_bSignedIn Then
+            AppDomain.CurrentDomain.ExecuteAssembly(GetType(Session).Assembly.Location)
             Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Path.GetTempPath(), "irlog-tests-" & Guid.NewGuid().ToString("N")))
             Dim ds As New DataSet
-            Using s As Stream = GetType(frmIRLog_i).Assembly.GetManifestResourceStream("IRLog.config.xml")
+            Using s As Stream = GetType(Session).Assembly.GetManifestResourceStream("IRLog.Tests.config.xml")
                 ds.ReadXml(s, XmlReadMode.ReadSchema)
             End Using
             ds.Tables("Connection").Rows(0)("Server") = "127.0.0.1," & StandIn.Port
-            GetType(cApp).GetField("m_dsDefaultSettings", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(oApp, ds)
+            Dim userConfig As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), Application.ProductName, "config.xml")
+            Directory.CreateDirectory(Path.GetDirectoryName(userConfig))
+            ds.WriteXml(userConfig, XmlWriteMode.WriteSchema)
             Assert.True(oApp.Init(True, Nothing, 0))
             m_bSignedIn = True
         End If
