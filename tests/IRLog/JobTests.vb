@@ -27,7 +27,7 @@ Public Class JobTests
         Dim day As Date = Today.AddDays(-50)
         AddReferral(p.PersonID, day.AddHours(10), Unique("n"))
 
-        Using frm As New frmIRLog_i(App)
+        Using answers As New DialogAnswers(), frm As New frmIRLog_i(App)
             frm.Show()
             frm.txtHomePhone.Text = phone
             Raise(frm, "txtHomePhone_KeyUp", frm.txtHomePhone, New KeyEventArgs(Keys.Enter))
@@ -52,11 +52,12 @@ Public Class JobTests
         Dim orgID As Integer = AddOrganization(Unique("Quick Org "))
         Dim notes As String = Unique("anonymous ")
 
-        Using frm As New frmIRLog_i(App)
+        Using answers As New DialogAnswers(), frm As New frmIRLog_i(App)
             frm.Show()
             frm.acRefToOrg.SelectedValue = orgID
             frm.txtNotes.Text = notes
             frm.btnStoreAnon.PerformClick()
+            Assert.Empty(answers.Captions)
             Assert.Equal("Anonymous I&R Added this Session: " & App.AnonIandRAdded, frm.sbpAnonAdded.Text)
         End Using
 
@@ -71,7 +72,7 @@ Public Class JobTests
         Dim orgName As String = Unique("Detail Org ")
         Dim orgID As Integer = AddOrganization(orgName)
 
-        Using frm As New frmIRDetail(App, -1, -1)
+        Using answers As New DialogAnswers(), frm As New frmIRDetail(App, -1, -1)
             frm.Show()
             ' Each value is written to the record when focus moves on, as when typing and tabbing.
             Type(frm.txtFirstName, "Cy")
@@ -85,6 +86,8 @@ Public Class JobTests
             row("OrganizationID") = orgID
             orgs.Rows.Add(row)
             frm.tsSave.PerformClick()
+            frm.Close()
+            Assert.Empty(answers.Captions)
         End Using
 
         Dim personID As Object = Scalar("SELECT PersonID FROM People WHERE LastName = @p0 AND FirstName = 'Cy'", last)
@@ -100,7 +103,7 @@ Public Class JobTests
     Public Sub OrganizationAddStoresIt()
         Dim name As String = Unique("Added Org ")
 
-        Using frm As New frmOrgAdd(App), answers As New DialogAnswers("OK")
+        Using answers As New DialogAnswers("OK"), frm As New frmOrgAdd(App)
             frm.Show()
             frm.txtOrgname.Text = name
             frm.txtContact.Text = "Dee"
@@ -117,7 +120,7 @@ Public Class JobTests
         AddReferral(AddPerson("Ed", Unique("Excel")).PersonID, Now, notes)
         Dim file As String = Path.Combine(Path.GetTempPath(), Unique("IRLogSummary") & ".xls")
 
-        Using frm As New frmIRLog_i(App), answers As New DialogAnswers("Save", "OK") With {.FileName = file}
+        Using answers As New DialogAnswers("Save", "OK") With {.FileName = file}, frm As New frmIRLog_i(App)
             frm.Show()
             frm.btnExportToExcel.PerformClick()
             Assert.True(PumpUntil(Function() answers.Captions.Count = 2))
@@ -137,11 +140,12 @@ Public Class JobTests
             File.Delete(doc)
         End If
 
-        Using frm As New frmIRDetail(App, -1, entry.HID), answers As New DialogAnswers("No")
+        Using answers As New DialogAnswers(), frm As New frmIRDetail(App, -1, entry.HID)
             frm.Show()
             frm.btnExportToWord.PerformClick()
             ' The form takes the report's end back (its cursor returns) before it closes.
             Assert.True(PumpUntil(Function() frm.Cursor Is Cursors.Default AndAlso PackageText(doc).Contains("Flo " & last) AndAlso PackageText(doc).Contains(entry.Notes)))
+            Assert.Empty(answers.Captions)
         End Using
     End Sub
 

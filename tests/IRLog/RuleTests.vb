@@ -10,8 +10,7 @@ Public Class DuplicateCheckTests
         Dim phone As String = UniquePhone()
         AddPerson("Gus", last, phone)
 
-        ' No to the duplicate warning, then No to saving the still-new entry on closing.
-        Using frm As New frmIRDetail(App, -1, -1), answers As New DialogAnswers("No", "No")
+        Using answers As New DialogAnswers("No"), frm As New frmIRDetail(App, -1, -1)
             frm.Show()
             Type(frm.txtFirstName, "Gus")
             Type(frm.txtLastName, last)
@@ -26,7 +25,7 @@ Public Class DuplicateCheckTests
         Dim phone As String = UniquePhone()
         AddPerson("Hal", UniqueName("Dup"), phone)
 
-        Using frm As New frmIRDetail(App, -1, -1), answers As New DialogAnswers("Yes", "No")
+        Using answers As New DialogAnswers("Yes"), frm As New frmIRDetail(App, -1, -1)
             frm.Show()
             ' Set at once rather than key by key, the box would move on while its text still holds
             ' the mask's literals; here the number is typed and then focus moves on.
@@ -45,7 +44,7 @@ Public Class NewEntryTests
 
     ''' <summary>Saves a new contact with the given access category, no primary referral.</summary>
     Private Function SaveNewEntry(last As String, accessCode As Integer) As DataRow
-        Using frm As New frmIRDetail(App, -1, -1)
+        Using answers As New DialogAnswers(), frm As New frmIRDetail(App, -1, -1)
             frm.Show()
             Type(frm.txtFirstName, "Ida")
             Type(frm.txtLastName, last)
@@ -53,6 +52,8 @@ Public Class NewEntryTests
             frm.acAccessCode.SelectedValue = accessCode
             frm.txtNotes.Focus()
             frm.tsSave.PerformClick()
+            frm.Close()
+            Assert.Empty(answers.Captions)
         End Using
         Dim entries As New DataTable
         Using da As New SqlClient.SqlDataAdapter("SELECT j.* FROM [People-Services-Referrals Junction] j INNER JOIN People p ON j.PersonID = p.PersonID WHERE p.LastName = @p0", "Data Source=127.0.0.1," & StandIn.Port & ";Initial Catalog=GARVADOR;User ID=sa;Password=sa")
@@ -81,8 +82,7 @@ Public Class NewEntryTests
     Public Sub AdditionalStaffWithoutPrimaryIsRefused()
         Dim last As String = UniqueName("Staff")
 
-        ' OK to the warning, then No to saving what is pending on closing.
-        Using frm As New frmIRDetail(App, -1, -1), answers As New DialogAnswers("OK", "No")
+        Using answers As New DialogAnswers("OK"), frm As New frmIRDetail(App, -1, -1)
             frm.Show()
             Type(frm.txtFirstName, "Jo")
             Type(frm.txtLastName, last)
@@ -104,7 +104,7 @@ Public Class RefusedEntryTests
 
     <SqlFact>
     Public Sub UnknownPhoneFindsNothingAndEmptyLastNameSearchesNothing()
-        Using frm As New frmIRLog_i(App)
+        Using answers As New DialogAnswers(), frm As New frmIRLog_i(App)
             frm.Show()
             frm.txtHomePhone.Text = UniquePhone()
             Raise(frm, "txtHomePhone_KeyUp", frm.txtHomePhone, New KeyEventArgs(Keys.Enter))
@@ -120,9 +120,10 @@ Public Class RefusedEntryTests
     <SqlFact>
     Public Sub QuickEntryWithNothingChosenStoresNothing()
         Dim before As Integer = CInt(Scalar("SELECT COUNT(*) FROM [People-Services-Referrals Junction] WHERE PersonID = @p0", App.AnonPersonID))
-        Using frm As New frmIRLog_i(App)
+        Using answers As New DialogAnswers(), frm As New frmIRLog_i(App)
             frm.Show()
             frm.btnStoreAnon.PerformClick()
+            Assert.Empty(answers.Captions)
         End Using
         Assert.Equal(before, CInt(Scalar("SELECT COUNT(*) FROM [People-Services-Referrals Junction] WHERE PersonID = @p0", App.AnonPersonID)))
     End Sub
@@ -130,7 +131,7 @@ Public Class RefusedEntryTests
     <SqlFact>
     Public Sub OrganizationWithoutNameIsNotAdded()
         Dim contact As String = Unique("Contact ")
-        Using frm As New frmOrgAdd(App), answers As New DialogAnswers("OK")
+        Using answers As New DialogAnswers("OK"), frm As New frmOrgAdd(App)
             frm.Show()
             frm.txtContact.Text = contact
             frm.btnAdd.PerformClick()

@@ -131,8 +131,9 @@ End Module
 
 ''' <summary>
 ''' Answers the dialogs that open while it lives, as a user would: the next answer in turn is the
-''' button pressed ("Yes", "No", "OK", "Save"); a save dialog gets FileName typed first. Captions
-''' holds the title of each dialog answered.
+''' button pressed ("Yes", "No", "OK", "Save"); a save dialog gets FileName typed first. Any other
+''' dialog is declined (Cancel, No or OK). Captions holds the title of each dialog, in turn. Made
+''' before the form it watches, it is disposed after it, so it also answers the form's closing.
 ''' </summary>
 Public Class DialogAnswers
     Implements IDisposable
@@ -150,18 +151,21 @@ Public Class DialogAnswers
     Private Sub Answer(sender As Object, e As EventArgs) Handles m_Timer.Tick
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
             ' Message boxes and common dialogs are the toolkit's own forms.
-            If f.Visible AndAlso f.GetType().Namespace = "System.Windows.Forms" AndAlso m_Answers.Count > 0 Then
-                Dim button As Button = FindButton(f, m_Answers.Peek())
+            If f.Visible AndAlso f.GetType().Namespace = "System.Windows.Forms" Then
+                Dim button As Button = If(m_Answers.Count > 0, FindButton(f, m_Answers.Peek()), Nothing)
                 If button IsNot Nothing Then
                     m_Answers.Dequeue()
-                    Captions.Add(f.Text)
                     If FileName IsNot Nothing Then
                         For Each c As ComboBox In Controls(f).OfType(Of ComboBox)()
                             If c.Text.Contains(".") Then c.Text = FileName
                         Next
                     End If
-                    button.PerformClick()
+                Else
+                    ' A dialog the test did not expect is declined, so the test goes on to fail.
+                    button = {"Cancel", "No", "OK"}.Select(Function(t) FindButton(f, t)).FirstOrDefault(Function(b) b IsNot Nothing)
                 End If
+                Captions.Add(f.Text)
+                If button IsNot Nothing Then button.PerformClick() Else f.Close()
             End If
         Next
     End Sub
