@@ -1,5 +1,5 @@
 ''' <summary>
-''' The rules IRLog's jobs rest on: duplicate checks on a new contact, what a new entry's referral
+''' The rules IRLog's jobs rest on: duplicate checks on a new contact, the zip lookup, what a new
 ''' and end date become, and the entries the forms refuse or find nothing for.
 ''' </summary>
 Public Class DuplicateCheckTests
@@ -138,6 +138,31 @@ Public Class RefusedEntryTests
             Assert.Equal({"Organization Name Required"}, answers.Captions)
         End Using
         Assert.Null(Scalar("SELECT OrganizationID FROM Organizations WHERE POC = @p0", contact))
+    End Sub
+
+End Class
+
+Public Class ZipLookupTests
+
+    <SqlFact>
+    Public Sub KnownZipFillsCityStateAndCounty()
+        Dim rnd As New Random()
+        Dim zip As String = rnd.Next(10000, 99999).ToString()
+        Dim countyID As Integer = rnd.Next(100000, 999999)
+        Dim stateID As Integer = CInt(Scalar("SELECT StateID FROM States WHERE StateCode = 'WA'"))
+        Scalar("DELETE FROM [Zip Codes] WHERE Zip5 = @p0", zip)
+        Scalar("INSERT INTO Counties (CountyID, County, StateID) VALUES (@p0, 'Thurston', @p1)", countyID, stateID)
+        Scalar("INSERT INTO [Zip Codes] (Zip5, City, State, CountyID) VALUES (@p0, 'Olympia', 'WA', @p1)", zip, countyID)
+
+        Using answers As New DialogAnswers(), frm As New frmIRDetail(App, -1, -1)
+            frm.Show()
+            Type(frm.txtZip, zip)
+            frm.txtNotes.Focus()
+            Assert.Equal("Olympia", frm.txtCity.Text)
+            Assert.Equal(stateID, CInt(frm.acState.SelectedValue))
+            Assert.Equal(countyID, CInt(frm.acCounty.SelectedValue))
+            Assert.Empty(answers.Captions)
+        End Using
     End Sub
 
 End Class
