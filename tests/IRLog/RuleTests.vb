@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The rules IRLog's jobs rest on: duplicate checks on a new contact, the zip lookup, what a new
-''' and end date become, and the entries the forms refuse or find nothing for.
+''' entry's referral and end date become, and the entries the forms refuse or find nothing for.
 ''' </summary>
 Public Class DuplicateCheckTests
 
