@@ -38,7 +38,8 @@ status=0
 for dll in $(find tests -path "*/bin/*" -name "*.Tests.dll" | sort); do
   name=$(basename "$dll" .dll)
   echo "== $name"
-  xvfb-run -a mono "$runner" "$dll" -noshadow -nologo -xml "$work/$name.xml" || status=1
+  # A test that waits on a window no one answers fails the run instead of holding it.
+  timeout 1200 xvfb-run -a mono "$runner" "$dll" -noshadow -nologo -xml "$work/$name.xml" || status=1
 done
 python3 - "$work" <<'PY'
 import glob, sys, xml.etree.ElementTree as ET
