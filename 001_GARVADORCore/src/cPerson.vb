@@ -39,7 +39,7 @@ Partial Public Class cPerson
 #Region "Private Variables And Properties"
     Private m_oDataClient As CDataClientBase
     Private m_UpdateHash As Hashtable
-    Private m_bIsNew As Boolean
+    Private m_bIsNew As Boolean = True
     Private m_CaseNotes As cColConsumerHistory
     Private m_Goals As cColConsumerGoalHistory
     Private m_EmploymentHistory As cColEmploymentHistory
