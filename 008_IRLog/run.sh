@@ -19,7 +19,7 @@ dotnet build stubs/SqlServer/SqlServerStandIn.csproj -nologo -v q -clp:ErrorsOnl
 dotnet build stubs/UpdateServer/RemoteHelp/RemoteHelp.csproj -nologo -v q -clp:ErrorsOnly
 dotnet build 008_IRLog/src/IRLog.vbproj -nologo -v q -clp:ErrorsOnly
 
-data="${XDG_DATA_HOME:-$HOME/.local/share}/IRLog"
+data="${XDG_DATA_HOME:-$HOME/.local/share}/GARVADOR"  # shared with the Manager: one database for the suite
 mkdir -p "$data/eventlog"
 export MONO_IOMAP=all
 export MONO_EVENTLOG_TYPE="local:$data/eventlog"

@@ -21,7 +21,7 @@ dotnet build stubs/SqlServer/SqlServerStandIn.csproj -nologo -v q -clp:ErrorsOnl
 dotnet build stubs/UpdateServer/RemoteHelp/RemoteHelp.csproj -nologo -v q -clp:ErrorsOnly -clp:NoSummary
 dotnet build 009_RalveFen/src/RalveFen.vbproj -nologo -v q -clp:ErrorsOnly -clp:NoSummary
 
-data="${XDG_DATA_HOME:-$HOME/.local/share}/ZenviNix Manager"
+data="${XDG_DATA_HOME:-$HOME/.local/share}/GARVADOR"  # shared with IRLog: one database for the suite
 # Mono's local event log holds a log once its folder exists; Windows always has the Application log.
 mkdir -p "$data/eventlog/Application"
 export MONO_IOMAP=all

@@ -102,7 +102,8 @@ Public MustInherit Class SortableDatabaseCollection(Of myObj As IDatabaseObject)
             Throw New System.NotImplementedException()
         End Get
         Set(ByVal value As String)
-            Throw New System.NotImplementedException()
+            ' Filtering is not supported; clearing the filter, as a BindingSource does, is allowed.
+            If Not String.IsNullOrEmpty(value) Then Throw New System.NotImplementedException()
         End Set
     End Property
 
