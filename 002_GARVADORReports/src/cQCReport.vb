@@ -596,7 +596,7 @@ Public Sub ExcelDump()
             _sSQL = "select PersonID from People where ContactID = " & GARVADOR.Core.Constants.ContactTypes.Inactive & " and PersonID not in (select distinct personid from [Consumer History] where HistoryCodeID = " & GARVADOR.Core.Constants.HistoryCodes.ConsumerBecomesInactive & ")"
             _dr = m_oApp.DataClient.ExecuteReader(_sSQL)
             RaiseEventStatusBarInitProgress(1)
-            RaiseEventStatusBarInitProgress(_dr.RecordsAffected)
+            RaiseEventStatusBarInitProgress(CInt(m_oApp.DataClient.ExecuteScalar("select count(*) from (" & _sSQL & ") as t")))
             While _dr.Read
                 _sSQL = "Select Max(Date) as MaxDate from [Consumer History] where PersonID= " & _dr("PersonID")
                 Dim _oLastDate As Object = m_oApp.DataClient.ExecuteScalar(_sSQL)

@@ -97,6 +97,24 @@ Public Class ManagerJobTests
         Assert.True(output.Contains("Report Generated Successfully"), output)
     End Sub
 
+    ''' <summary>Config, Run QC Report: the configuration check, then the QC report through the Excel stand-in.</summary>
+    <SqlFact>
+    Public Sub QCReportMenuRunsTheQCReport()
+        Dim app As GARVADOR.WindowsForms.cApp = NewApp()
+        Dim output As String = ""
+        WithWindows(Sub()
+                        Using frm As New RalveFen.frmMain(app)
+                            frm.Show()
+                            Dim config As ToolStripMenuItem = CType(Find(Of MenuStrip)(frm, "MainMenu").Items("ConfigToolStripMenuItem"), ToolStripMenuItem)
+                            config.DropDownItems("QCReportToolStripMenuItem").PerformClick()
+                            Dim txt As TextBox = Find(Of TextBox)(frm, "txtOutput")
+                            WaitFor(Function() txt.Text.Contains("Report Generated") OrElse txt.Text.Contains("Report Error"), 120)
+                            output = txt.Text
+                        End Using
+                    End Sub, AddressOf SayYes)
+        Assert.True(output.Contains("Report Generated Successfully"), output)
+    End Sub
+
     <SqlFact>
     Public Sub MailingListCodesScreenSavesANewCodeWhenItCloses()
         Dim app As GARVADOR.WindowsForms.cApp = NewApp()
