@@ -1,7 +1,7 @@
 ' One test per job that the screens and reports run through Core, against the SQL Server stand-in.
 Public Class JobTests
 
-    Private ReadOnly m_oDc As CDataClientBase = Database.NewClient()
+    Private ReadOnly m_oDc As CDataClientBase = StandIn.NewClient()
 
     Private Function NewPerson(lastName As String, Optional contact As Constants.ContactTypes = Constants.ContactTypes.Consumer, Optional isReplica As Boolean = False) As cPerson
         Dim p As New cPerson(m_oDc, isReplica)
@@ -13,7 +13,7 @@ Public Class JobTests
         Return p
     End Function
 
-    <DbFact>
+    <SqlFact>
     Public Sub PersonIsAddedWithItsInitialHistoryThenLoadedChangedAndDeleted()
         Dim sLast As String = Database.Unique("Lovelace")
         Dim added As cPerson = NewPerson(sLast)
@@ -38,7 +38,7 @@ Public Class JobTests
         Assert.False(New cPerson(m_oDc, False).Load(added.PersonID))
     End Sub
 
-    <DbFact>
+    <SqlFact>
     Public Sub ServiceReferralIsStoredWithItsStaffAndOrganizationReferrals()
         Dim person As cPerson = NewPerson(Database.Unique("Caller"))
         Dim org As New cOrganization(m_oDc, False)
@@ -73,7 +73,7 @@ Public Class JobTests
         Assert.Equal({org.OrganizationID}, loaded.ReferredToOrgs.Rows.Cast(Of DataRow).Select(Function(r) CInt(r("OrganizationID"))).ToArray())
     End Sub
 
-    <DbFact>
+    <SqlFact>
     Public Sub OrganizationIsAddedFromTheLog()
         Dim org As New cOrganization(m_oDc, False)
         Dim sName As String = Database.Unique("Center ")
@@ -88,7 +88,7 @@ Public Class JobTests
         Assert.Equal("Pat", loaded.POC)
     End Sub
 
-    <DbFact>
+    <SqlFact>
     Public Sub SiteProfileIsLoadedAndSaved()
         Dim profile As New cSiteProfile(m_oDc)
         Assert.True(profile.Load())
@@ -104,7 +104,7 @@ Public Class JobTests
         loaded.Update(False)
     End Sub
 
-    <DbFact>
+    <SqlFact>
     Public Sub DatabaseUserIsFoundByTheLoginName()
         ' As cApp.CheckUser: the platform's login name, then the user stored under it.
         Dim user As New cDatabaseUser(m_oDc)
@@ -123,7 +123,7 @@ Public Class JobTests
         Assert.Equal(Environment.UserName, user.UserName, ignoreCase:=True)
     End Sub
 
-    <DbFact>
+    <SqlFact>
     Public Sub GrantCodeIsEditedThroughTheGridInterface()
         ' The configuration grids drive code tables through IDatabaseObject only.
         Dim grant As IDatabaseObject = New cGrantCode(m_oDc)
@@ -143,7 +143,7 @@ Public Class JobTests
         Assert.False(cGrantCode.GrantIDExists(m_oDc, id))
     End Sub
 
-    <DbFact>
+    <SqlFact>
     Public Sub PeopleAreCollectedByContactTypeAndByGrantIntake()
         Dim consumer As cPerson = NewPerson(Database.Unique("Consumer"), Constants.ContactTypes.Consumer)
         Dim vendor As cPerson = NewPerson(Database.Unique("Vendor"), Constants.ContactTypes.Vendor)
@@ -169,7 +169,7 @@ Public Class JobTests
         Assert.Equal(vendor.PersonID, byGrant.Item(0).PersonID)
     End Sub
 
-    <DbFact>
+    <SqlFact>
     Public Sub WorkLogIsCollectedByDateRangeIncludingTheWholeLastDay()
         Dim sNote As String = Database.Unique("work ")
         Dim days As Date() = {New Date(2023, 5, 1, 9, 0, 0), New Date(2023, 5, 3, 23, 30, 0), New Date(2023, 5, 4, 0, 0, 0)}

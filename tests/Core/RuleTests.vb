@@ -2,7 +2,7 @@
 ' clean-up of the I&R referral lists and the consumer history codes the reports count.
 Public Class RuleTests
 
-    Private ReadOnly m_oDc As CDataClientBase = Database.NewClient()
+    Private ReadOnly m_oDc As CDataClientBase = StandIn.NewClient()
 
     Private Function AddPerson(Optional isReplica As Boolean = False) As cPerson
         Dim p As New cPerson(m_oDc, isReplica)
@@ -20,7 +20,7 @@ Public Class RuleTests
         Return p
     End Function
 
-    <DbFact>
+    <SqlFact>
     Public Sub StaleCopyIsRefusedUnlessTheCheckIsWaived()
         Dim id As Integer = AddPerson().PersonID
         Dim first As cPerson = Reload(id)
@@ -37,7 +37,7 @@ Public Class RuleTests
         Assert.Equal("Buffalo", Reload(id).City)
     End Sub
 
-    <DbFact>
+    <SqlFact>
     Public Sub ReplicaMarksAddedRowsNewAndEditedRowsChanged()
         Dim added As cPerson = AddPerson(isReplica:=True)
         Dim stored As cPerson = Reload(added.PersonID, True)
@@ -57,7 +57,7 @@ Public Class RuleTests
         Assert.False(Reload(local.PersonID).rChange)
     End Sub
 
-    <DbFact>
+    <SqlFact>
     Public Sub StaffReferralsDropRepeatsAndThePrimaryReferral()
         Dim ir As New cServiceReferral(m_oDc, False, 1)
         ir.PersonID = AddPerson().PersonID
@@ -79,7 +79,7 @@ Public Class RuleTests
         Assert.Equal({3, 4}, stored.ToArray())
     End Sub
 
-    <DbFact>
+    <SqlFact>
     Public Sub HistoryCodesDecideInactiveReactivatedAndBecameConsumer()
         Dim p As cPerson = AddPerson()
         Dim begin As New Date(2024, 1, 1), finish As New Date(2024, 4, 1)
