@@ -34,19 +34,25 @@ if [ -f stubs/SqlServer/bin/SqlServerStandIn.exe ]; then
 fi
 
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
-status=0
+status=0; passed=0; failed=0; skipped=0
 for dll in $(find tests -path "*/bin/*" -name "*.Tests.dll" | sort); do
-  name=$(basename "$dll" .dll)
+  name=$(basename "$dll" .dll); log="$work/$name.log"
   echo "== $name"
   # A test that waits on a window no one answers fails the run instead of holding it.
-  timeout 1200 xvfb-run -a mono "$runner" "$dll" -noshadow -nologo -xml "$work/$name.xml" || status=1
+  setsid timeout 1200 xvfb-run -a mono "$runner" "$dll" -noshadow -nologo -verbose > "$log" 2>&1 &
+  pid=$!
+  # Mono at times hangs unloading the test domain after the last test has finished; the results
+  # are in the log by then, so the runner has a minute to exit and is stopped after that.
+  until ! kill -0 $pid 2>/dev/null || grep -q "Finished: *$name\$" "$log"; do sleep 1; done
+  for i in $(seq 1 60); do kill -0 $pid 2>/dev/null || break; sleep 1; done
+  kill -0 $pid 2>/dev/null && echo "(the runner did not exit after $name finished: stopped)"
+  kill -- -$pid 2>/dev/null || true
+  wait $pid || true
+  grep -v '\[STARTING\]\|\[FINISHED\]' "$log" || true
+  f=$(grep -c '\[FAIL\]' "$log" || true); k=$(grep -c '\[SKIP\]' "$log" || true)
+  passed=$((passed + $(grep -c '\[FINISHED\]' "$log" || true) - f - k)); failed=$((failed + f)); skipped=$((skipped + k))
+  # The assembly counts only when the runner finished it with no failure.
+  grep -q "Finished: *$name\$" "$log" && [ "$f" -eq 0 ] || status=1
 done
-python3 - "$work" <<'PY'
-import glob, sys, xml.etree.ElementTree as ET
-p = f = s = 0
-for x in glob.glob(sys.argv[1] + '/*.xml'):
-    for a in ET.parse(x).getroot().iter('assembly'):
-        p += int(a.get('passed', 0)); f += int(a.get('failed', 0)) + int(a.get('errors', 0)); s += int(a.get('skipped', 0))
-print(f'{p} passed, {f} failed, {s} skipped')
-PY
+echo "$passed passed, $failed failed, $skipped skipped"
 exit $status
