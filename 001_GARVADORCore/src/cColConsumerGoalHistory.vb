@@ -57,7 +57,8 @@ Public Class cColConsumerGoalHistory
         buildSQL.AddItem("[Consumer Goal History].GoalFinishDate IS NULL OR [Consumer Goal History].GoalFinishDate >= " & _
                          m_oDataClient.FormatDate(_dStartDate, False))
 
-        If sGrantIDs.Length > 0 Then
+        ' The reports pass their grant as an Integer, 0 for all grants: "0" sets no grant filter.
+        If sGrantIDs.Length > 0 AndAlso sGrantIDs <> "0" Then
             Dim grantIDList As New List(Of String)
             For Each sGrantID As String In sGrantIDs.Split(","c)
                 Dim iGrantID As Integer
@@ -69,7 +70,6 @@ Public Class cColConsumerGoalHistory
             ' (NULL) is never true, so the grant filter then matches no rows.
             If grantIDList.Count = 0 Then grantIDList.Add("NULL")
             buildSQL.AddItem("[Intake History].GrantId in (" & String.Join(",", grantIDList) & ")")
-            'we dont need to check for grant id=0, ManagerService.vb CheckDataFilterOnField() already checks for it
             buildSQL.AddItem("([Intake History].StartDate < " & m_oDataClient.FormatDate(_dEndDate, False) & " And [Intake History].EndDate is Null) OR " & _
                                 "([Intake History].EndDate >= " & m_oDataClient.FormatDate(_dStartDate, False) & " And [Intake History].EndDate < " & m_oDataClient.FormatDate(_dEndDate, False) & ")")
             buildSQL.SQL = "SELECT [Consumer Goal History].HID FROM [Consumer Goal History] LEFT JOIN [Intake History] ON [Consumer Goal History].PersonID = [Intake History].PersonID"
