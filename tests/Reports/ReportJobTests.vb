@@ -64,6 +64,23 @@ Public Class ReportJobTests
     End Sub
 
     <SqlFact>
+    Public Sub ConsumerSummaryListsEachConsumersGoalsOfThePeriodForAllGrants()
+        Dim month As Date = FreshMonth()
+        Dim p As cPerson = Seed.Person(Unique("Goal"))
+        Seed.Goal(p, 1, month.AddMonths(-2), month.AddDays(10))
+        Seed.Goal(p, 3, month.AddDays(5))
+        Seed.Goal(p, 5, month.AddMonths(-3), month.AddMonths(-1))
+
+        Dim report As New cConsumerSummaryReport(App.Value, Period(month), False, False, False, False, False)
+        Run(report)
+
+        ' The goal met in the period and the one in progress, not the one finished before it; Met
+        ' is the 5th column of the Consumer Goals sheet.
+        Dim rows = Workbook(report).Worksheet("Consumer Goals").RowsUsed().Where(Function(r) r.Cell(1).GetString() = CStr(p.PersonID))
+        Assert.Equal({"No", "Yes"}, rows.Select(Function(r) r.Cell(5).GetString()).OrderBy(Function(s) s))
+    End Sub
+
+    <SqlFact>
     Public Sub GeographicClientProfileCountsPeopleServedByZip()
         Dim month As Date = FreshMonth()
         Dim svc As cService = Seed.Service(Unique("Svc"))

@@ -63,6 +63,38 @@ Public Class RuleTests
     End Sub
 
     <SqlFact>
+    Public Sub ConsumerGoalsCountUnderAllGrantsAndUnderAChosenGrantOnlyForItsConsumers()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim grantIDs As New List(Of Integer)
+        ' A consumer under each of two grants: one met a Self-Advocacy goal in the period, the
+        ' other has a Mobility goal in progress.
+        For Each aim In {Tuple.Create(1, month.AddDays(10)), Tuple.Create(3, Date.MinValue)}
+            Dim grant As New cGrantCode(App.Value.DataClient)
+            grant.GrantCode = Unique("G")
+            grant.GrantName = grant.GrantCode
+            Assert.True(grant.Add())
+            grantIDs.Add(grant.GrantID)
+            Dim p As cPerson = Seed.Person(Unique("Goal"))
+            Seed.History(p, month.AddDays(3), svc.ServiceID)
+            Seed.Execute("INSERT INTO [Intake History] (PersonID, GrantID, StartDate) VALUES (@p0, @p1, @p2)", p.PersonID, grant.GrantID, month.AddMonths(-2))
+            Seed.Goal(p, aim.Item1, month.AddMonths(-1), aim.Item2)
+        Next
+        ' Goals set (GS), met (GA) and in progress (IP); Self-Advocacy is A, Mobility C.
+        Dim counts = Function(report As cReportBase) {"Sub3SecBGSA", "Sub3SecBGAA", "Sub3SecBGSC", "Sub3SecBIPC"}.Select(Function(b) Bookmark(report, b)).ToArray()
+
+        Dim all As New c704Report(App.Value, "704 Report.docx", Period(month))
+        Run(all)
+        Assert.Equal({"1", "1", "1", "1"}, counts(all))
+
+        Dim args As NameValueCollection = Period(month)
+        args.Set("GrantIDs", CStr(grantIDs(0)))
+        Dim one As New c704Report(App.Value, "704 Report.docx", args)
+        Run(one)
+        Assert.Equal({"1", "1", "0", "0"}, counts(one))
+    End Sub
+
+    <SqlFact>
     Public Sub AChosenLetterQueuesTheConsumersOfAMailingListReportButNotTheDead()
         Dim month As Date = FreshMonth()
         Dim svc As cService = Seed.Service(Unique("Svc"))

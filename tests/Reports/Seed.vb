@@ -45,6 +45,16 @@ Public Module Seed
         Return h
     End Function
 
+    ''' <summary>A Consumer Goal History entry under an achievement code, open unless it has a finish date.</summary>
+    Public Function Goal(person As cPerson, achievementID As Integer, start As Date, Optional finish As Date = Nothing) As cConsumerGoalHistory
+        Dim g As New cConsumerGoalHistory(Dc, False, person.PersonID, 1)
+        g.AchievementID = achievementID
+        g.GoalStartDate = start
+        g.GoalFinishDate = finish
+        Assert.True(g.Add())
+        Return g
+    End Function
+
     ''' <summary>The grant coded BFS that the RSA Title VII Chapter 2 and BFS reports count under.</summary>
     Public Function BfsGrant() As Integer
         Dim id As Integer = ReportingFunctions.getBFSGrantID(Dc)
