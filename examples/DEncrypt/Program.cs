@@ -23,7 +23,7 @@ static class Program
         if (processArgs == null)
         {
             Application.EnableVisualStyles();
-            Application.Run(new frmAutomation());
+            new frmAutomation().ShowDialog();
         }
         else if (string.IsNullOrEmpty(processArgs.Source))
         {
