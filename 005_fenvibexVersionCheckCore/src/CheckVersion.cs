@@ -1,4 +1,5 @@
 using System;
+using System.ComponentModel;
 using System.Diagnostics;
 using System.Drawing;
 using System.IO;
@@ -180,7 +181,15 @@ namespace fenvibex.VersionCheck.Core
 
             if (m_startSetup)
             {
-                Process.Start(SetupFile);
+                try
+                {
+                    Process.Start(SetupFile);
+                }
+                catch (Win32Exception)
+                {
+                    // A setup that cannot be started (no program opens it) is not started; the version found is kept.
+                    return false;
+                }
                 m_setupStarted = true;
             }
             return true;

@@ -79,6 +79,22 @@ namespace VersionCheck.Tests
         }
 
         [Fact]
+        public void SetupThatCannotBeStartedKeepsTheVersionFound()
+        {
+            // As cApp checks: download automatically and start the setup, which nothing here opens.
+            CheckVersion cv = new CheckVersion(m_server.Url, Platform.FTP) { DownloadAutomatically = true };
+            ManualResetEvent done = new ManualResetEvent(false);
+            cv.CheckVersionComplete += (sender, setupStarted, downloadSuccessful) => done.Set();
+
+            cv.CheckAsync(UpdateServerFixture.AppId, "2.0", true);
+
+            Assert.True(done.WaitOne(10000));
+            Assert.Equal(new Version(2, 0, 1), cv.NewVersion.Version);
+            Assert.False(cv.IsCurrent);
+            File.Delete(cv.SetupFile);
+        }
+
+        [Fact]
         public void CurrentVersionReportsIsCurrent()
         {
             CheckVersion cv = new CheckVersion(m_server.Url, Platform.FTP) { DownloadAutomatically = true };
