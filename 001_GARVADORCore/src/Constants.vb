@@ -98,6 +98,11 @@ Public Class Constants
         Education
         Outreach
         Collaboration
+        Training
+        AssessmentVisits
+        Employer
+        Placements
+        JobAnalysis
     End Enum
 
     Public Enum CommunityGoalCodes
@@ -141,6 +146,8 @@ Public Class Constants
         FamilyFriend = 2
         ProfessionalRep = 3
         AgencyOrgContact = 4
+        Leaver = 5
+        Referral = 6
         Inactive = 7
         StaffMember = 8
         IandR = 10
@@ -313,6 +320,29 @@ Public Class Constants
         Youth
         Vocational
         Other
+        ComprehensiveAssessment
+        UniqueVocationalAssessment
+        IndependentLivingAssessment
+        Case_Management_Services
+        BusinessServices
+        ADconstructionOrRehabilitation
+        ADjobDevelopment
+        ADsupportedEmployment
+        ADplacement
+        ADreinstatement
+        HRtraining
+        HRgenericTraining
+        HRjobReadiness
+        HRrehabilitationTechnology
+        HRhealthCounsellingAndGuidance
+        HRadjustmentToDisabilityAndWorkhab
+        HRoccupationalOrVocamentalTraining
+        HRhomeModifications
+        HRinitialProsthetics
+        Ombudsman_Services
+        Goodwill_Entrepreneururship
+        AttendantCare
+        OVRTuitionAndFees
     End Enum
 
     Public Enum MIConsumerServiceCodes

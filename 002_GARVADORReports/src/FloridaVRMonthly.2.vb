@@ -632,10 +632,10 @@ Partial Public Class FloridaVRMonthly
 		' stays on screen. When the window is not split the active pane's view is set; otherwise
 		' the window's view is set.
 		Try
-			If WordApp.ActiveWindow.View.SplitSpecial = Microsoft.Office.Interop.Word.WdSpecialPane.wdPaneNone Then
-				WordApp.ActiveWindow.ActivePane.View.Type = Microsoft.Office.Interop.Word.WdViewType.wdPrintView
+			If WordApp.ActiveWindow.View.SplitSpecial = 0 Then 'wdPaneNone
+				WordApp.ActiveWindow.ActivePane.View.Type = 3 'wdPrintView
 			Else
-				WordApp.ActiveWindow.View.Type = Microsoft.Office.Interop.Word.WdViewType.wdPrintView
+				WordApp.ActiveWindow.View.Type = 3 'wdPrintView
 			End If
 		Catch
 		End Try

@@ -74,6 +74,7 @@ Partial Public Class FloridaVRMonthly
         Me.CalculateIndividualServices(GetPeopleByServiceOptions.ServicesCompleted)
         RaiseEventReportStatusMessage("Step 4 of 6:  Calculating Consumer Achievements")
         Me.CalculateConsumerAchievements()
+        Me.CalculateImprovedAccess()
         RaiseEventReportStatusMessage("Step 5 of 6:  Calculating Community Activities")
         Me.CalculateCommunityActivities()
         RaiseEventReportStatusMessage("Step 6 of 6:  Creating Report")
@@ -98,7 +99,7 @@ Partial Public Class FloridaVRMonthly
             thesePeople.CollectByContactTypes(New GARVADOR.Core.Constants.ContactTypes() {GARVADOR.Core.Constants.ContactTypes.Consumer, GARVADOR.Core.Constants.ContactTypes.Leaver, GARVADOR.Core.Constants.ContactTypes.Referral}, Me.m_sCountyIDs, 0, Nothing)
         Else
 
-            thesePeople.CollectByGrant(Me.m_iGrantID, Me.StartDate, Me.StopDate, Me.m_sCountyIDs, New GARVADOR.Core.Constants.ContactTypes() {GARVADOR.Core.Constants.ContactTypes.Consumer, GARVADOR.Core.Constants.ContactTypes.Leaver, GARVADOR.Core.Constants.ContactTypes.Referral}, 0, Nothing)
+            thesePeople.CollectByGrant(Me.m_iGrantID, Me.StartDate, Me.StopDate, Me.m_sCountyIDs, New GARVADOR.Core.Constants.ContactTypes() {GARVADOR.Core.Constants.ContactTypes.Consumer, GARVADOR.Core.Constants.ContactTypes.Leaver, GARVADOR.Core.Constants.ContactTypes.Referral}, 0)
 
         End If
 
@@ -302,7 +303,7 @@ Partial Public Class FloridaVRMonthly
                             Me.m_iGrantID, Me.m_oApp.DataClient.FormatDate(Me.StartDate, False), Me.m_oApp.DataClient.FormatDate(Me.StopDate, False))
                 End If
                 sCounty = ""
-                If (Me.m_sCountyIDs > 0) Then
+                If (Me.m_sCountyIDs.Length > 0) Then
                     sCounty = "People.CountyID in (" & Me.m_sCountyIDs & ") AND "
                 End If
                 'Input Req# D 126

@@ -147,6 +147,8 @@ Partial Public Class frmMain
                     End If
 
                     oReport = New cP2PSummaryReport(GarvadorApp, sReportPath, ReportArgs)
+                Case ReportConstants.Reports.FLVRMonthly
+                    oReport = New FloridaVRMonthly(GarvadorApp, ReportArgs)
                 Case ReportConstants.Reports.PeopleReport
                     oReport = New cPeopleReport(GarvadorApp, ReportArgs)
                 Case ReportConstants.Reports.RSATitleVIIChapter2Detail

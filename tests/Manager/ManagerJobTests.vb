@@ -97,6 +97,74 @@ Public Class ManagerJobTests
         Assert.True(output.Contains("Report Generated Successfully"), output)
     End Sub
 
+    ''' <summary>
+    ''' Generate Report on the FL VR monthly report (a Florida centre's, code 16) for a month: the
+    ''' consumers, leavers and referrals served, new and carried over within the fiscal year, and
+    ''' the hours of a Florida service and community activity split by the staff member's hours
+    ''' allocation, in the Word document (the stand-in's temp copy of the template).
+    ''' </summary>
+    <SqlFact>
+    Public Sub GenerateReportWritesTheFloridaVRMonthlyReport()
+        Dim app As GARVADOR.WindowsForms.cApp = NewApp()
+        Dim dc As fenvibex.DataTools.CDataClientBase = app.DataClient
+        Dim month As New Date(1800 + New Random().Next(0, 7000), 3, 1)
+        Dim staff As New cDatabaseUser(dc) With {.UserName = "fl" & Guid.NewGuid().ToString("N").Substring(0, 8), .FirstName = "Flo", .LastName = "Staff"}
+        Assert.True(staff.Add())
+        Dim share As New SqlClient.SqlCommand("INSERT INTO [Florida Hours Allocation] (UserID, SSA, PartB, GenRev, Other) VALUES (@p0, 50, 25, 25, 0)")
+        share.Parameters.AddWithValue("@p0", staff.UserID)
+        dc.ExecuteNonQuery(share)
+        Dim svc As New cService(dc) With {.ServiceID = New Random().Next(1000, Integer.MaxValue), .Service = staff.UserName, .ISServiceCode = Constants.ISServiceCodes.ComprehensiveAssessment, .Active = True}
+        Assert.True(svc.Add())
+        Dim give = Sub(p As cPerson, day As Date, hours As Decimal)
+                       Dim h As New cConsumerHistory(dc, False, p.PersonID, staff.UserID) With {.Date = day, .ServiceID = svc.ServiceID, .Hours = hours, .HistoryCodeID = Constants.HistoryCodes.GeneralCaseNote}
+                       Assert.True(h.Add())
+                   End Sub
+        Dim serve = Function(contact As Constants.ContactTypes, day As Date, hours As Decimal) As cPerson
+                        Dim p As New cPerson(dc, False) With {.FirstName = "Fl", .LastName = staff.UserName, .ContactID = contact, .UserID = 1}
+                        Assert.True(p.Add())
+                        give(p, day, hours)
+                        Return p
+                    End Function
+        give(serve(Constants.ContactTypes.Consumer, month.AddMonths(-2), 1D), month.AddDays(2), 0.5D)
+        serve(Constants.ContactTypes.Consumer, month.AddDays(4), 4D)
+        serve(Constants.ContactTypes.Leaver, month.AddDays(9), 1D)
+        serve(Constants.ContactTypes.Referral, month.AddDays(20), 0.5D)
+        Dim goal As New cCommunityGoalHistory(dc, False, staff.UserID) With {.GoalName = staff.UserName, .ActivityID = Constants.CommunityActivityCodes.Training, .GoalStartDate = month.AddMonths(-1)}
+        Assert.True(goal.Add())
+        Dim work As New cWorkLog(dc, False, staff.UserID) With {.Date = month.AddDays(6), .Hours = 2D, .CommunityGoalHID = goal.HID, .UserID = staff.UserID}
+        Assert.True(work.Add())
+
+        Dim output As String = ""
+        WithWindows(Sub()
+                        Using frm As New RalveFen.frmMain(app)
+                            frm.Show()
+                            ' Listed for a Florida centre only: added as BuildReportList adds it there.
+                            Dim list As ComboBox = Find(Of ComboBox)(frm, "acReports")
+                            list.SelectedIndex = list.Items.Add(New WinFormControls.cComboBoxItem(16, "FL VR Monthly Report (MS Word)"))
+                            Find(Of DateTimePicker)(frm, "dtStop").Value = month.AddDays(14)
+                            Find(Of Button)(frm, "btnDoReport").PerformClick()
+                            Dim txt As TextBox = Find(Of TextBox)(frm, "txtOutput")
+                            WaitFor(Function() txt.Text.Contains("Report Generated") OrElse txt.Text.Contains("Report Error"), 120)
+                            output = txt.Text
+                        End Using
+                    End Sub, AddressOf SayYes)
+        Assert.True(output.Contains("Report Generated Successfully"), output)
+
+        ' What the report typed at each bookmark, after the template's "Name: " label.
+        Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        IO.Compression.ZipFile.ExtractToDirectory(Path.Combine(Path.GetTempPath(), "Florida VR Monthly Report.doc"), folder)
+        Dim w As Xml.Linq.XNamespace = "http://schemas.openxmlformats.org/wordprocessingml/2006/main"
+        Dim typed As Dictionary(Of String, String) = Xml.Linq.XDocument.Load(Path.Combine(folder, "word", "document.xml")).Descendants(w + "bookmarkStart").ToDictionary(
+            Function(b) b.Attribute(w + "name").Value, Function(b) Mid(String.Concat(b.Parent.Descendants(w + "t").Select(Function(t) t.Value)), b.Attribute(w + "name").Value.Length + 3))
+        Directory.Delete(folder, True)
+        ' One consumer carried over from earlier in the fiscal year (from July 1), three new.
+        Assert.Equal({"1", "3", "4"}, {typed("Part2A1"), typed("Part2A2"), typed("Part2A3")})
+        ' The month's 6 hours of the Florida service, split 50/25/25/0.
+        Assert.Equal({"6.00", "3.00", "1.50", "1.50", "-"}, Enumerable.Range(1, 5).Select(Function(i) typed("ServicesA" & i)))
+        ' The 2 hours of community work on a Florida training goal, split the same way.
+        Assert.Equal({"2.00", "1.00", "0.50", "0.50", "-"}, Enumerable.Range(1, 5).Select(Function(i) typed("ActivitiesA" & i)))
+    End Sub
+
     ''' <summary>Config, Run QC Report: the configuration check, then the QC report through the Excel stand-in.</summary>
     <SqlFact>
     Public Sub QCReportMenuRunsTheQCReport()
