@@ -1161,6 +1161,7 @@ Public Class CollectionDataGridView
         Next
     End Sub
     Private Sub dgv_DataError(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles dgv.DataError
+        If StoreParsedValue(Me.dgv, e) Then Return
         Dim err As Exception = e.Exception
         If e.ColumnIndex >= 0 And e.RowIndex >= 0 Then
             Dim cell As DataGridViewCell = Me.dgv(e.ColumnIndex, e.RowIndex)
@@ -1195,12 +1196,73 @@ Public Class CollectionDataGridView
     Private Sub dgv_RowLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgv.RowLeave
         ' Commits the pending cell edit so that RowValidating sees the final values.
         Me.dgv.EndEdit()
+        If m_bCheckingRow Then Return
+        m_bRowValidating = False
+        m_RowLeft = Nothing
+        If BindingSource IsNot Nothing AndAlso e.RowIndex >= 0 AndAlso e.RowIndex < BindingSource.Count Then m_RowLeft = TryCast(BindingSource(e.RowIndex), IDatabaseObject)
     End Sub
+
+    ' Mono's grid raises RowLeave on every move of the current cell, within a row as well, and never
+    ' RowValidating. The record left waits here for the next RowEnter: when another row was entered
+    ' and no RowValidating has checked it, the row check runs then, and a refused row is made
+    ' current again.
+    Private m_RowLeft As IDatabaseObject = Nothing
+    Private m_bRowValidating As Boolean = False
+    Private m_bCheckingRow As Boolean = False
+    Private Sub dgv_RowEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgv.RowEnter
+        If m_bCheckingRow Then Return
+        Dim left As IDatabaseObject = m_RowLeft
+        m_RowLeft = Nothing
+        If left Is Nothing OrElse m_bRowValidating Then Return
+        Dim index As Integer = BindingSource.IndexOf(left)
+        If index > -1 AndAlso index <> e.RowIndex AndAlso Not RowIsValid(index) Then
+            Me.BeginInvoke(New MethodInvoker(Sub() ReturnToRow(index)))
+        End If
+    End Sub
+    ''' <summary>
+    ''' Makes a refused row current again, as when RowValidating is cancelled, once the grid has
+    ''' finished its move.
+    ''' </summary>
+    Private Sub ReturnToRow(ByVal rowIndex As Integer)
+        If rowIndex >= Me.dgv.Rows.Count Then Return
+        m_bCheckingRow = True
+        Try
+            Me.dgv.CurrentCell = Me.dgv(Math.Max(Me.dgv.CurrentCellAddress.X, 0), rowIndex)
+        Finally
+            m_bCheckingRow = False
+        End Try
+    End Sub
+    ''' <summary>
+    ''' When the focus leaves the grid, the grid checks the current row in RowValidating before it
+    ''' raises Validating. Where it did not, the check runs here, and a refused row keeps the focus.
+    ''' </summary>
+    Private Sub dgv_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles dgv.Validating
+        m_RowLeft = Nothing
+        If m_bRowValidating Then
+            m_bRowValidating = False
+        ElseIf Me.dgv.CurrentCellAddress.Y > -1 Then
+            e.Cancel = Not RowIsValid(Me.dgv.CurrentCellAddress.Y)
+        End If
+    End Sub
+    Private Function RowIsValid(ByVal rowIndex As Integer) As Boolean
+        Dim e As New DataGridViewCellCancelEventArgs(Me.dgv.CurrentCellAddress.X, rowIndex)
+        m_bCheckingRow = True
+        Try
+            CheckRow(e)
+        Finally
+            m_bCheckingRow = False
+        End Try
+        Return Not e.Cancel
+    End Function
     Private Sub dgv_RowValidated(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgv.RowValidated
         ' Reset errortext message
         Me.dgv.Rows(e.RowIndex).ErrorText = String.Empty
     End Sub
     Private Sub dgv_RowValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles dgv.RowValidating
+        m_bRowValidating = True
+        CheckRow(e)
+    End Sub
+    Private Sub CheckRow(ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs)
         If e.RowIndex < BindingSource.Count AndAlso e.RowIndex >= 0 Then
             Dim DbObj As IDatabaseObject = TryCast(BindingSource(e.RowIndex), IDatabaseObject)
 

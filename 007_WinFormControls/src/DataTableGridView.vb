@@ -289,6 +289,8 @@ Public Property [ReadOnly]() As Boolean
         m_BindingSource.Dispose()
       End If
       m_BindingSource = New BindingSource()
+      m_RowLeft = -1
+      m_HeldRow = -1
       m_BindingSource.DataSource = value
       ' A blank row is appended only if no live row already matches a freshly initialized new row,
       ' so rebinding the same table does not stack blank rows.
@@ -434,6 +436,7 @@ Public Property [ReadOnly]() As Boolean
   ''' Errors on Added rows are left alone, since these are the blank or just-added rows.
   ''' </summary>
   Private Sub dgv_DataError(ByVal sender As Object, ByVal e As DataGridViewDataErrorEventArgs) Handles dgv.DataError
+    If StoreParsedValue(Me.dgv, e) Then Exit Sub
     Dim er As Exception = e.Exception
     If (e.ColumnIndex >= 0) And (e.RowIndex >= 0) Then         ' if we have column and row indexes
       If (Me.dgv.Rows(e.RowIndex).DataBoundItem Is Nothing OrElse TryCast(Me.dgv.Rows(e.RowIndex).DataBoundItem.Row, DataRow).RowState <> DataRowState.Added) Then       ' and if we did not just attempt to add a row
@@ -675,8 +678,16 @@ Public Property [ReadOnly]() As Boolean
             And (e.NewIndex > -1) _
             And (e.NewIndex = Me.BindingSource.Position) Then
 
-      ' ensure the changes are immediately propagated to the data tier
-      Me.dgv.EndEdit()
+      ' ensure the changes are immediately propagated to the data tier, but not again from within
+      ' the commit this EndEdit makes (Mono's grid does not guard against it and recurses)
+      If Not m_bEndingEdit Then
+        m_bEndingEdit = True
+        Try
+          Me.dgv.EndEdit()
+        Finally
+          m_bEndingEdit = False
+        End Try
+      End If
       Dim curRow As DataRowView = TryCast(Me.BindingSource.Item(e.NewIndex), DataRowView)
 
       If (Not curRow Is Nothing) Then
@@ -685,7 +696,13 @@ Public Property [ReadOnly]() As Boolean
         If curRow.Row.RowState = DataRowState.Modified _
             Or curRow.Row.RowState = DataRowState.Added Then
 
-          RaiseEvent CurrentDataChanged(Me, e.NewIndex)
+          ' A change not yet through the row check waits for it (see dgv_RowEnter).
+          If m_bRowValidating Then
+            m_HeldRow = -1
+            RaiseEvent CurrentDataChanged(Me, e.NewIndex)
+          Else
+            m_HeldRow = e.NewIndex
+          End If
 
         End If
 
@@ -698,11 +715,20 @@ Public Property [ReadOnly]() As Boolean
   ''' result keeps the user on the row uncommitted.
   ''' </summary>
   Private Sub dgv_RowValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles dgv.RowValidating
+    m_bRowValidating = True
+    CheckRow(e)
+  End Sub
+
+  ''' <summary>
+  ''' A row counts as changed while the grid holds it dirty, while its values are proposed but not
+  ''' committed, or while its committed change waits for this check.
+  ''' </summary>
+  Private Sub CheckRow(ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs)
     'Validate the current row
     If e.RowIndex >= Me.BindingSource.Count OrElse e.RowIndex < 0 Then Exit Sub
     Dim curRow As DataRowView = TryCast(Me.BindingSource.Item(e.RowIndex), DataRowView)
     If (Not curRow Is Nothing) Then
-      If Me.dgv.IsCurrentRowDirty Then
+      If Me.dgv.IsCurrentRowDirty OrElse curRow.Row.HasVersion(DataRowVersion.Proposed) OrElse e.RowIndex = m_HeldRow Then
 
         Dim args As New ValidateRowEventArgs(curRow, e.RowIndex)
 
@@ -712,6 +738,88 @@ Public Property [ReadOnly]() As Boolean
         End If
       End If
     End If
+  End Sub
+
+  ' Mono's grid raises RowLeave on every move of the current cell, within a row as well, and never
+  ' RowValidating; it commits the row edit as the position moves, before RowEnter. The row left
+  ' waits here for the next RowEnter and a change committed meanwhile is held: when another row was
+  ' entered and no RowValidating has checked it, the row check runs then; the held change is handed
+  ' on once the row passes, and a refused row is made current again.
+  Private m_RowLeft As Integer = -1
+  Private m_HeldRow As Integer = -1
+  Private m_bRowValidating As Boolean = False
+  Private m_bCheckingRow As Boolean = False
+  Private m_bEndingEdit As Boolean = False
+
+  Private Sub dgv_RowLeave(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles dgv.RowLeave
+    If m_bCheckingRow Then Exit Sub
+    m_bRowValidating = False
+    m_RowLeft = e.RowIndex
+  End Sub
+
+  Private Sub dgv_RowEnter(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles dgv.RowEnter
+    If m_bCheckingRow Then Exit Sub
+    Dim left As Integer = m_RowLeft
+    m_RowLeft = -1
+    If left < 0 OrElse left = e.RowIndex Then Exit Sub
+    If m_bRowValidating OrElse RowIsValid(left) Then
+      ' Handed on once the grid has finished moving, as a handler may rebind the grid.
+      Dim row As Integer = m_HeldRow
+      m_HeldRow = -1
+      If row > -1 Then Me.BeginInvoke(New MethodInvoker(Sub() RaiseEvent CurrentDataChanged(Me, row)))
+    Else
+      Me.BeginInvoke(New MethodInvoker(Sub() ReturnToRow(left)))
+    End If
+  End Sub
+
+  ''' <summary>
+  ''' Makes a refused row current again, as when RowValidating is cancelled, once the grid has
+  ''' finished its move.
+  ''' </summary>
+  Private Sub ReturnToRow(ByVal rowIndex As Integer)
+    If rowIndex >= Me.dgv.Rows.Count Then Exit Sub
+    m_bCheckingRow = True
+    Try
+      Me.dgv.CurrentCell = Me.dgv(Math.Max(Me.dgv.CurrentCellAddress.X, 0), rowIndex)
+    Finally
+      m_bCheckingRow = False
+    End Try
+  End Sub
+
+  ''' <summary>
+  ''' When the focus leaves the grid, the grid checks the current row in RowValidating and commits it
+  ''' before it raises Validating. Where it did not, both are done here, and a refused row keeps the
+  ''' focus.
+  ''' </summary>
+  Private Sub dgv_Validating(ByVal sender As Object, ByVal e As CancelEventArgs) Handles dgv.Validating
+    m_RowLeft = -1
+    If Not m_bRowValidating AndAlso Me.dgv.CurrentCellAddress.Y > -1 Then
+      If Not RowIsValid(Me.dgv.CurrentCellAddress.Y) Then
+        e.Cancel = True
+        Exit Sub
+      End If
+      m_bRowValidating = True
+      Me.BindingSource.EndEdit()
+    End If
+    m_bRowValidating = False
+    RaiseHeldChange()
+  End Sub
+
+  Private Function RowIsValid(ByVal rowIndex As Integer) As Boolean
+    Dim e As New DataGridViewCellCancelEventArgs(Me.dgv.CurrentCellAddress.X, rowIndex)
+    m_bCheckingRow = True
+    Try
+      CheckRow(e)
+    Finally
+      m_bCheckingRow = False
+    End Try
+    Return Not e.Cancel
+  End Function
+
+  Private Sub RaiseHeldChange()
+    Dim row As Integer = m_HeldRow
+    m_HeldRow = -1
+    If row > -1 Then RaiseEvent CurrentDataChanged(Me, row)
   End Sub
 
   Private Sub dgv_CellEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgv.CellEnter

@@ -93,9 +93,13 @@ Public Class RecordNavigator
     End Function
 
     ''' <summary>
-    ''' Adds the record to the list and moves to it.
+    ''' Adds the record to the list and moves to it. The record shown is left, so its changes are
+    ''' saved first, as on any move: a list keyed by ID would put the new record in the place of an
+    ''' unsaved one, as both have ID 0.
     ''' </summary>
     Public Sub Add(ByVal item As IDatabaseObject)
+        Dim shown As IDatabaseObject = CurrentItem()
+        If shown IsNot Nothing AndAlso Not SaveItem(shown, True) AndAlso Not shown.IsNew Then shown.ReLoad()
         m_Source.Position = m_Source.Add(item)
     End Sub
 
@@ -145,7 +149,14 @@ Public Class RecordNavigator
 
     Private Function SaveItem(ByVal item As IDatabaseObject, ByVal promptUser As Boolean) As Boolean
         If Not item.HasChanges Then Return True
-        If item.IsNew Then Return item.Add()
+        If item.IsNew Then
+            ' A list keyed by ID holds a new record under ID 0, so once added it is set again in its
+            ' place under its own ID.
+            Dim index As Integer = m_Source.IndexOf(item)
+            If Not item.Add() Then Return False
+            If index > -1 Then m_Source(index) = item
+            Return True
+        End If
         If promptUser AndAlso Not m_bAutoSave AndAlso _
             MessageBox.Show(Me.FindForm, "Do you wish to save changes that have been made?", "Save Changes", _
                             MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button2) <> DialogResult.Yes Then Return False

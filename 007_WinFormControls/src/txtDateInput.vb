@@ -16,6 +16,8 @@ Public Class txtDateInput
     Private m_cErrColor As Color = Color.Red
     Private m_cFontColor As Color = Color.Black
     Private m_AllowFutureDate As Boolean = False
+    ' Set once TypeValidationCompleted has been handled for the current validation.
+    Private m_bTypeValidated As Boolean = False
 
     Public Event DateChanged As EventHandler
 
@@ -167,7 +169,26 @@ Public Class txtDateInput
         End If
     End Sub
 
+    ''' <summary>
+    ''' The base raises TypeValidationCompleted before Validating when the box is left; where it
+    ''' raises none (Mono's MaskedTextBox), the typed text is parsed here as the base would parse it
+    ''' and handed to the same handler, whose Cancel keeps the focus in the box.
+    ''' </summary>
+    Private Sub txtDateInput_Validating(ByVal sender As Object, ByVal e As CancelEventArgs) Handles Me.Validating
+        If m_bTypeValidated Then
+            m_bTypeValidated = False
+            Return
+        End If
+        Dim parsed As Date = Date.MinValue
+        Dim isValidInput As Boolean = MaskCompleted AndAlso Date.TryParse(Text, parsed)
+        Dim args As New TypeValidationEventArgs(ValidatingType, isValidInput, If(isValidInput, CObj(parsed), Nothing), Nothing)
+        txtDateInput_TypeValidationCompleted(Me, args)
+        m_bTypeValidated = False
+        e.Cancel = args.Cancel
+    End Sub
+
     Private Sub txtDateInput_TypeValidationCompleted(ByVal sender As Object, ByVal e As System.Windows.Forms.TypeValidationEventArgs) Handles Me.TypeValidationCompleted
+        m_bTypeValidated = True
         Dim bValid As Boolean = False
         Dim sTest As Date = Date.MinValue
         ' The time part is dropped so the comparison below is by calendar day only.

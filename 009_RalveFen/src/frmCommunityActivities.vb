@@ -130,11 +130,12 @@ Public Class frmCommunityActivities
 
     ''' <summary>
     ''' Each record carries its own Projects and Events lists, and the grids are pointed at them on
-    ''' every move. When the list is empty, Current is Nothing and the grids keep their previous
+    ''' every move. When the list is empty, or the position is still -1 as the data source is set
+    ''' (where Mono's Current throws rather than giving Nothing), the grids keep their previous
     ''' source.
     ''' </summary>
     Private Sub m_BindingSource_PositionChanged(sender As Object, e As EventArgs) Handles m_BindingSource.PositionChanged
-        If m_BindingSource.Current IsNot Nothing Then
+        If m_BindingSource.Position > -1 AndAlso m_BindingSource.Current IsNot Nothing Then
             dgvProjects.DataSource = CType(m_BindingSource.Current, cCommunityGoalHistory).Projects
             dgvEvents.DataSource = CType(m_BindingSource.Current, cCommunityGoalHistory).Events
         End If
