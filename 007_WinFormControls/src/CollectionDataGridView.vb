@@ -896,7 +896,11 @@ Public Class CollectionDataGridView
                 If Not e.Cancel Then
                     bWasSaved = dbObj.Add()
                     If bWasSaved Then
-                        If newIndex > -1 Then
+                        ' A list that no longer finds the object in its place (a list keyed by
+                        ' ID, now that the object has its ID) gets it again. A list that still
+                        ' holds it is left alone: adding it again announces a row that is not
+                        ' there, which Mono's grid shows as an extra empty row.
+                        If newIndex > -1 AndAlso Me.BindingSource.IndexOf(dbObj) <> newIndex Then
                             ' After the database add succeeds, the object is added to the binding
                             ' source again and its earlier entry removed. With a list that
                             ' appends, it ends up last. For example, at position 1 of 4 it is
