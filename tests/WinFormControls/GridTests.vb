@@ -123,6 +123,127 @@ Public Class GridTests
         End Using
     End Sub
 
+    ' The grid as a user moves in it: a cell is edited, then another row is made current.
+    Private Shared Sub Type(ByVal dgv As DataGridView, ByVal row As Integer, ByVal text As String)
+        dgv.CurrentCell = dgv(0, row)
+        dgv.BeginEdit(True)
+        dgv.EditingControl.Text = text
+    End Sub
+
+    <Fact>
+    Public Sub CollectionDataGridView_checks_and_saves_a_new_row_when_it_is_left()
+        Dim list As New BindingList(Of Record) From {New Record("Ann")}
+        Using grid As CollectionDataGridView = RecordGrid(list), other As New TextBox, f As Form = Shown(grid)
+            f.Controls.Add(other)
+            AddHandler grid.ValidateObject, Sub(s, e) e.IsValid = CType(e.DbObject, Record).Name.Length > 1
+            Dim dgv As DataGridView = Dialogs.Find(Of DataGridView)(grid)
+            Dim bob As Record = list(1)
+            dgv.Focus()
+
+            ' A refused row is not saved and is made current again.
+            Type(dgv, 1, "B")
+            dgv.CurrentCell = dgv(0, 0)
+            Application.DoEvents()
+            Assert.Equal({0, 1}, {bob.Adds, dgv.CurrentCellAddress.Y})
+
+            Type(dgv, 1, "Bob")
+            dgv.CurrentCell = dgv(0, 0)
+            Assert.Equal(1, bob.Adds)
+
+            ' A second new row is saved as the focus leaves the grid, before another is added.
+            grid.Add()
+            Dim cy As Record = list(2)
+            Type(dgv, 2, "Cy")
+            other.Focus()
+            Assert.Equal(1, cy.Adds)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CollectionDataGridView_keeps_one_row_a_record_when_a_list_keyed_by_ID_saves_it()
+        ' Records that take their ID before they are stored keep their place in such a list.
+        Dim list As New RecordsByID
+        list.Add(New Record("Ann"))
+        Using grid As New CollectionDataGridView, f As Form = Shown(grid)
+            AddHandler grid.NeedNewObject, Sub(s As Object, ByRef e As AddingNewEventArgs) e.NewObject = New Record(Nothing, 900 + list.Count)
+            grid.AddColumn(New DataGridViewTextBoxColumn With {.DataPropertyName = "Name", .Name = "Name"})
+            grid.DataSource = list
+            grid.Add()
+            Dim dgv As DataGridView = Dialogs.Find(Of DataGridView)(grid)
+            dgv.Focus()
+            Type(dgv, 1, "Bob")
+            dgv.CurrentCell = dgv(0, 0)
+            Assert.Equal(1, CType(list(1), Record).Adds)
+            Assert.Equal(list.Count, dgv.Rows.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DataTableGridView_checks_a_row_when_it_is_left_and_then_hands_its_change_on()
+        Using grid As New DataTableGridView, other As New TextBox, f As Form = Shown(grid)
+            f.Controls.Add(other)
+            Dim changed As New List(Of Integer)
+            AddHandler grid.ValidateRow, Sub(s, e) e.IsValid = e.Row("Name").ToString() <> "?"
+            AddHandler grid.CurrentDataChanged, Sub(s, row) changed.Add(row)
+            grid.AddColumn(New DataGridViewTextBoxColumn With {.DataPropertyName = "Name", .Name = "Name"})
+            Dim table As DataTable = People()
+            grid.DataSource = table
+            Dim dgv As DataGridView = Dialogs.Find(Of DataGridView)(grid)
+            dgv.Focus()
+
+            Type(dgv, 0, "?")
+            dgv.CurrentCell = dgv(0, 1)
+            Application.DoEvents()
+            Assert.Empty(changed)
+            Assert.Equal(0, dgv.CurrentCellAddress.Y)
+
+            Type(dgv, 0, "Anne")
+            dgv.CurrentCell = dgv(0, 1)
+            Application.DoEvents()
+            Assert.Equal({0}, changed.ToArray())
+
+            ' Leaving the grid checks and hands on the row shown.
+            Type(dgv, 1, "Bo")
+            other.Focus()
+            Assert.Equal({0, 1}, changed.ToArray())
+            Assert.Equal({"Anne", "Bo"}, {table.Rows(0)("Name"), table.Rows(1)("Name")})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Grid_stores_a_combo_choice_as_its_value_and_a_cleared_cell_as_null()
+        Using grid As New DataTableGridView, f As Form = Shown(grid)
+            AddHandler grid.InitializeNewObject, Sub(s As Object, ByRef e As AddingNewEventArgs) CType(e.NewObject, DataRow)("Share") = 5.0
+            grid.AllowUserToAddRows = True
+            Dim orgs As New DataGridViewComboBoxColumn With {.DataPropertyName = "OrganizationID", .Name = "OrganizationID", .DisplayMember = "Display", .ValueMember = "Value"}
+            orgs.DataSource = New List(Of cComboBoxItem) From {New cComboBoxItem(1, "Alpha House"), New cComboBoxItem(2, "Tacoma Food Bank")}
+            grid.AddColumn(orgs)
+            grid.AddColumn(New DataGridViewTextBoxColumn With {.DataPropertyName = "Share", .Name = "Share"})
+            For Each col As DataGridViewColumn In grid.Columns
+                col.DefaultCellStyle.DataSourceNullValue = DBNull.Value
+                col.DefaultCellStyle.NullValue = ""
+            Next
+            Dim table As New DataTable
+            table.Columns.Add("OrganizationID", GetType(Integer))
+            table.Columns.Add("Share", GetType(Double))
+            grid.DataSource = table
+            Dim dgv As DataGridView = Dialogs.Find(Of DataGridView)(grid)
+            dgv.Focus()
+
+            dgv.CurrentCell = dgv(0, 0)
+            dgv.BeginEdit(True)
+            CType(dgv.EditingControl, ComboBox).SelectedIndex = 1
+            grid.EndEdit()
+            Assert.Equal(2, table.Rows(0)("OrganizationID"))
+
+            dgv.CurrentCell = dgv(1, 0)
+            dgv.BeginEdit(True)
+            dgv.EditingControl.Text = ""
+            grid.EndEdit()
+            Assert.Equal(DBNull.Value, table.Rows(0)("Share"))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub Number_column_takes_numbers_stores_a_cleared_cell_as_null_and_refuses_text()
         Dim t As New DataTable

@@ -68,6 +68,19 @@ Public Class InputTests
     End Class
 
     <Fact>
+    Public Sub Date_box_takes_the_typed_date_when_it_is_left()
+        Using f As New Form, box As New txtDateInput, other As New TextBox
+            f.Controls.Add(box)
+            f.Controls.Add(other)
+            f.Show()
+            box.Focus()
+            box.Text = "03/04/2001"
+            other.Focus()
+            Assert.Equal(#3/4/2001#, box.Date)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Date_box_shows_its_date_and_an_emptied_box_clears_it()
         Using box As New TypedDate
             Dim changes As Integer = 0

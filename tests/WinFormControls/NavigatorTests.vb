@@ -38,6 +38,25 @@ Public Class NavigatorTests
     End Sub
 
     <Fact>
+    Public Sub Adding_a_record_saves_the_new_one_shown_so_a_list_keyed_by_ID_keeps_both()
+        Dim list As New RecordsByID
+        Dim nav As New RecordNavigator
+        Using f As New Form
+            f.Controls.Add(nav)
+            f.Show()
+            nav.BindingSource = New BindingSource With {.DataSource = list}
+            Dim fair As New Record()
+            nav.Add(fair)
+            fair.Name = "Fair"
+            Dim rally As New Record()
+            nav.Add(rally)
+            Assert.Equal(1, fair.Adds)
+            Assert.Equal({fair, rally}, {list(0), list(1)})
+            Assert.Equal(2, list.Count)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Deleting_the_last_record_leaves_the_blank_one_given()
         Dim ann As New Record("Ann")
         Dim list As New BindingList(Of Record) From {ann}

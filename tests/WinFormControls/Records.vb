@@ -8,12 +8,19 @@ Public Class Record
 
     Private Shared s_NextID As Integer = 1
     Private m_ID As Integer
+    Private m_bNew As Boolean
     Private m_Saved As String
     Public Property Name As String
     Public Adds, Updates, Deletes As Integer
 
-    Public Sub New(Optional ByVal storedName As String = Nothing)
-        If storedName IsNot Nothing Then
+    ''' <summary>
+    ''' A new record (no stored name) has ID 0, or the ID given, as some records take theirs before
+    ''' they are stored.
+    ''' </summary>
+    Public Sub New(Optional ByVal storedName As String = Nothing, Optional ByVal newID As Integer = 0)
+        m_bNew = storedName Is Nothing
+        m_ID = newID
+        If Not m_bNew Then
             m_ID = s_NextID
             s_NextID += 1
         End If
@@ -28,7 +35,7 @@ Public Class Record
     End Property
     Public ReadOnly Property IsNew As Boolean Implements IDatabaseObject.IsNew
         Get
-            Return m_ID = 0
+            Return m_bNew
         End Get
     End Property
     Public ReadOnly Property HasChanges As Boolean Implements IDatabaseObject.HasChanges
@@ -62,9 +69,23 @@ Public Class Record
     End Function
     Public Function Add() As Boolean Implements IDatabaseObject.Add
         Adds += 1
-        m_ID = s_NextID
-        s_NextID += 1
+        If m_ID = 0 Then
+            m_ID = s_NextID
+            s_NextID += 1
+        End If
+        m_bNew = False
         m_Saved = Name
         Return True
+    End Function
+End Class
+
+''' <summary>
+''' Test helper: a list keyed by the records' IDs, as the programs' collections are.
+''' </summary>
+Public Class RecordsByID
+    Inherits CollectionOnDemand(Of Record)
+
+    Protected Overrides Function LoadObject(ByVal uniqueIdentifier As Integer) As Record
+        Return Nothing
     End Function
 End Class
