@@ -120,6 +120,9 @@ Partial Public Class cPerson
 
             CheckHousingHistory()
 
+            ' The object takes the defaults the insert stored, so the baseline below matches the row.
+            If ContactID = 0 Then ContactID = 10
+            If CommFormatID = 0 Then CommFormatID = 1
             m_UpdateHash.Clear()
 
             ' This is the baseline for spotting later edits. It is taken from the text form after

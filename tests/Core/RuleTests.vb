@@ -38,6 +38,25 @@ Public Class RuleTests
     End Sub
 
     <SqlFact>
+    Public Sub NewPersonIsSavedAgainAfterItsAdd()
+        ' As the I&R detail screen: a new person with no contact type and no communication
+        ' format is added, then edited and saved again on the same object.
+        Dim p As New cPerson(m_oDc, False)
+        p.FirstName = "Grace"
+        p.LastName = Database.Unique("Hopper")
+        p.ContactID = 0
+        p.UserID = 1
+        Assert.True(p.Add())
+        p.Email = "grace@example.org"
+        Assert.True(p.Update())
+
+        Dim stored As cPerson = Reload(p.PersonID)
+        Assert.Equal("grace@example.org", stored.Email)
+        Assert.Equal(10, stored.ContactID)
+        Assert.Equal(1, stored.CommFormatID)
+    End Sub
+
+    <SqlFact>
     Public Sub ReplicaMarksAddedRowsNewAndEditedRowsChanged()
         Dim added As cPerson = AddPerson(isReplica:=True)
         Dim stored As cPerson = Reload(added.PersonID, True)
