@@ -356,8 +356,9 @@ Partial Public Class frmIRDetail
             CheckForChanges(False, True, False)
 
         ElseIf sender Is tsNewService Then
-            Dim frmNewIR As New frmIRDetail(GarvadorApp, m_iPersonID, -1)
-            frmNewIR.ShowDialog()
+            Using frmNewIR As New frmIRDetail(GarvadorApp, m_iPersonID, -1)
+                frmNewIR.ShowDialog()
+            End Using
 
         ElseIf sender Is tsExit Then
             ' IsClosing keeps Exit from starting a second close while one is already running.

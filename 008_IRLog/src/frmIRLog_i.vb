@@ -157,11 +157,12 @@ GarvadorApp.DataClient.IsNullCheck("[HomePhone]", Chr(34) & Chr(34)) & ")) AS Se
         If m_IRDetail IsNot Nothing Then m_IRDetail.Close()
         m_IRDetail = New frmIRDetail(GarvadorApp, _PersonID, _LogID)
         m_IRDetail.ShowDialog(Me)
+        m_IRDetail.Dispose()
     End Sub
     Private Sub OpenOrgAdd()
-        Dim orgAdd As New frmOrgAdd(GarvadorApp)
-
-        orgAdd.ShowDialog(Me)
+        Using orgAdd As New frmOrgAdd(GarvadorApp)
+            orgAdd.ShowDialog(Me)
+        End Using
     End Sub
 #End Region
 
@@ -459,6 +460,7 @@ GarvadorApp.DataClient.IsNullCheck("[HomePhone]", Chr(34) & Chr(34)) & ")) AS Se
                     DoException(ex)
                 End Try
             End If
+            frmConnect.Dispose()
         ElseIf sender Is Me.tsNewContact Then
             ShowDetail(-1, -1)
         ElseIf sender Is Me.tsNewService Then

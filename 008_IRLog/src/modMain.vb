@@ -22,8 +22,9 @@ Module modMain
     End Sub
 
     Public Sub DoException(ByVal ex As Exception)
-        Dim DoError As New GARVADOR.WindowsForms.frmError(ex, "E&xit")
-        DoError.ShowDialog()
+        Using DoError As New GARVADOR.WindowsForms.frmError(ex, "E&xit")
+            DoError.ShowDialog()
+        End Using
     End Sub
 
     Public Sub OnUnhandledException(sender As Object, e As System.UnhandledExceptionEventArgs)
