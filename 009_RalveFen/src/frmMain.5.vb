@@ -31,6 +31,7 @@ Partial Public Class frmMain
                 DoException(ex)
             End Try
         End If
+        frmLogin.Dispose()
     End Sub
 
     Private Sub ExitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
