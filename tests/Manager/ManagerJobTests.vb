@@ -75,7 +75,15 @@ Public Class ManagerJobTests
     <InlineData(17)> <InlineData(18)> <InlineData(19)> <InlineData(20)> <InlineData(21)> <InlineData(22)>
     <InlineData(23)> <InlineData(24)> <InlineData(25)> <InlineData(27)>
     Public Sub GenerateReportRunsTheReportOfEachCode(ByVal code As Integer)
-        Dim app As GARVADOR.WindowsForms.cApp = NewApp()
+        Dim output As String = GenerateReport(NewApp(), code, Nothing)
+        Assert.True(output.Contains("Report Generated Successfully"), output)
+    End Sub
+
+    ''' <summary>
+    ''' The main window's Generate Report on this report code (ending at stopDate, when given), its
+    ''' questions answered Yes; returns the window's output text.
+    ''' </summary>
+    Private Function GenerateReport(ByVal app As GARVADOR.WindowsForms.cApp, ByVal code As Integer, ByVal stopDate As Date?) As String
         Dim output As String = ""
         WithWindows(Sub()
                         Using frm As New RalveFen.frmMain(app)
@@ -88,14 +96,15 @@ Public Class ManagerJobTests
                                 list.Items.Add(item)
                             End If
                             list.SelectedItem = item
+                            If stopDate.HasValue Then Find(Of DateTimePicker)(frm, "dtStop").Value = stopDate.Value
                             Find(Of Button)(frm, "btnDoReport").PerformClick()
                             Dim txt As TextBox = Find(Of TextBox)(frm, "txtOutput")
                             WaitFor(Function() txt.Text.Contains("Report Generated") OrElse txt.Text.Contains("Report Error"), 120)
                             output = txt.Text
                         End Using
                     End Sub, AddressOf SayYes)
-        Assert.True(output.Contains("Report Generated Successfully"), output)
-    End Sub
+        Return output
+    End Function
 
     ''' <summary>
     ''' Generate Report on the FL VR monthly report (a Florida centre's, code 16) for a month: the
@@ -134,20 +143,7 @@ Public Class ManagerJobTests
         Dim work As New cWorkLog(dc, False, staff.UserID) With {.Date = month.AddDays(6), .Hours = 2D, .CommunityGoalHID = goal.HID, .UserID = staff.UserID}
         Assert.True(work.Add())
 
-        Dim output As String = ""
-        WithWindows(Sub()
-                        Using frm As New RalveFen.frmMain(app)
-                            frm.Show()
-                            ' Listed for a Florida centre only: added as BuildReportList adds it there.
-                            Dim list As ComboBox = Find(Of ComboBox)(frm, "acReports")
-                            list.SelectedIndex = list.Items.Add(New WinFormControls.cComboBoxItem(16, "FL VR Monthly Report (MS Word)"))
-                            Find(Of DateTimePicker)(frm, "dtStop").Value = month.AddDays(14)
-                            Find(Of Button)(frm, "btnDoReport").PerformClick()
-                            Dim txt As TextBox = Find(Of TextBox)(frm, "txtOutput")
-                            WaitFor(Function() txt.Text.Contains("Report Generated") OrElse txt.Text.Contains("Report Error"), 120)
-                            output = txt.Text
-                        End Using
-                    End Sub, AddressOf SayYes)
+        Dim output As String = GenerateReport(app, 16, month.AddDays(14))
         Assert.True(output.Contains("Report Generated Successfully"), output)
 
         ' What the report typed at each bookmark, after the template's "Name: " label.
