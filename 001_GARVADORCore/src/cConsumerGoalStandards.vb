@@ -351,6 +351,8 @@ Public Class cConsumerGoalStandards
 			' The new ID is taken as the largest StandardGoalID in the table after the insert.
 			m_iStandardGoalID = m_oDataClient.ExecuteScalar(SQL)
 			m_bIsNew = False
+			' The object takes the Active the insert stored, so the baseline below matches the row.
+			If Not Active Then Active = True
 			'Reset the Hash Table and get the new Hash Code
 			m_UpdateHash.Clear()
 			m_OriginalHashCode = Me.ToString.GetHashCode()

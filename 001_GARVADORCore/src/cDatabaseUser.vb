@@ -893,6 +893,12 @@ Public Class cDatabaseUser
 			sSQL = "SELECT MAX(UserID) FROM [Database Users]"
 			m_iUserID = m_oDataClient.ExecuteScalar(sSQL)
 
+			' The object takes what the insert stored (Active 1 for 0, the names formatted, no screen
+			' reader flag), so the baseline below matches the row.
+			If Not Active Then Active = True
+			FirstName = StringFormatting.FormatString(FirstName)
+			LastName = StringFormatting.FormatString(LastName)
+			ScreenReaderUser = False
 			m_UpdateHash.Clear()
 			m_OriginalHashCode = Me.ToString.GetHashCode
 			m_bIsNew = False

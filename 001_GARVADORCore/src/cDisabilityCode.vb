@@ -588,6 +588,8 @@ Public Class cDisabilityCode : Implements IDatabaseObject
             End If
 
             m_bIsNew = False
+            ' The object takes the Active the insert stored, so the baseline below matches the row.
+            If Not Active Then Active = True
             m_UpdateHash.Clear()
             m_OriginalHashCode = Me.ToString().GetHashCode()
             _bTmp = True

@@ -381,6 +381,8 @@ Public Class cMailingListCodes
 
             If Me.m_oDataClient.ExecuteNonQuery(sSQL) = 1 Then
                 Me.m_bIsNew = False
+                ' The object takes the Active the insert stored, so the baseline below matches the row.
+                If Not Me.Active Then Me.Active = True
                 Me.m_UpdateHash.Clear()
                 Me.m_OriginalHashCode = Me.ToString.GetHashCode
                 bResult = True

@@ -555,6 +555,8 @@ Public Class cService
                 m_iServiceIDOriginal = m_iServiceID
             End If
             m_bIsNew = False
+            ' The object takes the Active the insert stored, so the baseline below matches the row.
+            If Not Active Then Active = True
             m_UpdateHash.Clear()
             m_OriginalHashCode = ToString.GetHashCode
             Add = True

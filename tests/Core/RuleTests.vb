@@ -57,6 +57,31 @@ Public Class RuleTests
     End Sub
 
     <SqlFact>
+    Public Sub NewCodesAreSavedAgainAfterTheirAdd()
+        ' As the Manager's Config grids: a new row is added, its Add storing what the object does not
+        ' hold (Active for an inactive row; a user's names formatted and no screen-reader flag), then
+        ' renamed and saved again on the same object, which then matches its row.
+        Dim user As New cDatabaseUser(m_oDc) With {.FirstName = "ada", .LastName = "lovelace", .ScreenReaderUser = True}
+        Dim disability As New cDisabilityCode(m_oDc), service As New cService(m_oDc)
+        Dim list As New cMailingListCodes(m_oDc), standard As New cConsumerGoalStandards(m_oDc)
+        Dim rows As IDatabaseObject() = {user, disability, service, list, standard}
+        For Each row As IDatabaseObject In rows
+            Assert.True(row.Add())
+        Next
+        user.Initials = "AL"
+        disability.DisabilityName = "Vision"
+        service.Service = "Peer Support"
+        list.MailingListName = "Newsletter"
+        standard.GoalType = "Housing"
+        For Each row As IDatabaseObject In rows
+            Assert.True(row.Update())
+            Dim saved As String = row.ToString()
+            row.ReLoad()
+            Assert.Equal(saved, row.ToString())
+        Next
+    End Sub
+
+    <SqlFact>
     Public Sub ReplicaMarksAddedRowsNewAndEditedRowsChanged()
         Dim added As cPerson = AddPerson(isReplica:=True)
         Dim stored As cPerson = Reload(added.PersonID, True)
