@@ -1,5 +1,0 @@
-#!/usr/bin/env bash
-# Builds and starts ZenviNix Manager on the current display with the stand-ins it needs
-# (stubs/run-program.sh). Switches pass through:
-#   009_RalveFen/run.sh [/backup] [/reports]
-exec "$(dirname "$0")/../stubs/run-program.sh" 009_RalveFen/src/RalveFen.vbproj 009_RalveFen/src/bin/Debug/RalveFen.exe "$@"
