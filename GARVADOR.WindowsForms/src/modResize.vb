@@ -130,9 +130,9 @@ Public Module modResize
                     ' This is a reference comparison. The cell font is scaled from its own size,
                     ' not from the control font.
                     If .DefaultCellStyle.Font IsNot newFont Then
-                        Dim foo As System.Drawing.Font = resize_getNewFont(.DefaultCellStyle.Font, factorW, False)
-                        If foo IsNot Nothing Then
-                            .DefaultCellStyle.Font = foo
+                        Dim scaledFont As System.Drawing.Font = resize_getNewFont(.DefaultCellStyle.Font, factorW, False)
+                        If scaledFont IsNot Nothing Then
+                            .DefaultCellStyle.Font = scaledFont
                         End If
                     End If
                     Dim gr As Graphics = Graphics.FromHwnd(ctl.Handle)
@@ -144,16 +144,16 @@ Public Module modResize
                     gr.Dispose()
                     .RowHeight = CInt(Math.Floor(AFontSize.Height))
                     If .ColumnHeadersDefaultCellStyle.Font IsNot newFont Then
-                        Dim foo As System.Drawing.Font = resize_getNewFont(.ColumnHeadersDefaultCellStyle.Font, factorW, True)
-                        If foo IsNot Nothing Then
-                            .ColumnHeadersDefaultCellStyle.Font = foo
+                        Dim scaledFont As System.Drawing.Font = resize_getNewFont(.ColumnHeadersDefaultCellStyle.Font, factorW, True)
+                        If scaledFont IsNot Nothing Then
+                            .ColumnHeadersDefaultCellStyle.Font = scaledFont
                         End If
                     End If
 
                     For Each AColumn As System.Windows.Forms.DataGridViewColumn In .Columns
-                        Dim foo As System.Drawing.Font = resize_getNewFont(AColumn.DefaultCellStyle.Font, factorW, False)
-                        If foo IsNot Nothing Then
-                            AColumn.DefaultCellStyle.Font = foo
+                        Dim scaledFont As System.Drawing.Font = resize_getNewFont(AColumn.DefaultCellStyle.Font, factorW, False)
+                        If scaledFont IsNot Nothing Then
+                            AColumn.DefaultCellStyle.Font = scaledFont
                         End If
                         If AColumn.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill Then
                             ' Fill columns get their width from the fill weight, so only the
@@ -171,9 +171,9 @@ Public Module modResize
             If TypeOf ctl Is WinFormControls.CollectionDataGridView Then
                 With CType(ctl, WinFormControls.CollectionDataGridView)
                     If .DefaultCellStyle.Font IsNot newFont Then
-                        Dim foo As System.Drawing.Font = resize_getNewFont(.DefaultCellStyle.Font, factorW, False)
-                        If foo IsNot Nothing Then
-                            .DefaultCellStyle.Font = foo
+                        Dim scaledFont As System.Drawing.Font = resize_getNewFont(.DefaultCellStyle.Font, factorW, False)
+                        If scaledFont IsNot Nothing Then
+                            .DefaultCellStyle.Font = scaledFont
                         End If
                     End If
                     Dim gr As Graphics = Graphics.FromHwnd(ctl.Handle)
@@ -183,16 +183,16 @@ Public Module modResize
                     gr.Dispose()
                     .RowHeight = CInt(Math.Floor(AFontSize.Height))
                     If .ColumnHeadersDefaultCellStyle.Font IsNot newFont Then
-                        Dim foo As System.Drawing.Font = resize_getNewFont(.ColumnHeadersDefaultCellStyle.Font, factorW, True)
-                        If foo IsNot Nothing Then
-                            .ColumnHeadersDefaultCellStyle.Font = foo
+                        Dim scaledFont As System.Drawing.Font = resize_getNewFont(.ColumnHeadersDefaultCellStyle.Font, factorW, True)
+                        If scaledFont IsNot Nothing Then
+                            .ColumnHeadersDefaultCellStyle.Font = scaledFont
                         End If
                     End If
 
                     For Each AColumn As System.Windows.Forms.DataGridViewColumn In .Columns
-                        Dim foo As System.Drawing.Font = resize_getNewFont(AColumn.DefaultCellStyle.Font, factorW, False)
-                        If foo IsNot Nothing Then
-                            AColumn.DefaultCellStyle.Font = foo
+                        Dim scaledFont As System.Drawing.Font = resize_getNewFont(AColumn.DefaultCellStyle.Font, factorW, False)
+                        If scaledFont IsNot Nothing Then
+                            AColumn.DefaultCellStyle.Font = scaledFont
                         End If
                         If AColumn.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill Then
                             AColumn.MinimumWidth *= factorW
