@@ -6,7 +6,7 @@ Public Class FileListView
     Dim m_ToolTipText As String = String.Empty
     Dim m_bShowFileType As Boolean = True
     Dim m_bShowFullPath As Boolean = False
-    Private Shared Event1 As New System.Threading.ManualResetEvent(True)
+    Private Shared m_IconsLoaded As New System.Threading.ManualResetEvent(True)
 
 #Region "File Selected Event"
     Public Event FileSelected(ByVal sender As FileListView, ByVal fullPath As String)
@@ -285,7 +285,7 @@ Public Property ToolTip() As String
         ' Reset comes before Start so that a pass finishing quickly cannot Set the event before it
         ' is reset. The event is Shared, so one instance's pass also resets it for every other
         ' FileListView.
-        Event1.Reset()
+        m_IconsLoaded.Reset()
         loader.Start()
     End Sub
 
@@ -308,7 +308,7 @@ Public Property ToolTip() As String
                 it.ImageIndex = iconIndex
             Next
             ' Signals that the icon pass has finished for every item present when it began.
-            Event1.Set()
+            m_IconsLoaded.Set()
         End If
     End Sub
 
