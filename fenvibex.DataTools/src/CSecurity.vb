@@ -444,7 +444,7 @@ Public Class CSecurity
                                 ByVal _inFile As String, _
                                 ByVal _outFile As String, _
                                 ByVal _Key As String, Optional ByVal _Overwrite As Boolean = True) As Boolean
-        Dim ytStream As CryptoStream = Nothing
+        Dim cryptStream As CryptoStream = Nothing
         Dim infile As FileStream = Nothing
         Dim outfile As FileStream = Nothing
         Dim buffer(4096) As Byte
@@ -477,13 +477,13 @@ Public Class CSecurity
                 ' Read first x amount of byte to get the IV from infile and set its value in TDES
                 infile.Read(Vector, 0, CInt(TDES.BlockSize / 8))
                 TDES.IV = Vector
-                ytStream = New CryptoStream(outfile, TDES.CreateDecryptor, CryptoStreamMode.Write)
+                cryptStream = New CryptoStream(outfile, TDES.CreateDecryptor, CryptoStreamMode.Write)
             Else
                 ' Generate a new IV each encryption
                 TDES.GenerateIV()
                 ' Write the IV in out file at the first positions
                 outfile.Write(TDES.IV, 0, CInt(TDES.BlockSize / 8))
-                ytStream = New CryptoStream(outfile, TDES.CreateEncryptor, CryptoStreamMode.Write)
+                cryptStream = New CryptoStream(outfile, TDES.CreateEncryptor, CryptoStreamMode.Write)
             End If
 
             Dim iProgress As Integer = 0
@@ -494,7 +494,7 @@ Public Class CSecurity
             Do While bytesread > 0
                 totalRead += bytesread
                 iProgress += 1
-                ytStream.Write(buffer, 0, bytesread)
+                cryptStream.Write(buffer, 0, bytesread)
                 If iProgress >= CurrentProgress Then
                     RaiseEvent CryptFileProgress(totalRead, inFileInfo.Length)
                     iProgress = 0
@@ -503,12 +503,12 @@ Public Class CSecurity
                 bytesread = infile.Read(buffer, 0, BUFFSZ)
             Loop
 
-            ytStream.FlushFinalBlock()
+            cryptStream.FlushFinalBlock()
             success = True
         Catch ex As Exception
         Finally
-            If Not IsNothing(ytStream) Then
-                ytStream.Close()
+            If Not IsNothing(cryptStream) Then
+                cryptStream.Close()
             End If
             If Not IsNothing(infile) Then
                 infile.Close()
