@@ -190,13 +190,13 @@ Public Class txtDateInput
     Private Sub txtDateInput_TypeValidationCompleted(ByVal sender As Object, ByVal e As System.Windows.Forms.TypeValidationEventArgs) Handles Me.TypeValidationCompleted
         m_bTypeValidated = True
         Dim bValid As Boolean = False
-        Dim sTest As Date = Date.MinValue
+        Dim dtCurrentDay As Date = Date.MinValue
         ' The time part is dropped so the comparison below is by calendar day only.
         If m_Date <> Date.MinValue Then
-            sTest = New Date(m_Date.Year, m_Date.Month, m_Date.Day)
+            dtCurrentDay = New Date(m_Date.Year, m_Date.Month, m_Date.Day)
         End If
         ' A Nothing ReturnValue converts to Date.MinValue through CType.
-        If (sTest = Date.MinValue OrElse sTest <> e.ReturnValue) Then
+        If (dtCurrentDay = Date.MinValue OrElse dtCurrentDay <> e.ReturnValue) Then
             m_Date = CType(e.ReturnValue, Date)
             RaiseEvent DateChanged(Me, EventArgs.Empty)
         End If
@@ -209,9 +209,9 @@ Public Class txtDateInput
             ' keeping its "/" literals (IncludeLiterals). bValid is set to True without running
             ' the range check again.
             If AllowFutureDate = False And bValid = False Then
-                Dim dtLastSlash As Integer = Text.LastIndexOf("/")
-                If dtLastSlash > -1 Then
-                    Dim sYear As String = Text.Substring(dtLastSlash + 1)
+                Dim iLastSlash As Integer = Text.LastIndexOf("/")
+                If iLastSlash > -1 Then
+                    Dim sYear As String = Text.Substring(iLastSlash + 1)
                     If sYear <> Nothing AndAlso sYear.Trim().Length = 2 Then
                         m_Date = New Date(m_Date.Year - 100, m_Date.Month, m_Date.Day)
                         bValid = True
