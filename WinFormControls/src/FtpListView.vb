@@ -38,7 +38,7 @@ Public Class FtpListView
         m_directoryFont = New Font(Me.Font, FontStyle.Bold)
     End Sub
 
-    Public Function Connect(credentials As FtpCredentials, staringRemotePath As String) As Boolean
+    Public Function Connect(credentials As FtpCredentials, startingRemotePath As String) As Boolean
         Dim success As Boolean = False
 
         Try
@@ -51,7 +51,7 @@ Public Class FtpListView
             RaiseEvent StatusMessage(Me, "Connecting...")
             Application.DoEvents()
 
-            success = m_ftpClient.GetWorkingFolder(staringRemotePath, m_workingFolder, True)
+            success = m_ftpClient.GetWorkingFolder(startingRemotePath, m_workingFolder, True)
         Catch ex As Exception
             ' Errors go out through the FtpError event, and the method then returns False.
             m_ftpClient_FtpError(m_ftpClient, New FtpErrorEventArgs("An error has occurred while trying to connect.", ex, Nothing))
