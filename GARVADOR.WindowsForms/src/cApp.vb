@@ -797,12 +797,12 @@ Public Class cApp
 
             If IsDBNull(oTemp) OrElse oTemp = Nothing Then
                 Dim newPerson As New CPerson(m_oDataclient, m_bIsReplica)
-                newPerson.ContactID = 10
+                newPerson.ContactID = GARVADOR.Core.Constants.ContactTypes.IandR
                 newPerson.UserID = 1
                 newPerson.FirstName = "Contact"
                 newPerson.LastName = "Anonymous"
                 newPerson.Notes = "Do not delete this record."
-                newPerson.Gender = 3
+                newPerson.Gender = GARVADOR.Core.Constants.Gender.Other
                 newPerson.EthnicID = GARVADOR.Core.Constants.EthnicCodes.Other
 
                 newPerson.Add()
