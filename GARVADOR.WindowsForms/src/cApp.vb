@@ -301,10 +301,6 @@ Public Class cApp
 
     Private ReadOnly Property UserConfigFile() As FileInfo
         Get
-            Dim dt As New DataTable
-            Dim dr = dt.NewRow
-            dt.Rows.Add(dr.ItemArray)
-
             Dim sLocalAppDataDirectory = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & Path.DirectorySeparatorChar & Application.ProductName
             If Directory.Exists(sLocalAppDataDirectory) = False Then Directory.CreateDirectory(sLocalAppDataDirectory)
 
