@@ -1032,7 +1032,7 @@ Public Class CollectionDataGridView
 
         ' The following ensure binding is occurring when there are bound controls on the form.
         '   This method is called from the LostFocus event of the bound control.
-        CType(Me.BindingSource, BindingSource).EndEdit()
+        Me.BindingSource.EndEdit()
     End Sub
 
     Private Sub m_BindingSource_PositionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_BindingSource.PositionChanged

@@ -66,7 +66,7 @@ Public Class txtNumericInput
         Else
             ' When Backspace empties the box and AllowZero is False, "0" is put back.
             If (bBackSpace = True AndAlso Text = String.Empty AndAlso AllowZero = False) Then
-                Text = CStr(0)
+                Text = "0"
             End If
         End If
         ' The flags are reset on every KeyUp, so each KeyPress affects only its own KeyUp.

@@ -157,7 +157,7 @@ Partial Public Class CAccessDataClient
         Try
             ' 0 selects the parameterless BeginTransaction, so the provider picks the
             ' isolation level.
-            If CType(iso, System.Data.IsolationLevel) = 0 Then
+            If iso = 0 Then
                 m_Transaction = Me.MyConnection.BeginTransaction()
             Else
                 m_Transaction = Me.MyConnection.BeginTransaction(iso)

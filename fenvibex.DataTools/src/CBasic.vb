@@ -290,7 +290,7 @@ Public Class CComboList
             If _bNull Then
                 ' The empty entry's value is "0" here, unlike the DataTable overload, which
                 ' uses _sEText as the value.
-                o.Add(New CListData(CInt(0), _sEText))
+                o.Add(New CListData(0, _sEText))
             End If
             While oReader.Read()
                 o.Add(New CListData(CStr(oReader.Item(_sValueParm & "")), CStr(oReader.Item(_sDisplayParm & ""))))

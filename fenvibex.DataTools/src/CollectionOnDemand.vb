@@ -119,7 +119,7 @@ Public MustInherit Class CollectionOnDemand(Of myObject As IDatabaseObject)
 			' Only the first occurrence of the ID is removed.
 			Dim _index As Integer = m_alIDs.IndexOf(CType(value, IDatabaseObject).UniqueIdentifier)
 			m_alIDs.Remove(CType(value, IDatabaseObject).UniqueIdentifier)
-			If _index > -1 Then m_hshObjects.Remove(CObj(_index))
+			If _index > -1 Then m_hshObjects.Remove(_index)
 			Me.reSyncObjects()
 		Else
 			Throw New InvalidCastException("Value must be a valid IObject.")
