@@ -301,10 +301,6 @@ Public Class cApp
 
     Private ReadOnly Property UserConfigFile() As FileInfo
         Get
-            Dim dt As New DataTable
-            Dim dr = dt.NewRow
-            dt.Rows.Add(dr.ItemArray)
-
             Dim sLocalAppDataDirectory = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & Path.DirectorySeparatorChar & Application.ProductName
             If Directory.Exists(sLocalAppDataDirectory) = False Then Directory.CreateDirectory(sLocalAppDataDirectory)
 
@@ -797,12 +793,12 @@ Public Class cApp
 
             If IsDBNull(oTemp) OrElse oTemp = Nothing Then
                 Dim newPerson As New CPerson(m_oDataclient, m_bIsReplica)
-                newPerson.ContactID = 10
+                newPerson.ContactID = GARVADOR.Core.Constants.ContactTypes.IandR
                 newPerson.UserID = 1
                 newPerson.FirstName = "Contact"
                 newPerson.LastName = "Anonymous"
                 newPerson.Notes = "Do not delete this record."
-                newPerson.Gender = 3
+                newPerson.Gender = GARVADOR.Core.Constants.Gender.Other
                 newPerson.EthnicID = GARVADOR.Core.Constants.EthnicCodes.Other
 
                 newPerson.Add()
