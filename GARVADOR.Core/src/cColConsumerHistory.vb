@@ -54,7 +54,7 @@ Public Class cColConsumerHistory
     Public Function CollectGroupCaseNotes(_ForDate As Date, _StaffUserID As Integer) As Boolean
         Dim oBuildSQL As cBuildSQL = New cBuildSQL
         oBuildSQL.SQL = "SELECT HID FROM [Consumer History] "
-        oBuildSQL.AddItem("HistoryCodeID=" & 5)
+        oBuildSQL.AddItem("HistoryCodeID=" & Constants.HistoryCodes.GeneralCaseNote)
         ' This is an exact match on the formatted date, unlike the half-open range used for
         ' periods.
         oBuildSQL.AddItem("Date = " & m_oDataClient.FormatDate(_ForDate, False))

@@ -60,7 +60,7 @@ Partial Public Class cPerson
                     IIf(m_iGender <> 0, m_iGender, "Null") & ", " & _
                     IIf(m_iOrganizationID <> 0, m_iOrganizationID, "Null") & ", " & _
                     IIf(m_iPositionID <> 0, m_iPositionID, "Null") & ", " & _
-                    IIf(m_iContactID <> 0, m_iContactID, 10) & ", " & _
+                    IIf(m_iContactID <> 0, m_iContactID, Constants.ContactTypes.IandR) & ", " & _
                     IIf(m_iDisabilityID <> Integer.MinValue, m_iDisabilityID, "Null") & ", " & _
                     IIf(m_bSevere <> 0, m_bSevere, 0) & ", " & _
                     IIf(m_iEthnicID <> 0, m_iEthnicID, "Null") & ", " & _
@@ -121,7 +121,7 @@ Partial Public Class cPerson
             CheckHousingHistory()
 
             ' The object takes the defaults the insert stored, so the baseline below matches the row.
-            If ContactID = 0 Then ContactID = 10
+            If ContactID = 0 Then ContactID = Constants.ContactTypes.IandR
             If CommFormatID = 0 Then CommFormatID = 1
             m_UpdateHash.Clear()
 

@@ -294,7 +294,7 @@ Partial Public Class cPerson
         Me.m_bIsReplica = _bIsReplica
         Me.m_UpdateHash = New Hashtable
         ' A fresh instance starts with ContactID 10 rather than 0.
-        m_iContactID = 10
+        m_iContactID = Constants.ContactTypes.IandR
     End Sub
     Public Function Load(ByVal _PersonID As Integer) As Boolean Implements IDatabaseObject.Load
         Dim bReturn As Boolean = False

@@ -55,7 +55,7 @@ Partial Public Class cPerson
             If (Me.PersonID > 0) Then
                 ' History code 1 is read as the person's entry record; only positive IDs are
                 ' looked up, so an unsaved record (ID 0) never queries.
-                Dim d As Object = Me.m_oDataClient.ExecuteScalar("SELECT [Consumer History].Date From [Consumer History] WHERE ( ([Consumer History].HistoryCodeID = " & 1 & ") And ([Consumer History].PersonID = " & Me.PersonID & ") )")
+                Dim d As Object = Me.m_oDataClient.ExecuteScalar("SELECT [Consumer History].Date From [Consumer History] WHERE ( ([Consumer History].HistoryCodeID = " & Constants.HistoryCodes.InitialEntry & ") And ([Consumer History].PersonID = " & Me.PersonID & ") )")
                 ' DBNull is checked first because Convert.ToDateTime cannot convert it.
                 If (Not IsDBNull(d)) Then
                     If (d <> Nothing) Then

@@ -21,14 +21,14 @@ Partial Public Class cPerson
             If _dBegDate = Date.MinValue AndAlso Not (_dEndDate = Date.MaxValue) Then
                 'Only the ending date is passed so start date to end date
                 sSQL = "SELECT Date FROM [Consumer History]" & " " & _
-                "WHERE PersonID=" & m_iPersonID & " AND HistoryCodeID=" & 7 & " AND Date < " & m_oDataClient.FormatDate(_dEndDate, False) & " ORDER BY Date DESC"
+                "WHERE PersonID=" & m_iPersonID & " AND HistoryCodeID=" & Constants.HistoryCodes.ConsumerReactivates & " AND Date < " & m_oDataClient.FormatDate(_dEndDate, False) & " ORDER BY Date DESC"
             ElseIf _dEndDate = Date.MaxValue AndAlso Not (_dBegDate = Date.MinValue) Then
                 'Only the begining date is passed so start date to end date
                 sSQL = "SELECT Date FROM [Consumer History]" & " " & _
-                "WHERE PersonID=" & m_iPersonID & " AND HistoryCodeID=" & 7 & " AND Date >= " & m_oDataClient.FormatDate(_dBegDate, False) & " ORDER BY Date DESC"
+                "WHERE PersonID=" & m_iPersonID & " AND HistoryCodeID=" & Constants.HistoryCodes.ConsumerReactivates & " AND Date >= " & m_oDataClient.FormatDate(_dBegDate, False) & " ORDER BY Date DESC"
             Else
                 sSQL = "SELECT Date FROM [Consumer History]" & " " & _
-                "WHERE PersonID=" & m_iPersonID & " AND HistoryCodeID=" & 7 & " AND Date >= " & m_oDataClient.FormatDate(_dBegDate, False) & " And Date < " & m_oDataClient.FormatDate(_dEndDate, False) & " ORDER BY Date DESC"
+                "WHERE PersonID=" & m_iPersonID & " AND HistoryCodeID=" & Constants.HistoryCodes.ConsumerReactivates & " AND Date >= " & m_oDataClient.FormatDate(_dBegDate, False) & " And Date < " & m_oDataClient.FormatDate(_dEndDate, False) & " ORDER BY Date DESC"
             End If
             ' The result is True only when the query yields a value IsDate accepts. The descending
             ' order puts the latest matching date first.
@@ -75,7 +75,7 @@ Partial Public Class cPerson
         Try
             ' Earliest code 1 date. With no match the result stays the default Date, 1/1/0001,
             ' which equals Date.MinValue.
-            Dim sSQL As String = "SELECT TOP 1 Date FROM [Consumer History] WHERE PersonID=" & m_iPersonID & " AND HistoryCodeID=" & 1 & " ORDER BY Date ASC"
+            Dim sSQL As String = "SELECT TOP 1 Date FROM [Consumer History] WHERE PersonID=" & m_iPersonID & " AND HistoryCodeID=" & Constants.HistoryCodes.InitialEntry & " ORDER BY Date ASC"
             Dim oResults As Object = m_oDataClient.ExecuteScalar(sSQL)
             If IsDate(oResults) Then
                 dEntryDate = CType(oResults, Date)
@@ -90,12 +90,12 @@ Partial Public Class cPerson
         Try
             ' Latest code 400 date. Without one, it falls back to the earliest code 1 date, the
             ' same rule as InitialEntryDate.
-            Dim sSQL As String = "SELECT TOP 1 Date FROM [Consumer History] WHERE PersonID=" & m_iPersonID & " AND HistoryCodeID=" & 400 & " ORDER BY Date Desc"
+            Dim sSQL As String = "SELECT TOP 1 Date FROM [Consumer History] WHERE PersonID=" & m_iPersonID & " AND HistoryCodeID=" & Constants.HistoryCodes.PersonBecomesConsumer & " ORDER BY Date Desc"
             Dim oResults As Object = m_oDataClient.ExecuteScalar(sSQL)
             If IsDate(oResults) Then
                 dBecameConsumerDate = CType(oResults, Date)
             Else
-                sSQL = "SELECT TOP 1 Date FROM [Consumer History] WHERE PersonID=" & m_iPersonID & " AND HistoryCodeID=" & 1 & " ORDER BY Date ASC"
+                sSQL = "SELECT TOP 1 Date FROM [Consumer History] WHERE PersonID=" & m_iPersonID & " AND HistoryCodeID=" & Constants.HistoryCodes.InitialEntry & " ORDER BY Date ASC"
                 oResults = m_oDataClient.ExecuteScalar(sSQL)
                 If IsDate(oResults) Then
                     dBecameConsumerDate = CType(oResults, Date)
@@ -260,7 +260,7 @@ Partial Public Class cPerson
         Dim oResults As Object
         Try
             ' True when any code 1 row falls in [_dBegDate, _dEndDate).
-            sSQL = "SELECT COUNT(HID) FROM [Consumer History] WHERE PersonID=" & m_iPersonID & " AND HistoryCodeID=" & 1 & " AND Date>=" & m_oDataClient.FormatDate(_dBegDate, False) & " AND Date<" & m_oDataClient.FormatDate(_dEndDate, False)
+            sSQL = "SELECT COUNT(HID) FROM [Consumer History] WHERE PersonID=" & m_iPersonID & " AND HistoryCodeID=" & Constants.HistoryCodes.InitialEntry & " AND Date>=" & m_oDataClient.FormatDate(_dBegDate, False) & " AND Date<" & m_oDataClient.FormatDate(_dEndDate, False)
             oResults = m_oDataClient.ExecuteScalar(sSQL)
             If IsNumeric(oResults) AndAlso CType(oResults, Integer) > 0 Then bResults = True
         Catch ex As Exception

@@ -52,7 +52,7 @@ Public Class RuleTests
 
         Dim stored As cPerson = Reload(p.PersonID)
         Assert.Equal("grace@example.org", stored.Email)
-        Assert.Equal(10, stored.ContactID)
+        Assert.Equal(CInt(Constants.ContactTypes.IandR), stored.ContactID)
         Assert.Equal(1, stored.CommFormatID)
     End Sub
 
