@@ -710,8 +710,8 @@ Public Class cAttendantHistory
                            IIf(m_iPersonID <> 0, m_iPersonID, "Null") & ", " & _
                            IIf(m_iAttendantID <> 0, m_iAttendantID, "Null") & ", " & _
                            IIf(m_iGrantID <> 0, m_iGrantID, "Null") & ", " & _
-                           IIf(CDate(m_dStartDate) <> CDate(Nothing), m_oDataClient.FormatDate(m_dStartDate), "Null") & ", " & _
-                           IIf(CDate(m_dEndDate) <> CDate(Nothing), m_oDataClient.FormatDate(m_dEndDate), "Null") & ", " & _
+                           IIf(m_dStartDate <> CDate(Nothing), m_oDataClient.FormatDate(m_dStartDate), "Null") & ", " & _
+                           IIf(m_dEndDate <> CDate(Nothing), m_oDataClient.FormatDate(m_dEndDate), "Null") & ", " & _
                            IIf(m_sProvider <> CType(Nothing, String), CDataClientBase.Quote(m_sProvider), "Null") & ", " & _
                            IIf(m_sProviderPhone <> CType(Nothing, String), CDataClientBase.Quote(m_sProviderPhone), "Null") & ", " & _
                            IIf(m_dHours <> CDec(Nothing), m_dHours, "Null") & ", " & _

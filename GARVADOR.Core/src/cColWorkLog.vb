@@ -59,11 +59,11 @@ Public Class cColWorkLog
 
         If (_bATOnly = True) Then
             ' Concatenation renders the Boolean as the text True in the SQL.
-            sSQL.AddItem("[Work Log].[AT]=" & CBool(True))
+            sSQL.AddItem("[Work Log].[AT]=" & True)
         End If
 
         ' A user ID of 0 means no user filter.
-        If _iUserID <> CInt(0) Then
+        If _iUserID <> 0 Then
             sSQL.AddItem("[Work Log].[UserID] = " & _iUserID)
         End If
 
@@ -100,7 +100,7 @@ Public Class cColWorkLog
             sSQL.AddItem("[Date]<" & m_oDataClient.FormatDate(New Date(_dEndDate.AddDays(1).Year, _dEndDate.AddDays(1).Month, _dEndDate.AddDays(1).Day), False))
         End If
 
-        If (_iUserID <> CInt(0)) Then
+        If (_iUserID <> 0) Then
             sSQL.AddItem("[UserID] = " & _iUserID)
         End If
         sSQL.Order = "[Date] ASC"
@@ -129,7 +129,7 @@ Public Class cColWorkLog
             sSQL.AddItem("[Date]<" & m_oDataClient.FormatDate(New Date(_dEndDate.AddDays(1).Year, _dEndDate.AddDays(1).Month, _dEndDate.AddDays(1).Day), False))
         End If
 
-        If (_iUserID <> CInt(0)) Then
+        If (_iUserID <> 0) Then
             sSQL.AddItem("[UserID] = " & _iUserID)
         End If
 
@@ -156,7 +156,7 @@ Public Class cColWorkLog
             sSQL.AddItem("[Date]<" & m_oDataClient.FormatDate(New Date(_dEndDate.AddDays(1).Year, _dEndDate.AddDays(1).Month, _dEndDate.AddDays(1).Day), False))
         End If
 
-        If (_iUserID <> CInt(0)) Then
+        If (_iUserID <> 0) Then
             sSQL.AddItem("[UserID] = " & _iUserID)
         End If
 

@@ -111,7 +111,7 @@ Public Class cConsumerHistory
         Set(ByVal Value As Integer)
             ' Assigning the current value does nothing: no queued column and no event. Only real
             ' changes make HasChanges true.
-            If Not CBool(m_iPersonID = Value) Then
+            If Not m_iPersonID = Value Then
                 m_iPersonID = Value
                 If m_UpdateHash.ContainsKey("PersonID") Then
                     m_UpdateHash("PersonID") = m_iPersonID
@@ -128,7 +128,7 @@ Public Class cConsumerHistory
             Return m_iHistoryCodeID
         End Get
         Set(ByVal Value As Integer)
-            If Not CBool(m_iHistoryCodeID = Value) Then
+            If Not m_iHistoryCodeID = Value Then
                 m_iHistoryCodeID = Value
                 If m_UpdateHash.ContainsKey("HistoryCodeID") Then
                     m_UpdateHash("HistoryCodeID") = m_iHistoryCodeID
@@ -145,7 +145,7 @@ Public Class cConsumerHistory
             Return m_iContactTypeID
         End Get
         Set(ByVal Value As Integer)
-            If Not CBool(m_iContactTypeID = Value) Then
+            If Not m_iContactTypeID = Value Then
                 m_iContactTypeID = Value
                 If m_UpdateHash.ContainsKey("ContactTypeID") Then
                     m_UpdateHash("ContactTypeID") = m_iContactTypeID
@@ -162,7 +162,7 @@ Public Class cConsumerHistory
             Return m_dHours
         End Get
         Set(ByVal Value As Decimal)
-            If Not CBool(m_dHours = Value) Then
+            If Not m_dHours = Value Then
                 m_dHours = Value
                 If m_UpdateHash.ContainsKey("Hours") Then
                     m_UpdateHash("Hours") = m_dHours
@@ -179,7 +179,7 @@ Public Class cConsumerHistory
             Return m_dDate
         End Get
         Set(ByVal Value As DateTime)
-            If Not CBool(m_dDate = Value) Then
+            If Not m_dDate = Value Then
                 m_dDate = Value
                 ' The brackets are part of the key because Update writes the key straight into the
                 ' SET list.
@@ -200,7 +200,7 @@ Public Class cConsumerHistory
         Set(ByVal Value As String)
             ' VB string equality treats Nothing as "", so swapping one for the other is not
             ' counted as a change.
-            If Not CBool(m_sNotes = Value) Then
+            If Not m_sNotes = Value Then
                 m_sNotes = Value
                 If m_UpdateHash.ContainsKey("Notes") Then
                     m_UpdateHash("Notes") = m_sNotes
@@ -217,7 +217,7 @@ Public Class cConsumerHistory
             Return m_iUserID
         End Get
         Set(ByVal Value As Integer)
-            If Not CBool(m_iUserID = Value) Then
+            If Not m_iUserID = Value Then
                 m_iUserID = Value
                 If m_UpdateHash.ContainsKey("UserID") Then
                     m_UpdateHash("UserID") = m_iUserID
@@ -234,7 +234,7 @@ Public Class cConsumerHistory
             Return m_iInactiveID
         End Get
         Set(ByVal Value As Integer)
-            If Not CBool(m_iInactiveID = Value) Then
+            If Not m_iInactiveID = Value Then
                 m_iInactiveID = Value
                 If m_UpdateHash.ContainsKey("InactiveID") Then
                     m_UpdateHash("InactiveID") = m_iInactiveID
@@ -251,7 +251,7 @@ Public Class cConsumerHistory
             Return m_iOrganizationID
         End Get
         Set(ByVal Value As Integer)
-            If Not CBool(m_iOrganizationID = Value) Then
+            If Not m_iOrganizationID = Value Then
                 m_iOrganizationID = Value
                 If m_UpdateHash.ContainsKey("OrganizationID") Then
                     m_UpdateHash("OrganizationID") = m_iOrganizationID
@@ -268,7 +268,7 @@ Public Class cConsumerHistory
             Return m_iGrantID
         End Get
         Set(ByVal Value As Integer)
-            If Not CBool(m_iGrantID = Value) Then
+            If Not m_iGrantID = Value Then
                 m_iGrantID = Value
                 If m_UpdateHash.ContainsKey("GrantID") Then
                     m_UpdateHash("GrantID") = m_iGrantID
@@ -285,7 +285,7 @@ Public Class cConsumerHistory
             Return m_iServiceID
         End Get
         Set(ByVal Value As Integer)
-            If Not CBool(m_iServiceID = Value) Then
+            If Not m_iServiceID = Value Then
                 m_iServiceID = Value
                 If m_UpdateHash.ContainsKey("ServiceID") Then
                     m_UpdateHash("ServiceID") = m_iServiceID
@@ -302,7 +302,7 @@ Public Class cConsumerHistory
             Return m_iBFSServiceID
         End Get
         Set(ByVal Value As Integer)
-            If Not CBool(m_iBFSServiceID = Value) Then
+            If Not m_iBFSServiceID = Value Then
                 m_iBFSServiceID = Value
                 If m_UpdateHash.ContainsKey("BFSServiceID") Then
                     m_UpdateHash("BFSServiceID") = m_iBFSServiceID
@@ -319,7 +319,7 @@ Public Class cConsumerHistory
             Return m_dFundingAmt
         End Get
         Set(ByVal Value As Decimal)
-            If Not CBool(m_dFundingAmt = Value) Then
+            If Not m_dFundingAmt = Value Then
                 m_dFundingAmt = Value
                 If m_UpdateHash.ContainsKey("FundingAmt") Then
                     m_UpdateHash("FundingAmt") = m_dFundingAmt
@@ -336,7 +336,7 @@ Public Class cConsumerHistory
             Return m_iFundingID
         End Get
         Set(ByVal Value As Integer)
-            If Not CBool(m_iFundingID = Value) Then
+            If Not m_iFundingID = Value Then
                 m_iFundingID = Value
                 If m_UpdateHash.ContainsKey("FundingID") Then
                     m_UpdateHash("FundingID") = m_iFundingID
@@ -353,7 +353,7 @@ Public Class cConsumerHistory
             Return m_iWorkLogHID
         End Get
         Set(ByVal Value As Integer)
-            If Not CBool(m_iWorkLogHID = Value) Then
+            If Not m_iWorkLogHID = Value Then
                 m_iWorkLogHID = Value
                 If m_UpdateHash.ContainsKey("WorkLogHID") Then
                     m_UpdateHash("WorkLogHID") = m_iWorkLogHID
@@ -370,7 +370,7 @@ Public Class cConsumerHistory
             Return m_iSiteID
         End Get
         Set(ByVal Value As Integer)
-            If Not CBool(m_iSiteID = Value) Then
+            If Not m_iSiteID = Value Then
                 m_iSiteID = Value
                 If m_UpdateHash.ContainsKey("SiteID") Then
                     m_UpdateHash("SiteID") = m_iSiteID
@@ -387,7 +387,7 @@ Public Class cConsumerHistory
             Return m_iGoalHID
         End Get
         Set(ByVal Value As Integer)
-            If Not CBool(m_iGoalHID = Value) Then
+            If Not m_iGoalHID = Value Then
                 m_iGoalHID = Value
                 If m_UpdateHash.ContainsKey("GoalHID") Then
                     m_UpdateHash("GoalHID") = m_iGoalHID
@@ -404,7 +404,7 @@ Public Class cConsumerHistory
             Return m_brNew
         End Get
         Set(ByVal Value As Boolean)
-            If Not CBool(m_brNew = Value) Then
+            If Not m_brNew = Value Then
                 m_brNew = Value
                 If m_UpdateHash.ContainsKey("rNew") Then
                     m_UpdateHash("rNew") = m_brNew
@@ -421,7 +421,7 @@ Public Class cConsumerHistory
             Return m_brChange
         End Get
         Set(ByVal Value As Boolean)
-            If Not CBool(m_brChange = Value) Then
+            If Not m_brChange = Value Then
                 m_brChange = Value
                 If m_UpdateHash.ContainsKey("rChange") Then
                     m_UpdateHash("rChange") = m_brChange

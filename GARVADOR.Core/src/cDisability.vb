@@ -538,7 +538,7 @@ Public Class cDisability
                     IIf(m_iDisabilityID <> Integer.MinValue, m_iDisabilityID, "Null") & ", " & _
                     IIf(m_bSevere <> Nothing, m_bSevere, "0") & ", " & _
                     IIf(m_iDisOrder <> Nothing, m_iDisOrder, "Null") & ", " & _
-                    IIf(m_dDate <> Nothing, m_oDataClient.FormatDate(CDate(m_dDate)), "Null") & ", " & _
+                    IIf(m_dDate <> Nothing, m_oDataClient.FormatDate(m_dDate), "Null") & ", " & _
                     IIf(m_sNotes <> Nothing, CDataClientBase.Quote(m_sNotes), "Null") & ", " & _
                     IIf(m_iUserID <> Nothing, m_iUserID, "Null") & ", " & _
                     IIf(m_iSiteID <> Nothing, m_iSiteID, "Null") & ", " & _

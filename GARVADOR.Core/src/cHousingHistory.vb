@@ -677,8 +677,8 @@ Public Class cHousingHistory
             DataString = DataString & IIf(m_sNotes <> Nothing, CDataClientBase.Quote(m_sNotes), "Null") & ", "
             DataString = DataString & IIf(m_iUserID <> 0, m_iUserID, "Null") & ", "
             DataString = DataString & IIf(m_iSiteID <> 0, m_iSiteID, "Null") & ", "
-            DataString = DataString & IIf(CType(m_brNew, Boolean), m_brNew, "0") & ", "
-            DataString = DataString & IIf(CType(m_brChange, Boolean), m_brChange, "0") & ", "
+            DataString = DataString & IIf(m_brNew, m_brNew, "0") & ", "
+            DataString = DataString & IIf(m_brChange, m_brChange, "0") & ", "
             DataString = DataString & ""
             DataString = DataString.Remove(DataString.Length - 2, 2)
             DataString = DataString & ")"

@@ -306,7 +306,7 @@ Partial Public Class cPerson
             reader = Me.m_oDataClient.ExecuteReader(sql)
             ' Only the first row is read. When no row has this PersonID, Load returns False and
             ' the fields keep whatever state Clear left.
-            If (CBool(reader.Read)) Then
+            If reader.Read Then
                 ' PersonID is written to the field, not the property, so it never enters
                 ' m_UpdateHash. That keeps it out of the change list and lets CheckHousingHistory
                 ' see PersonID > 0.
