@@ -219,14 +219,14 @@ Public Class cConsumerGoalStandards
 	Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
 		' Every field is listed because this text is the basis of the change check. A field left
 		' out here would not count as a difference.
-		Dim OCSR As New StringBuilder("GARVADOR.Core::cConsumerGoalStandards" & Environment.NewLine)
-		OCSR.Append("StandardGoalID: " & StandardGoalID & Environment.NewLine)
-		OCSR.Append("GoalType: " & GoalType & Environment.NewLine)
-		OCSR.Append("GoalCode: " & GoalCode & Environment.NewLine)
-		OCSR.Append("AccessCode: " & AccessCode & Environment.NewLine)
-		OCSR.Append("Description: " & Description & Environment.NewLine)
-		OCSR.Append("Active: " & Active & Environment.NewLine)
-		Return OCSR.ToString
+		Dim sb As New StringBuilder("GARVADOR.Core::cConsumerGoalStandards" & Environment.NewLine)
+		sb.Append("StandardGoalID: " & StandardGoalID & Environment.NewLine)
+		sb.Append("GoalType: " & GoalType & Environment.NewLine)
+		sb.Append("GoalCode: " & GoalCode & Environment.NewLine)
+		sb.Append("AccessCode: " & AccessCode & Environment.NewLine)
+		sb.Append("Description: " & Description & Environment.NewLine)
+		sb.Append("Active: " & Active & Environment.NewLine)
+		Return sb.ToString
 	End Function
 
 	Public Sub Clear() Implements IDatabaseObject.Clear

@@ -398,12 +398,12 @@ Public Class cDomesticStatus
                ' Reload into fresh instance 
                ' Compare against this instance
                If CheckForDifferences Then
-                   Dim oI2 As New cDomesticStatus(m_oDataClient, m_bIsReplica)
-                   oI2.Load(HID)
+                   Dim oCurrent As New cDomesticStatus(m_oDataClient, m_bIsReplica)
+                   oCurrent.Load(HID)
                    ' The snapshot taken at Load, Add or Update is compared with a fresh read of
                    ' the same row; any difference in a field listed in toString means another
                    ' writer changed it, and nothing is written.
-                   If oI2.GetHashCode <> m_OriginalHashCode Then
+                   If oCurrent.GetHashCode <> m_OriginalHashCode Then
                        Throw New UnderlyingDataHasChangedException()
                    End If
                End If

@@ -995,10 +995,10 @@ Public Class cServiceReferral
                 If Me.m_UpdateHash.Count > 0 Then
                     Dim DE As DictionaryEntry
                     Dim sql As String
-                    Dim s As IDictionaryEnumerator = Me.m_UpdateHash.GetEnumerator
+                    Dim oEnum As IDictionaryEnumerator = Me.m_UpdateHash.GetEnumerator
                     sql = "UPDATE [People-Services-Referrals Junction] SET "
-                    While s.MoveNext
-                        DE = CType(s.Entry, DictionaryEntry)
+                    While oEnum.MoveNext
+                        DE = CType(oEnum.Entry, DictionaryEntry)
                         ' Integers, Decimal Hours, and the Boolean flags stored as -1 or 0 are
                         ' written unquoted.
                         If IsNumeric(DE.Value) Then

@@ -317,9 +317,9 @@ Public Class cVRStatusHistory
            ' HID 0 means the object was never loaded or added, so there is nothing to reread.
            If HID <> 0 Then
                ' HID is saved before Clear, because Clear zeroes it.
-               Dim b As Int32 = HID
+               Dim iHID As Int32 = HID
                Clear()
-               Load(b)
+               Load(iHID)
            End If
        End Sub
 
@@ -379,21 +379,21 @@ Public Class cVRStatusHistory
        ''' changes every hash, so baselines taken before the change will not match.
        ''' </summary>
        Public Overrides Function ToString() As String Implements IDatabaseObject.ToString
-           Dim b As New StringBuilder("GARVADOR.Core::cVRStatusHistory" & System.Environment.NewLine)
-           b.Append("HID: " & HID & System.Environment.NewLine)
-           b.Append("PersonID: " & PersonID & System.Environment.NewLine)
-           b.Append("VRStatusID: " & VRStatusID & System.Environment.NewLine)
-           b.Append("CounselorID: " & CounselorID & System.Environment.NewLine)
-           b.Append("Counselor: " & Counselor & System.Environment.NewLine)
-           b.Append("CounselorPhone: " & CounselorPhone & System.Environment.NewLine)
-           b.Append("Date: " & [Date] & System.Environment.NewLine)
-           b.Append("Notes: " & Notes & System.Environment.NewLine)
-           b.Append("UserID: " & UserID & System.Environment.NewLine)
-           b.Append("SiteID: " & SiteID & System.Environment.NewLine)
-           b.Append("GrantID: " & GrantID & System.Environment.NewLine)
-           b.Append("rNew: " & rNew & System.Environment.NewLine)
-           b.Append("rChange: " & rChange & System.Environment.NewLine)
-           Return b.ToString
+           Dim sb As New StringBuilder("GARVADOR.Core::cVRStatusHistory" & System.Environment.NewLine)
+           sb.Append("HID: " & HID & System.Environment.NewLine)
+           sb.Append("PersonID: " & PersonID & System.Environment.NewLine)
+           sb.Append("VRStatusID: " & VRStatusID & System.Environment.NewLine)
+           sb.Append("CounselorID: " & CounselorID & System.Environment.NewLine)
+           sb.Append("Counselor: " & Counselor & System.Environment.NewLine)
+           sb.Append("CounselorPhone: " & CounselorPhone & System.Environment.NewLine)
+           sb.Append("Date: " & [Date] & System.Environment.NewLine)
+           sb.Append("Notes: " & Notes & System.Environment.NewLine)
+           sb.Append("UserID: " & UserID & System.Environment.NewLine)
+           sb.Append("SiteID: " & SiteID & System.Environment.NewLine)
+           sb.Append("GrantID: " & GrantID & System.Environment.NewLine)
+           sb.Append("rNew: " & rNew & System.Environment.NewLine)
+           sb.Append("rChange: " & rChange & System.Environment.NewLine)
+           Return sb.ToString
        End Function
 
        ''' <summary>
@@ -427,13 +427,13 @@ Public Class cVRStatusHistory
            If HasChanges Then
                'check for changes to the record since this was loaded
                If CheckForDifferences Then
-                   Dim dummy As New cVRStatusHistory(m_oDataClient, m_bIsReplica)
-                   dummy.Load(Me.HID)
+                   Dim oCurrent As New cVRStatusHistory(m_oDataClient, m_bIsReplica)
+                   oCurrent.Load(Me.HID)
                    ' The baseline hash is the hash of ToString, taken at Load, Add or Update. A
                    ' fresh read of the same HID must produce identical text, or the save is
                    ' refused. If the row is gone, the blank copy's text differs, so this throws
                    ' too.
-                   If dummy.GetHashCode <> m_OriginalHashCode Then Throw New UnderlyingDataHasChangedException()
+                   If oCurrent.GetHashCode <> m_OriginalHashCode Then Throw New UnderlyingDataHasChangedException()
                End If
 
                Try
