@@ -294,7 +294,7 @@ Partial Public Class cPerson
         Me.m_bIsReplica = _bIsReplica
         Me.m_UpdateHash = New Hashtable
         ' A fresh instance starts with ContactID 10 rather than 0.
-        m_iContactID = 10
+        m_iContactID = Constants.ContactTypes.IandR
     End Sub
     Public Function Load(ByVal _PersonID As Integer) As Boolean Implements IDatabaseObject.Load
         Dim bReturn As Boolean = False
@@ -306,7 +306,7 @@ Partial Public Class cPerson
             reader = Me.m_oDataClient.ExecuteReader(sql)
             ' Only the first row is read. When no row has this PersonID, Load returns False and
             ' the fields keep whatever state Clear left.
-            If (CBool(reader.Read)) Then
+            If reader.Read Then
                 ' PersonID is written to the field, not the property, so it never enters
                 ' m_UpdateHash. That keeps it out of the change list and lets CheckHousingHistory
                 ' see PersonID > 0.
