@@ -4,6 +4,7 @@ using System.Collections.Generic;
 using System.Diagnostics;
 using System.Globalization;
 using System.IO;
+using System.Linq;
 using System.Net;
 using System.Text.RegularExpressions;
 using System.Threading;
@@ -298,9 +299,8 @@ namespace fenvibex.DEncrypt.Core
 						if ( Settings.CompressFiles && !Settings.CompressSingleZip ) // Note: if CompressSingleZip is true, then this should not be processed as we already did it earlier
 						{
 							// "report.txt" becomes "report_txt.zip". A name with no extension
-							// would make Substring(1) throw, which is caught below as an error for
-							// that file.
-							string newZip = Path.GetFileNameWithoutExtension( sourceFile ) + "_" + Path.GetExtension( sourceFile ).Substring( 1 ) + ".zip";
+							// becomes "report_.zip".
+							string newZip = Path.GetFileNameWithoutExtension( sourceFile ) + "_" + Path.GetExtension( sourceFile ).TrimStart( '.' ) + ".zip";
 							newZip = Path.Combine( Path.GetDirectoryName( sourceFile ), newZip );
 							bool zipped = ( App ?? new EncryptionApp() ).CreateZipFile( sourceFile, newZip, ix, fileList.Count );
 
@@ -336,11 +336,15 @@ namespace fenvibex.DEncrypt.Core
 								m_Sec.EncryptFile( sourceFile, destFile, CryptKey, true );
 							}
 						}
+						else if ( Settings.CompressFiles && ( Settings.CompressSingleZip || sourceFile != tempFile ) )
+						{
+							destFile = sourceFile;
+						}
 
 
 						if ( File.Exists( destFile ) )
 						{
-							if ( Settings.CompressFiles )
+							if ( Settings.CompressFiles && ( Settings.CompressSingleZip || sourceFile != tempFile ) && sourceFile != destFile )
 							{
 								try
 								{
@@ -446,7 +450,13 @@ namespace fenvibex.DEncrypt.Core
 			{
 				try
 				{
-					sendFiles( RootFolder, RootFolder, filesToFtp );
+					string ftpRoot = Path.GetFullPath( DestinationFolder ).TrimEnd( Path.DirectorySeparatorChar );
+					foreach ( string ftpDir in filesToFtp.Select( f => Path.GetDirectoryName( Path.GetFullPath( f ) ) ).Distinct().ToList() )
+					{
+						// A fresh client per folder starts from the login folder, so remote paths resolve the same way each time.
+						createFtpClient();
+						sendFiles( ftpRoot, ftpDir, filesToFtp.FindAll( f => Path.GetDirectoryName( Path.GetFullPath( f ) ) == ftpDir ) );
+					}
 				}
 				catch ( ThreadAbortException taex )
 				{
@@ -645,9 +655,11 @@ namespace fenvibex.DEncrypt.Core
 		private void CreateDirectoryRecursive( FtpClient ftpClient, string path )
 		{
 			// This walks up to the first existing parent, then creates each level downward.
-			if ( !ftpClient.DirectoryExists( Path.GetDirectoryName( path ) ) )
+			string parent = path.TrimEnd( '/' );
+			parent = parent.LastIndexOf( '/' ) > 0 ? parent.Substring( 0, parent.LastIndexOf( '/' ) ) : string.Empty;
+			if ( !string.IsNullOrEmpty( parent ) && !ftpClient.DirectoryExists( parent ) )
 			{
-				CreateDirectoryRecursive( ftpClient, Path.GetDirectoryName( path ) );
+				CreateDirectoryRecursive( ftpClient, parent );
 			}
 
 			if ( !ftpClient.DirectoryExists( path ) )
@@ -953,6 +965,11 @@ namespace fenvibex.DEncrypt.Core
 
 							foreach ( string s in Directory.GetFiles( destFolder, fileLookup ) )
 							{
+								// Only this file and its dated or monthly versions are counted.
+								if ( !Regex.IsMatch( Path.GetFileName( getBaseFileName( s ) ), "^" + Regex.Escape( Path.GetFileName( getBaseFileName( destFile ) ) ) + "(_[\\d]{12}(Monthly)?)?$", RegexOptions.IgnoreCase ) || !string.Equals( getFullFileExtension( s ), fileExtension, StringComparison.OrdinalIgnoreCase ) )
+								{
+									continue;
+								}
 								if ( Regex.IsMatch( s, "^.+_[\\d]{12}Monthly" + fileExtension.Replace( ".", "\\." ) + "$", RegexOptions.IgnoreCase ) )
 								{
 									monthlyFile = s;
