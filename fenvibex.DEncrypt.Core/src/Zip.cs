@@ -57,6 +57,7 @@ namespace fenvibex.DEncrypt.Core
             _processedFiles.Clear();
             _directoryEntries = 0;
             this.FileName = zipFile;
+            _rootFolder = string.Empty;
 
             if (!System.IO.File.Exists(sourceFile))
             {
@@ -243,7 +244,7 @@ namespace fenvibex.DEncrypt.Core
                 // e.Name is a source path on disk here, so its length adds to the bytes done so
                 // far.
                 FileInfo file = new FileInfo(e.Name);
-                _compressedSoFar += file.Length;
+                if (file.Exists) { _compressedSoFar += file.Length; }
             }
         }
 
