@@ -33,7 +33,7 @@ namespace DEncrypt.Tests
         }
     }
 
-    public class ProcessEntryTests
+    public partial class ProcessEntryTests
     {
         private static readonly Random Rnd = new Random();
 
