@@ -285,11 +285,11 @@ namespace fenvibex.DEncrypt.Core
 			List<string> excludedPatterns = new List<string>();
 			for ( int ix = 0; ix < fileList.Count; ix++ )
 			{
-				string tempFile = fileList[ ix ];
-				FileInfo fileInfo = new FileInfo( tempFile );
-				string destFolder = getDestinationFolderForFile( tempFile ); // Note: this creates the destination folder where needed
+				string originalFile = fileList[ ix ];
+				FileInfo fileInfo = new FileInfo( originalFile );
+				string destFolder = getDestinationFolderForFile( originalFile ); // Note: this creates the destination folder where needed
 
-				string sourceFile = tempFile;
+				string sourceFile = originalFile;
 				string destFile = string.Empty;
 
 				try
@@ -329,14 +329,14 @@ namespace fenvibex.DEncrypt.Core
 							{
 								// The app version also gets the original path, for its own
 								// reporting.
-								App.EncryptFile( tempFile, sourceFile, destFile, CryptKey );
+								App.EncryptFile( originalFile, sourceFile, destFile, CryptKey );
 							}
 							else
 							{
 								m_Sec.EncryptFile( sourceFile, destFile, CryptKey, true );
 							}
 						}
-						else if ( Settings.CompressFiles && ( Settings.CompressSingleZip || sourceFile != tempFile ) )
+						else if ( Settings.CompressFiles && ( Settings.CompressSingleZip || sourceFile != originalFile ) )
 						{
 							destFile = sourceFile;
 						}
@@ -344,7 +344,7 @@ namespace fenvibex.DEncrypt.Core
 
 						if ( File.Exists( destFile ) )
 						{
-							if ( Settings.CompressFiles && ( Settings.CompressSingleZip || sourceFile != tempFile ) && sourceFile != destFile )
+							if ( Settings.CompressFiles && ( Settings.CompressSingleZip || sourceFile != originalFile ) && sourceFile != destFile )
 							{
 								try
 								{
@@ -352,7 +352,7 @@ namespace fenvibex.DEncrypt.Core
 								}
 								catch ( Exception ex )
 								{
-									string errMsgA = "Could not delete the compressed file '" + tempFile + "' after encrypting it: " + ex.Message;
+									string errMsgA = "Could not delete the compressed file '" + originalFile + "' after encrypting it: " + ex.Message;
 									ProcessExceptions.Add( new Exception( errMsgA, ex ) );
 									AppLog.WriteLine( errMsgA, !Settings.CommandLine, EventLogEntryType.Error, LogInfoMessages );
 								}
@@ -364,11 +364,11 @@ namespace fenvibex.DEncrypt.Core
 							{
 								try
 								{
-									File.Delete( tempFile );
+									File.Delete( originalFile );
 								}
 								catch ( Exception ex )
 								{
-									AppLog.WriteLine( "Could not delete original, unencrypted file '" + tempFile + "': " + ex.Message, !Settings.CommandLine, EventLogEntryType.Error, LogInfoMessages );
+									AppLog.WriteLine( "Could not delete original, unencrypted file '" + originalFile + "': " + ex.Message, !Settings.CommandLine, EventLogEntryType.Error, LogInfoMessages );
 								}
 							}
 						}
@@ -429,14 +429,14 @@ namespace fenvibex.DEncrypt.Core
 
 					// After an abort, a partial output is deleted only if the input still exists,
 					// so the data is not lost.
-					if ( !string.IsNullOrEmpty( destFile ) && File.Exists( destFile ) && File.Exists( tempFile ) )
+					if ( !string.IsNullOrEmpty( destFile ) && File.Exists( destFile ) && File.Exists( originalFile ) )
 					{
 						File.Delete( destFile );
 					}
 				}
 				catch ( Exception ex )
 				{
-					string errMsgA = "Occurred while trying to process file '" + tempFile + "' (src=" + sourceFile + ";dest=" + destFile + "): " + ex.ToString();
+					string errMsgA = "Occurred while trying to process file '" + originalFile + "' (src=" + sourceFile + ";dest=" + destFile + "): " + ex.ToString();
 					ProcessExceptions.Add( new Exception( errMsgA, ex ) );
 					AppLog.WriteLine( errMsgA, !Settings.CommandLine, EventLogEntryType.Error, LogInfoMessages );
 				}
