@@ -537,10 +537,10 @@ namespace fenvibex.DEncrypt.Core
 			// Add "standard" files - this reads all files in the "base" directory first, and then subdirectories secondarily
 			if ( Settings.RecurseSubdirectories )
 			{
-				string[] fileList = null;
+				string[] subFolders = null;
 				try
 				{
-					fileList = Directory.GetDirectories( rootFolder );
+					subFolders = Directory.GetDirectories( rootFolder );
 				}
 				catch ( Exception ex )
 				{
@@ -549,9 +549,9 @@ namespace fenvibex.DEncrypt.Core
 					AppLog.WriteLine( errMsgA, !Settings.CommandLine, EventLogEntryType.Warning, LogInfoMessages );
 				}
 
-				if ( fileList != null )
+				if ( subFolders != null )
 				{
-					foreach ( string s in fileList )
+					foreach ( string s in subFolders )
 					{
 						retVal.AddRange( getFileList( s ) );
 					}
@@ -610,10 +610,10 @@ namespace fenvibex.DEncrypt.Core
 				// Process any subdirectories as well
 				if ( Settings.RecurseSubdirectories )
 				{
-					string[] fileList = null;
+					string[] subFolders = null;
 					try
 					{
-						fileList = Directory.GetDirectories( rootFolder );
+						subFolders = Directory.GetDirectories( rootFolder );
 					}
 					catch ( Exception ex )
 					{
@@ -622,9 +622,9 @@ namespace fenvibex.DEncrypt.Core
 						AppLog.WriteLine( errMsg, !Settings.CommandLine, EventLogEntryType.Warning, LogInfoMessages );
 					}
 
-					if ( fileList != null )
+					if ( subFolders != null )
 					{
-						foreach ( string s in fileList )
+						foreach ( string s in subFolders )
 						{
 							processCopyOnly( s, ref filesToFtp, excludeFiles );
 						}
