@@ -77,10 +77,10 @@ namespace fenvibex.DEncrypt.Core.Forms
 					// This is the output name CryptProcess is expected to produce. Encryption
 					// appends ".enc", and decryption drops the last extension, so "report.pdf.enc"
 					// becomes "report.pdf". A folder source gets no overwrite prompt.
-					string tempFile = args.DestinationFolder + Path.DirectorySeparatorChar +
+					string targetFile = args.DestinationFolder + Path.DirectorySeparatorChar +
 						((args.Process == ProcessType.Encrypt) ? Path.GetFileName(args.Source) + ".enc" : Path.GetFileNameWithoutExtension(args.Source));
-					if (File.Exists(tempFile))
-						dlgResult = MessageBox.Show(this, "The target file '" + Path.GetFileName(tempFile) + "' already exists." + Environment.NewLine +
+					if (File.Exists(targetFile))
+						dlgResult = MessageBox.Show(this, "The target file '" + Path.GetFileName(targetFile) + "' already exists." + Environment.NewLine +
 							"Do you want to overwrite this file?", "File Already Exists", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation);
 				}
 
@@ -281,23 +281,23 @@ namespace fenvibex.DEncrypt.Core.Forms
 			// scaled to a 0..1,000,000 range. For example, 3,000,000 of 12,000,000 bytes gives
 			// Maximum 1,000,000 and Value 250,000. Smaller totals are used as they are.
 			int max = 1000000;
-			int val, test;
+			int barMax, barValue;
 			if (Total > max)
 			{
-				val		= max;
+				barMax		= max;
 				// The division is done in decimal so that large byte counts do not lose the
 				// fraction before scaling.
-				test	= (int)Math.Round((Convert.ToDecimal(SoFar) / Convert.ToDecimal(Total)) * max, 0);
+				barValue	= (int)Math.Round((Convert.ToDecimal(SoFar) / Convert.ToDecimal(Total)) * max, 0);
 			}
 			else
 			{
-				val		= (int)Total;
-				test	= (int)SoFar;
+				barMax		= (int)Total;
+				barValue	= (int)SoFar;
 			};
 
 			pbar.Minimum	= 0;
-			pbar.Maximum	= val;
-			pbar.Value		= test;
+			pbar.Maximum	= barMax;
+			pbar.Value		= barValue;
 		}
 
 		//////// ZipFileProgress
@@ -315,21 +315,21 @@ namespace fenvibex.DEncrypt.Core.Forms
 			// This uses the same scaling as FileProgress. The second bar stays hidden until the
 			// first zip progress report arrives.
 			int max = 1000000;
-			int val, test;
+			int barMax, barValue;
 			if (Total > max)
 			{
-				val = max;
-				test = (int)Math.Round((Convert.ToDecimal(SoFar) / Convert.ToDecimal(Total)) * max, 0);
+				barMax = max;
+				barValue = (int)Math.Round((Convert.ToDecimal(SoFar) / Convert.ToDecimal(Total)) * max, 0);
 			}
 			else
 			{
-				val = (int)Total;
-				test = (int)SoFar;
+				barMax = (int)Total;
+				barValue = (int)SoFar;
 			};
 
 			pbarZipFile.Minimum = 0;
-			pbarZipFile.Maximum = val;
-			pbarZipFile.Value = test;
+			pbarZipFile.Maximum = barMax;
+			pbarZipFile.Value = barValue;
 		}
 
 		//////// ProgressMessage
@@ -385,11 +385,11 @@ namespace fenvibex.DEncrypt.Core.Forms
 			// closes.
 			if (m_cryptThread != null && m_cryptThread.IsAlive)
 			{
-				string formattedName = "Are you sure you wish to cancel";
-				if (m_processArgs != null) formattedName += (m_processArgs.Process == ProcessType.Encrypt) ? " the encryption" : " the decryption";
-				formattedName += "?";
+				string question = "Are you sure you wish to cancel";
+				if (m_processArgs != null) question += (m_processArgs.Process == ProcessType.Encrypt) ? " the encryption" : " the decryption";
+				question += "?";
 
-				if (MessageBox.Show(this, formattedName, "Cancel Operation", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.No) return;
+				if (MessageBox.Show(this, question, "Cancel Operation", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.No) return;
 
 				// Aborting ends the worker without raising either completion event, so no cleanup
 				// prompt appears.
