@@ -389,7 +389,6 @@ namespace fenvibex.DEncrypt.Core.Forms
 
                         if (saveSuccess)
                         {
-                            DateTime dt = task.NextRunTime;
                             // MinValue means the saved task has no upcoming run, so the user is
                             // warned rather than told it is scheduled.
                             if (task.NextRunTime == DateTime.MinValue)
