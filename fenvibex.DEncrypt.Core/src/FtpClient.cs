@@ -70,7 +70,7 @@ namespace fenvibex.DEncrypt.Core
             if (_sshTransferFileStart.HasValue)
             {
                 double esecs = DateTime.Now.Subtract(_sshTransferFileStart.Value).TotalSeconds;
-                speed = esecs > 0 ? (double)sofar / esecs : 0;
+                speed = esecs > 0 ? sofar / esecs : 0;
 
                 // A tiny speed makes the remaining seconds too large for TimeSpan.FromSeconds,
                 // which throws OverflowException; that case and a zero speed both report
