@@ -91,11 +91,11 @@ namespace fenvibex.DEncrypt.Core
 
             if (zipTest == null || zipTest.Count == 0 || zipTest.IsEmbeddedArchive)
             {
-                FastZip c = new FastZip(evt);
-                c.RestoreAttributesOnExtract = true;
-                c.RestoreDateTimeOnExtract = true;
+                FastZip mZip = new FastZip(evt);
+                mZip.RestoreAttributesOnExtract = true;
+                mZip.RestoreDateTimeOnExtract = true;
 
-                c.CreateZip(
+                mZip.CreateZip(
                     zipFile,
                     Path.GetDirectoryName(sourceFile),
                     false,
@@ -129,11 +129,11 @@ namespace fenvibex.DEncrypt.Core
             if (!Directory.Exists(rootFldr)) { return false; }
 
             // Delegate to get the total uncompressed size for our progress information
-            FileSystemScanner s = new FileSystemScanner(fileFilter);
+            FileSystemScanner scanner = new FileSystemScanner(fileFilter);
             // A pre-scan with the same filter adds up file count and total size so overall
             // progress has a fixed target before compressing starts.
-            s.ProcessFile += this.PreScan_ProcessFile;
-            s.Scan(rootFldr, recurse);
+            scanner.ProcessFile += this.PreScan_ProcessFile;
+            scanner.Scan(rootFldr, recurse);
 
             FastZipEvents evt = new FastZipEvents();
             evt.Progress = new ProgressHandler(this.OnZipFileProgress);
@@ -144,11 +144,11 @@ namespace fenvibex.DEncrypt.Core
             evt.ProgressInterval = TimeSpan.FromMilliseconds(500);
             if (this.ZipProgress != null) { this.ZipProgress(this, 0, _uncompressedLength); }
 
-            FastZip c = new FastZip(evt);
-            c.CreateEmptyDirectories = false;
-            c.RestoreAttributesOnExtract = true;
-            c.RestoreDateTimeOnExtract = true;
-            c.CreateZip(zipFileName, rootFldr, recurse, fileFilter);
+            FastZip mZip = new FastZip(evt);
+            mZip.CreateEmptyDirectories = false;
+            mZip.RestoreAttributesOnExtract = true;
+            mZip.RestoreDateTimeOnExtract = true;
+            mZip.CreateZip(zipFileName, rootFldr, recurse, fileFilter);
 
             // Success only means no file or folder failure was reported; an empty match still
             // counts as success.
