@@ -5,7 +5,7 @@ Partial Public Class c704Report
         Dim n, z As Integer
         Dim strSQL As String
         Dim WordDOC As String
-        Dim vdum As Object
+        Dim vResult As Object
         Dim TotalII As Integer
         Dim TotalP As Integer
         ' n is never changed, so every single-row table is read at row 0. Each of those tables
@@ -21,25 +21,25 @@ Partial Public Class c704Report
         strSQL = "SELECT Count([Consumer History].HID) FROM [Consumer History] INNER JOIN Services ON [Consumer History].ServiceID = Services.ServiceID WHERE (((Services.ISServiceCode)=8) AND (([Consumer History].Date)>=#" & StartDate & "# And ([Consumer History].Date)<#" & StopDate & "#))"
 
         'Run SQL
-        vdum = m_oApp.DataClient.ExecuteScalar(strSQL)
+        vResult = m_oApp.DataClient.ExecuteScalar(strSQL)
         ' CInt throws on DBNull, so a null scalar is mapped to 0 before it is added.
-        If IsDBNull(vdum) Then
-            vdum = 0
+        If IsDBNull(vResult) Then
+            vResult = 0
         End If
-        TotalII = TotalII + CInt(vdum)
+        TotalII = TotalII + CInt(vResult)
 
         '*** Start I&R Request Logic ***
         'Total I&R requests from consumer history table
         strSQL = "SELECT Count([Consumer History].HID) FROM [Consumer History] INNER JOIN Services ON [Consumer History].ServiceID = Services.ServiceID WHERE (((Services.ISServiceCode)=8) AND (([Consumer History].Date)>=#" & StartDate & "# And ([Consumer History].Date)<#" & StopDate & "#))"
 
         'Run SQL
-        vdum = m_oApp.DataClient.ExecuteScalar(strSQL)
-        If IsDBNull(vdum) Then
-            vdum = 0
+        vResult = m_oApp.DataClient.ExecuteScalar(strSQL)
+        If IsDBNull(vResult) Then
+            vResult = 0
         End If
         ' TotalP starts from the same consumer-history count that was added to TotalII. Each I&R
         ' history entry in the period therefore counts as both requested and received.
-        TotalP = CInt(vdum)
+        TotalP = CInt(vResult)
 
         'Total I&R requests from people-services-ref junct table
         strSQL = "SELECT Count([People-Services-Referrals Junction].HID) FROM Services INNER JOIN [People-Services-Referrals Junction] ON Services.ServiceID = [People-Services-Referrals Junction].ServiceID WHERE "
@@ -48,39 +48,39 @@ Partial Public Class c704Report
         ' in the period.
         strSQL = strSQL & "[People-Services-Referrals Junction].RequestDate<#" & StopDate & "# AND Services.ISServiceCode=8 AND ([People-Services-Referrals Junction].EndDate IS NULL OR [People-Services-Referrals Junction].EndDate>=#" & StartDate & "#)"
         'Run SQL
-        vdum = m_oApp.DataClient.ExecuteScalar(strSQL)
-        If IsDBNull(vdum) Then
-            vdum = 0
+        vResult = m_oApp.DataClient.ExecuteScalar(strSQL)
+        If IsDBNull(vResult) Then
+            vResult = 0
         End If
-        TotalII = TotalII + CInt(vdum)
+        TotalII = TotalII + CInt(vResult)
 
         'Total I&R Provided from the people services ref junct table
         strSQL = "SELECT Count([People-Services-Referrals Junction].HID) FROM Services INNER JOIN [People-Services-Referrals Junction] ON Services.ServiceID = [People-Services-Referrals Junction].ServiceID WHERE [People-Services-Referrals Junction].EndDate < #" & StopDate & "# AND Services.ISServiceCode=8 AND [People-Services-Referrals Junction].EndDate >=#" & StartDate & "#"
 
         'Run SQL
-        vdum = m_oApp.DataClient.ExecuteScalar(strSQL)
-        If IsDBNull(vdum) Then
-            vdum = 0
+        vResult = m_oApp.DataClient.ExecuteScalar(strSQL)
+        If IsDBNull(vResult) Then
+            vResult = 0
         End If
         ' Only referrals whose EndDate falls from StartDate up to but not including StopDate count
         ' as received. Referrals with a null EndDate fail both comparisons and are left out.
-        TotalP = TotalP + CInt(vdum)
+        TotalP = TotalP + CInt(vResult)
         '*** End I&R Logic ***
 
         'Create new word object
         WordApp = CreateObject("Word.Application")
         Dim AccVer As Decimal = 0
-        Dim dumVer As Object = Nothing
+        Dim vAccessVersion As Object = Nothing
         Try
             ' Any failure reading the Access version is swallowed. The guards below then leave
             ' AccVer at 0, so the reading-mode option is not touched.
-            dumVer = AccessInterop.GetAccessVersionNumber(AccessInterop.GetAccessClassName())
+            vAccessVersion = AccessInterop.GetAccessVersionNumber(AccessInterop.GetAccessClassName())
         Catch ex As Exception
         End Try
         ' Nothing and DBNull both become 0, and a non-numeric value fails IsNumeric, so AccVer
         ' stays 0 in all those cases.
-        If IsNothing(dumVer) OrElse IsDBNull(dumVer) Then dumVer = 0
-        If IsNumeric(dumVer) Then AccVer = CDec(dumVer)
+        If IsNothing(vAccessVersion) OrElse IsDBNull(vAccessVersion) Then vAccessVersion = 0
+        If IsNumeric(vAccessVersion) Then AccVer = CDec(vAccessVersion)
         ' The Access version decides a Word option here. Only above 14 is AllowReadingMode turned
         ' off, so the document opens for editing rather than in Read Mode.
         If AccVer > 14 Then WordApp.Application.Options.AllowReadingMode = False
@@ -99,9 +99,9 @@ Partial Public Class c704Report
                     strSQL = "SELECT County FROM [Counties] where CountyID in (" & m_sCountyIDs & ")"
                     ' ExecuteScalar returns only the first column of the first row. When several
                     ' IDs are listed, just one county name is shown.
-                    vdum = m_oApp.DataClient.ExecuteScalar(strSQL)
-                    If IsDBNull(vdum) Then vdum = " "
-                    sCN = vdum.ToString & " County Only"
+                    vResult = m_oApp.DataClient.ExecuteScalar(strSQL)
+                    If IsDBNull(vResult) Then vResult = " "
+                    sCN = vResult.ToString & " County Only"
                     .ActiveDocument.Bookmarks("CountiesServed").Select()
                     .selection.TypeText("This Report Shows " & sCN.Trim)
                 Else
@@ -117,27 +117,27 @@ Partial Public Class c704Report
 
                 .ActiveDocument.Bookmarks("NameofCenter").Select()
                 strSQL = "SELECT Top 1 [Site Profile].CenterName FROM [Site Profile]"
-                vdum = m_oApp.DataClient.ExecuteScalar(strSQL)
-                If IsDBNull(vdum) Then vdum = " "
-                .selection.Typetext(vdum)
+                vResult = m_oApp.DataClient.ExecuteScalar(strSQL)
+                If IsDBNull(vResult) Then vResult = " "
+                .selection.Typetext(vResult)
 
                 .ActiveDocument.Bookmarks("State").Select()
                 ' Like the center name, the state comes from the first row returned.
                 strSQL = "SELECT States.StateName FROM [Site Profile] INNER JOIN States ON [Site Profile].StateID = States.StateID"
-                vdum = m_oApp.DataClient.ExecuteScalar(strSQL)
-                If IsDBNull(vdum) Then vdum = " "
-                .selection.Typetext(vdum)
+                vResult = m_oApp.DataClient.ExecuteScalar(strSQL)
+                If IsDBNull(vResult) Then vResult = " "
+                .selection.Typetext(vResult)
 
                 .ActiveDocument.Bookmarks("ReportDateRange").Select()
                 ' A GrantID of 0 or less means the report covers all grants.
                 If m_iGrantID > 0 Then
                     strSQL = "Select GrantName from [Grant Codes] where GrantID = " & m_iGrantID
-                    vdum = m_oApp.DataClient.ExecuteScalar(strSQL)
-                    If IsDBNull(vdum) Then vdum = " "
+                    vResult = m_oApp.DataClient.ExecuteScalar(strSQL)
+                    If IsDBNull(vResult) Then vResult = " "
                     ' StopDate is exclusive in every date query, so the printed range ends one day
                     ' earlier. A StopDate on the first of a month prints the last day of the
                     ' previous month.
-                    .selection.Typetext(vdum & " Grant Only!!! " & StartDate & "-" & StopDate.AddDays(-1))
+                    .selection.Typetext(vResult & " Grant Only!!! " & StartDate & "-" & StopDate.AddDays(-1))
                 Else
                     .selection.Typetext(StartDate & "-" & StopDate.AddDays(-1))
                 End If

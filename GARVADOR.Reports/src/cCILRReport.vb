@@ -337,7 +337,6 @@ Public Class cCILRReport
 
             Dim oConsumer As cPerson
             Dim oColCilrPeople As New cColPerson(m_oApp.DataClient, False)
-            Dim CumativeThisPeriod As Integer = 0
 
             RaiseEventStatusBarText("Finding Consumers")
             RaiseEventStatusBarInitProgress(1)
@@ -1474,7 +1473,7 @@ Public Class cCILRReport
         ' positions.
         Dim intRowConsumersServed As Integer = 9
         Dim decExcelVersion As Decimal
-        Dim objData As Object
+        Dim vAccessVersion As Object
         Dim strPeriod As String
 
         Try
@@ -1490,20 +1489,20 @@ Public Class cCILRReport
 
             ExcelWorkBook.Workbooks.Open(Path)
             decExcelVersion = 0
-            objData = Nothing
+            vAccessVersion = Nothing
 
             Try
                 ' Any failure reading the version is swallowed and leaves 0. The
                 ' screen-updating toggles below are then skipped and the workbook still fills.
-                objData = AccessInterop.GetAccessVersionNumber(AccessInterop.GetAccessClassName())
+                vAccessVersion = AccessInterop.GetAccessVersionNumber(AccessInterop.GetAccessClassName())
             Catch ex As Exception
 
             End Try
 
-            If IsNothing(objData) OrElse IsDBNull(objData) Then objData = CInt(0)
+            If IsNothing(vAccessVersion) OrElse IsDBNull(vAccessVersion) Then vAccessVersion = 0
 
-            If IsNumeric(objData) Then
-                decExcelVersion = CDec(objData)
+            If IsNumeric(vAccessVersion) Then
+                decExcelVersion = CDec(vAccessVersion)
             End If
 
             ' ScreenUpdating is turned off only when the version reads 14 or higher, and

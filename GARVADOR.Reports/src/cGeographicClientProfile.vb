@@ -154,7 +154,7 @@ Imports fenvibex.DataTools
         Dim iCurrRow As Integer = 3
         Dim dr As DataRow
         Dim sTemplateFile As String
-        Dim iQCol As Decimal
+        Dim dAccessVersion As Decimal
         Dim oVersion As Object
         Try
             RaiseEventStatusBarInitProgress(m_dsGeoProfile.Tables("GeographicClientProfile").Rows.Count)
@@ -170,9 +170,9 @@ Imports fenvibex.DataTools
                 oVersion = 0
             End If
             If IsNumeric(oVersion) Then
-                iQCol = CDec(oVersion)
+                dAccessVersion = CDec(oVersion)
             End If
-            If iQCol >= 14 Then
+            If dAccessVersion >= 14 Then
                 ExcelWorkBook.Screenupdating = False
             End If
             ExcelWorkBook.Sheets("Summary").Select()
@@ -216,10 +216,10 @@ Imports fenvibex.DataTools
             ExcelWorkBook.Sheets("GeoData").Select()
             ' Data rows start at row 4. Table columns 0 to 3 go to sheet columns 1 to 4.
             For Each dr In m_dsGeoProfile.Tables("GeographicClientProfile").Rows
-                Dim iCurrCol As Integer
-                iCurrCol = Me.m_dsGeoProfile.Tables("GeographicClientProfile").Columns.Count
+                Dim iColumnCount As Integer
+                iColumnCount = Me.m_dsGeoProfile.Tables("GeographicClientProfile").Columns.Count
                 i = 1
-                Do Until i > iCurrCol
+                Do Until i > iColumnCount
                     ExcelWorkBook.ActiveSheet.Cells(iCurrRow, i) = dr(i - 1)
                     i = i + 1
                 Loop
@@ -230,7 +230,7 @@ Imports fenvibex.DataTools
             ExcelWorkBook.Selection.AutoFilter()
             ExcelWorkBook.ActiveSheet.Cells(1, 1).Select()
 
-            If iQCol >= 14 Then
+            If dAccessVersion >= 14 Then
                 ExcelWorkBook.Screenupdating = True
             End If
             ' Excel is shown last, so the user sees only the finished workbook.

@@ -18,7 +18,7 @@ Partial Public Class cMIDataCompilation
         m_dsMIDataSet.Dispose()
 
         '' collect data based on date range
-        Dim dacheat As IDbDataAdapter
+        Dim oDA As IDbDataAdapter
         If (Not siteIDs Is Nothing) AndAlso (siteIDs.Count > 0) Then
             Dim siteIDList As String = ""
             For Each siteID As Integer In siteIDs
@@ -34,9 +34,9 @@ Partial Public Class cMIDataCompilation
         Else
             sqlstr = "Select ReportID from ReportHistory where ReportStartDate = '" & _StartDate & "' and ReportEndDate = '" & _EndDate & "'"
         End If
-        dacheat = _SqlDataClient.DataAdapter(sqlstr)
+        oDA = _SqlDataClient.DataAdapter(sqlstr)
         Dim dsData As New DataSet
-        dacheat.Fill(dsData)
+        oDA.Fill(dsData)
         ' Copies the table so the report IDs stay available after dsData is disposed on the next
         ' line.
         Dim dtLocalTable As DataTable = dsData.Tables(0).Copy
@@ -192,7 +192,7 @@ Partial Public Class cMIDataCompilation
 
 
         ' CommunityActivities
-        Dim colCommnunityActivityHistory As New cColMICommunityActivityHistory(_SqlDataClient)
+        Dim colCommunityActivityHistory As New cColMICommunityActivityHistory(_SqlDataClient)
         ' These enum names become parts of column names, so renaming an enum member also requires
         ' renaming the table column.
         Dim iPriorityServiceAreas() As String = System.Enum.GetNames(GetType(GARVADOR.Core.Constants.MIPriorityServiceAreas))
@@ -209,8 +209,8 @@ Partial Public Class cMIDataCompilation
             dr("SiteID") = _SqlDataClient.ExecuteScalar("Select SiteID from ReportHistory where ReportID=" & drReport("ReportID"))
             ' This loop passes real enum IDs, so an area ID of 0 is never requested here.
             For i = 0 To iPriorityServiceAreas.Length - 1
-                colCommnunityActivityHistory.CollectbyReportIDAndPriorityServiceAreaID(drReport("ReportID"), iPriorityServiceAreaIDs(i))
-                For Each clsData As GARVADOR.Reports.cMICommunityActivityHistory In colCommnunityActivityHistory
+                colCommunityActivityHistory.CollectbyReportIDAndPriorityServiceAreaID(drReport("ReportID"), iPriorityServiceAreaIDs(i))
+                For Each clsData As GARVADOR.Reports.cMICommunityActivityHistory In colCommunityActivityHistory
                     If clsData.CommunityActivityID > 0 Then ' If contains CommunityActivityID, grab Hours
                         ' Name arrays are indexed by ID - 1, so the enums must number from 1 with
                         ' no gaps. For example, area 2 and activity 3 write hours into the column

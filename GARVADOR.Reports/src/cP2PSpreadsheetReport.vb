@@ -160,8 +160,8 @@ Public Class cP2PSpreadsheetReport
     Public Sub ExcelDump()
         Dim sTemplate As String
         Dim strTemp As String
-        Dim fTemp As Decimal
-        Dim oTemp2 As Object
+        Dim dAccessVersion As Decimal
+        Dim vAccessVersion As Object
         Dim oSite As GARVADOR.Core.cSiteProfile
 
         Try
@@ -170,19 +170,19 @@ Public Class cP2PSpreadsheetReport
 
             Me.ExcelWorkBook.Workbooks.Open(sTemplate)
 
-            oTemp2 = AccessInterop.GetAccessVersionNumber(AccessInterop.GetAccessClassName())
+            vAccessVersion = AccessInterop.GetAccessVersionNumber(AccessInterop.GetAccessClassName())
 
-            ' A missing version becomes 0. A non-numeric value leaves fTemp at 0. In both
+            ' A missing version becomes 0. A non-numeric value leaves dAccessVersion at 0. In both
             ' cases the version test below fails and screen updating is left as Excel started.
-            If (IsNothing(oTemp2)) OrElse (IsDBNull(oTemp2)) Then oTemp2 = 0
+            If (IsNothing(vAccessVersion)) OrElse (IsDBNull(vAccessVersion)) Then vAccessVersion = 0
 
 
-            If IsNumeric(oTemp2) Then
-                fTemp = CDec(oTemp2)
+            If IsNumeric(vAccessVersion) Then
+                dAccessVersion = CDec(vAccessVersion)
             End If
 
             ' Screen updating is switched off only when a version of 14 or higher is reported.
-            If (fTemp >= 14D) Then
+            If (dAccessVersion >= 14D) Then
                 Me.ExcelWorkBook.Screenupdating = False
             End If
             ' The writes below all go to ActiveSheet, so the "Data" sheet must be selected
@@ -274,7 +274,7 @@ Public Class cP2PSpreadsheetReport
             ' Screen updating is switched back on under the same test that switched it off.
             ' This happens before the application is made visible, so the user sees the filled
             ' sheet.
-            If (fTemp >= 14D) Then Me.ExcelWorkBook.Screenupdating = True
+            If (dAccessVersion >= 14D) Then Me.ExcelWorkBook.Screenupdating = True
             Me.ExcelWorkBook.Visible = True
 
         Catch ex As Exception

@@ -788,15 +788,15 @@ Imports System.IO
             ' end it is left open and visible for the user instead of being closed.
             ExcelWorkBook = CreateObject("Excel.Application")
             ExcelWorkBook.Workbooks.Open(sPath)
-            Dim tmpObj As Object = AccessInterop.GetAccessVersionNumber(AccessInterop.GetAccessClassName)
+            Dim vAccessVersion As Object = AccessInterop.GetAccessVersionNumber(AccessInterop.GetAccessClassName)
 
-            If IsNothing(tmpObj) OrElse IsDBNull(tmpObj) Then
-                tmpObj = 0
+            If IsNothing(vAccessVersion) OrElse IsDBNull(vAccessVersion) Then
+                vAccessVersion = 0
             End If
 
             Dim dAccessVersion As Decimal = 0
-            If IsNumeric(tmpObj) Then
-                dAccessVersion = CDec(tmpObj)
+            If IsNumeric(vAccessVersion) Then
+                dAccessVersion = CDec(vAccessVersion)
             End If
 
             ' Screen updating is turned off only when the version is 14 or higher. The matching

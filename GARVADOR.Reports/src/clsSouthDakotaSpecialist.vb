@@ -93,10 +93,10 @@ Public Class clsSouthDakotaSpecialist
 			ExcelWorkBook.Workbooks.Open(sXLTemplateCopy)
 
 			' A null or DBNull version becomes 0, which leaves screen updating on.
-			Dim o As Object = AccessInterop.GetAccessVersionNumber(AccessInterop.GetAccessClassName())
+			Dim vAccessVersion As Object = AccessInterop.GetAccessVersionNumber(AccessInterop.GetAccessClassName())
 			Dim nVer As Decimal
-			If IsNothing(o) OrElse IsDBNull(o) Then o = 0
-			If IsNumeric(o) Then nVer = CType(o, Decimal)
+			If IsNothing(vAccessVersion) OrElse IsDBNull(vAccessVersion) Then vAccessVersion = 0
+			If IsNumeric(vAccessVersion) Then nVer = CType(vAccessVersion, Decimal)
 
 			'Speed up
 			If nVer >= 14 Then
@@ -120,12 +120,12 @@ Public Class clsSouthDakotaSpecialist
 			End If
 
 			' Each distinct UserID/Initials pair gets its own sheet.
-			Dim tblStaft As DataTable = CDataClientBase.SelectDTDistinct(Me.DataTable, "UserID", "Initials")
+			Dim tblStaff As DataTable = CDataClientBase.SelectDTDistinct(Me.DataTable, "UserID", "Initials")
 
 			' Progress advances once per data row across all sheets.
 			RaiseEventStatusBarInitProgress(Me.DataTable.Rows.Count)
 
-			For Each row As DataRow In tblStaft.Rows
+			For Each row As DataRow In tblStaff.Rows
 				ExcelWorkBook.Sheets("Staff Initials").Select()
 				' The copy becomes the active sheet, so all writes below go to it. Inserting
 				' before sheet 2 puts each new sheet directly after Summary, so sheets end up
