@@ -269,7 +269,7 @@ Public Class c752Report
                     'add consumer if ActiveDateDuringPeriod
                     'And also ensure consumer has not become inactive during this report period,
                     'or consumer has become active AND inactive during this report period.
-                    If Not (p.ContactID = 7 And Not p.BecameInactiveDuringPeriod(Me.m_dThisStartDate, Date.MaxValue) Or _
+                    If Not (p.ContactID = Constants.ContactTypes.Inactive And Not p.BecameInactiveDuringPeriod(Me.m_dThisStartDate, Date.MaxValue) Or _
                             p.BecameConsumerDuringPeriod(Me.m_dThisStopDate, Date.MaxValue)) Then
                         dr("NewThisPeriod") += 1
                         Me.People.Add(New Consumer(p, False, True))
@@ -348,10 +348,10 @@ Public Class c752Report
                         dr("Age_Total") = iCountActive
                     End If
                     Select Case p.Gender
-                        Case 1
+                        Case Constants.Gender.Female
                             dr("Gender_Female") += 1
                             i += 1
-                        Case 2
+                        Case Constants.Gender.Male
                             dr("Gender_Male") += 1
                             i += 1
                         Case Else
@@ -362,30 +362,30 @@ Public Class c752Report
                     ' The Hispanic flag wins over EthnicID, except for EthnicID 7, which still
                     ' goes to Race_TwoOrMore. Every included person lands in exactly one race
                     ' column, so Race_Total equals the number of people counted.
-                    If p.Hispanic AndAlso Not p.EthnicID = 7 Then
+                    If p.Hispanic AndAlso Not p.EthnicID = Constants.EthnicCodes.TwoOrMore Then
                         dr("Race_Hispanic") += 1
                         iCountImpairment += 1
                     Else
                         Select Case p.EthnicID
-                            Case 1
+                            Case Constants.EthnicCodes.Asian
                                 dr("Race_Asian") += 1
                                 iCountImpairment += 1
-                            Case 2
+                            Case Constants.EthnicCodes.Black
                                 dr("Race_Black") += 1
                                 iCountImpairment += 1
-                            Case 3
+                            Case Constants.EthnicCodes.White
                                 dr("Race_White") += 1
                                 iCountImpairment += 1
-                            Case 4
+                            Case Constants.EthnicCodes.Hispanic
                                 dr("Race_Hispanic") += 1
                                 iCountImpairment += 1
-                            Case 5
+                            Case Constants.EthnicCodes.IndianOrAlaskan
                                 dr("Race_Indian") += 1
                                 iCountImpairment += 1
-                            Case 6
+                            Case Constants.EthnicCodes.HawaiiOrPacific
                                 dr("Race_Pacific") += 1
                                 iCountImpairment += 1
-                            Case 7
+                            Case Constants.EthnicCodes.TwoOrMore
                                 dr("Race_TwoOrMore") += 1
                                 iCountImpairment += 1
                             Case Else

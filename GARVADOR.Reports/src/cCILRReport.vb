@@ -504,7 +504,7 @@ Public Class cCILRReport
 
                 ' The Hispanic flag takes precedence over the race code unless EthnicID is 7,
                 ' in which case the race code decides.
-                If oConsumer.Hispanic And oConsumer.EthnicID <> 7 Then
+                If oConsumer.Hispanic And oConsumer.EthnicID <> Constants.EthnicCodes.TwoOrMore Then
                     rowDemographics("Race_Hispanic") += 1
                 Else
                     ' Codes not listed, including 0 for none, count as race unknown.

@@ -1054,7 +1054,7 @@ Imports GARVADOR.Core.Constants
         End If
 
         'KS Changes
-        If m_oApp.State = 5 Then
+        If m_oApp.State = States.California Then
 
             If oPerson.IsAT(m_dThisStartDate, m_dThisStopDate) Then
                 oRow("IsAT") = "Yes"
@@ -1170,7 +1170,7 @@ Imports GARVADOR.Core.Constants
                 End If
 
                 ' Miscellaneous good checks for Needs Files, and Why they are not in there.
-                If m_oApp.State = 34 Then
+                If m_oApp.State = States.NewYork Then
                     'Check for Education Level 
                     sql = "SELECT [Education Levels].StateCode FROM [Education History] INNER JOIN [Education Levels]" & _
                     " ON [Education History].EducationLevelID = [Education Levels].EducationLevelID WHERE " & _
@@ -1664,10 +1664,10 @@ Imports GARVADOR.Core.Constants
             oTable.Dispose()
             oTable = Nothing
 
-            If eService = 8 AndAlso m_iAnonymousID <> Nothing AndAlso m_iGrantID = 0 Then
+            If eService = ISServiceCodes.IandR AndAlso m_iAnonymousID <> Nothing AndAlso m_iGrantID = 0 Then
 
-                Dim iContacts As Integer = ReportingFunctions.GetServiceCountByPerson(m_oApp.DataClient, m_dThisStartDate, m_dThisStopDate, 8, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, m_iAnonymousID)
-                Dim dblHours As Decimal = ReportingFunctions.GetServiceHoursByPerson(m_oApp.DataClient, m_dThisStartDate, m_dThisStopDate, 8, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, m_iAnonymousID)
+                Dim iContacts As Integer = ReportingFunctions.GetServiceCountByPerson(m_oApp.DataClient, m_dThisStartDate, m_dThisStopDate, ISServiceCodes.IandR, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, m_iAnonymousID)
+                Dim dblHours As Decimal = ReportingFunctions.GetServiceHoursByPerson(m_oApp.DataClient, m_dThisStartDate, m_dThisStopDate, ISServiceCodes.IandR, ReportingFunctions.GetPeopleByServiceOptions.ServicesCompleted, m_iAnonymousID)
 
                 oRow = m_dsCILRDataSet.Tables("RSAServices").NewRow
                 oRow("PersonID") = "N/A"
@@ -1762,19 +1762,19 @@ Imports GARVADOR.Core.Constants
                     End If
 
                 End If
-                If m_oApp.State = 5 Or m_oApp.State = 22 Or m_oApp.State = 41 Then
+                If m_oApp.State = States.California Or m_oApp.State = States.Michigan Or m_oApp.State = States.SouthDakota Then
                     'KS Changes
                     If Not IsDBNull(orow2("StateServiceCode")) AndAlso orow2("StateServiceCode") > 0 Then
-                        If m_oApp.State = 5 Then
+                        If m_oApp.State = States.California Then
                             Dim iService As Integer = CInt(oTable.Select("[ServiceID] ='" & orow2("ServiceID") & "'")(0)("StateServiceCode"))
                             Select Case iService
                                 Case 1
                                     oRow("StateService") = "AT"
                             End Select
-                        ElseIf m_oApp.State = 22 Then
+                        ElseIf m_oApp.State = States.Michigan Then
                             Dim iService As Integer = CInt(oTable.Select("[ServiceID] ='" & orow2("ServiceID") & "'")(0)("StateServiceCode"))
                             oRow("StateService") = [Enum].GetName(GetType(MIConsumerServiceCodes), iService)
-                        ElseIf m_oApp.State = 41 Then
+                        ElseIf m_oApp.State = States.SouthDakota Then
                             Dim iService As Integer = CInt(oTable.Select("[ServiceID] ='" & orow2("ServiceID") & "'")(0)("StateServiceCode"))
                             Select Case iService
 
@@ -1827,7 +1827,7 @@ Imports GARVADOR.Core.Constants
                     End If
                 End If
 
-                If m_oApp.State = 34 Then
+                If m_oApp.State = States.NewYork Then
 
                     If Not IsDBNull(orow2("StateServiceCode")) AndAlso orow2("StateServiceCode") > 0 Then
                         oRow("StateService") = [Enum].GetName(GetType(NYServiceCodes), orow2("StateServiceCode"))
@@ -1940,7 +1940,7 @@ Imports GARVADOR.Core.Constants
                 End If
                 oRow("Staff") = StaffInitials(oGoal.UserID)
 
-                If m_oApp.State = 5 AndAlso oGoal.AT Then
+                If m_oApp.State = States.California AndAlso oGoal.AT Then
                     oRow("AT") = "Yes"
                 End If
 
@@ -2196,7 +2196,7 @@ Imports GARVADOR.Core.Constants
 
             RaiseEventStatusBarIncreaseProgress()
 
-            If m_oApp.State <> 5 Then
+            If m_oApp.State <> States.California Then
 
                 ExcelWorkBook.ActiveSheet.Columns(CONST_ATColumns).Delete(Shift:=-4159)
 

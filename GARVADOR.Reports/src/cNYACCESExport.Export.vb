@@ -102,7 +102,7 @@ Partial Public Class cNYACCESExport
                         nr("DOB") = oPerson.DOB.ToShortDateString
 
                         'Disability Category
-                        If oPerson.ContactID = 7 OrElse oPerson.ContactID = 1 OrElse oPerson.ContactID = 10 Then
+                        If oPerson.ContactID = Constants.ContactTypes.Inactive OrElse oPerson.ContactID = Constants.ContactTypes.Consumer OrElse oPerson.ContactID = Constants.ContactTypes.IandR Then
                             ' Disabilities are filled only for contact types 7, 1 and 10.
                             ' Everyone else leaves the column empty.
                             nr("Disabilities") = getDisabilityString(oPerson.PersonID)
@@ -111,8 +111,8 @@ Partial Public Class cNYACCESExport
                         Dim genderstr As String = ""
                         ' Gender codes other than 1 and 2 leave the column empty.
                         Select Case oPerson.Gender
-                            Case 1 : genderstr = "Female"
-                            Case 2 : genderstr = "Male"
+                            Case Constants.Gender.Female : genderstr = "Female"
+                            Case Constants.Gender.Male : genderstr = "Male"
                         End Select
                         If genderstr.Length > 0 Then nr("Gender") = genderstr
 
@@ -215,9 +215,9 @@ Partial Public Class cNYACCESExport
                         Dim peopleserved As String = ""
                         ' Only contact types 4 and 2 get a label. All others leave
                         ' PeopleServed empty.
-                        If oPerson.ContactID = 4 Then
+                        If oPerson.ContactID = Constants.ContactTypes.AgencyOrgContact Then
                             peopleserved = "Other including Businesses/Agencies"
-                        ElseIf oPerson.ContactID = 2 Then
+                        ElseIf oPerson.ContactID = Constants.ContactTypes.FamilyFriend Then
                             peopleserved = "Family Members"
                         Else
                             'Person ( default )

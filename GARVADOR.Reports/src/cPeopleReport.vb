@@ -260,7 +260,7 @@ Imports System.IO
             AndAlso Not oPerson.BecameConsumerDuringPeriod(m_dThisStartDate, m_dThisStopDate) Then
                 analyzePerson(oPerson, True)
             ElseIf oPerson.ActiveDuringPeriod(m_dThisStartDate, m_dThisStopDate, False) Then
-                If oPerson.ContactID = 7 And Not oPerson.BecameInactiveDuringPeriod(m_dThisStartDate, m_dThisStopDate) Then
+                If oPerson.ContactID = Constants.ContactTypes.Inactive And Not oPerson.BecameInactiveDuringPeriod(m_dThisStartDate, m_dThisStopDate) Then
                     m_oPeople.Add(oPerson)
                 Else
                     m_oPeople.Add(oPerson)
@@ -348,7 +348,7 @@ Imports System.IO
 
             ' Active during this period only
         ElseIf oPerson.ActiveDuringPeriod(m_dThisStartDate, m_dThisStopDate, False) Then
-            If oPerson.ContactID = 7 And Not oPerson.BecameInactiveDuringPeriod(m_dThisStartDate, m_dThisStopDate) Then
+            If oPerson.ContactID = Constants.ContactTypes.Inactive And Not oPerson.BecameInactiveDuringPeriod(m_dThisStartDate, m_dThisStopDate) Then
                 dr("Status") = "Inactive"
             Else
                 dr("Status") = "New"
@@ -394,7 +394,7 @@ Imports System.IO
                     dr("InactiveReason") = "Other"
             End Select
 
-        ElseIf oPerson.ContactID = 7 Then
+        ElseIf oPerson.ContactID = Constants.ContactTypes.Inactive Then
             dr("Status") = "Inactive"
             dr("Inactive") = "Yes"
             dr("InactiveDate") = oPerson.InactiveDate(m_dThisStopDate).ToString("M/dd/yyyy")
@@ -438,9 +438,9 @@ Imports System.IO
         End If
 
         Select Case oPerson.Gender
-            Case 1
+            Case Constants.Gender.Female
                 dr("Gender") = "Female"
-            Case 2
+            Case Constants.Gender.Male
                 dr("Gender") = "Male"
             Case Else
                 dr("Gender") = "Other"
@@ -455,15 +455,15 @@ Imports System.IO
 
         'Determine consumer's Race
         Select Case oPerson.EthnicID
-            Case 1
+            Case Constants.EthnicCodes.Asian
                 dr("Race") = "Asian"
-            Case 2
+            Case Constants.EthnicCodes.Black
                 dr("Race") = "Black"
-            Case 3
+            Case Constants.EthnicCodes.White
                 dr("Race") = "White"
-            Case 5
+            Case Constants.EthnicCodes.IndianOrAlaskan
                 dr("Race") = "Indian"
-            Case 6
+            Case Constants.EthnicCodes.HawaiiOrPacific
                 dr("Race") = "Pacific"
             Case Else
                 dr("Race") = "Other"
@@ -502,7 +502,7 @@ Imports System.IO
         End If
 
         'Determine if this consumer is an Assistive Technology consumer
-        If m_oApp.State = 5 Then
+        If m_oApp.State = Constants.States.California Then
             If oPerson.IsAT(Me.m_dThisStartDate, Me.m_dThisStopDate) Then
                 dr("IsAT") = "Yes"
             Else
@@ -560,7 +560,7 @@ Imports System.IO
 
         Select Case operson.ContactID
 
-            Case 0, 1, 7
+            Case Constants.ContactTypes.ATConsumer, Constants.ContactTypes.Consumer, Constants.ContactTypes.Inactive
 
 
                 'Missing DOB
@@ -639,7 +639,7 @@ Imports System.IO
 
 
                 'Check to see if inactive consumer has a reason for deactivation.
-                If operson.ContactID = 7 Then
+                If operson.ContactID = Constants.ContactTypes.Inactive Then
                     ' The person passes only if some history row with HistoryCodeID 6 carries an
                     ' InactiveID.
                     sQry = "SELECT [Consumer History].PersonID From [Consumer History] WHERE " & _
@@ -653,7 +653,7 @@ Imports System.IO
                 End If
 
 
-                If m_oApp.State = 34 Then
+                If m_oApp.State = Constants.States.NewYork Then
                     sQry = "SELECT [Education Levels].StateCode FROM [Education History] INNER JOIN [Education Levels] ON [Education History].EducationLevelID = [Education Levels].EducationLevelID WHERE ((([Education History].PersonID)=" & operson.PersonID & "))"
                     vRslt = m_oApp.DataClient.ExecuteScalar(sQry)
                     ' A null StateCode is reported as an invalid state code. A result equal to 0
@@ -869,7 +869,7 @@ Imports System.IO
 
 
             'Delete the assistive technology columns if not an assistive technology state
-            If Me.m_oApp.State <> 5 Then
+            If Me.m_oApp.State <> Constants.States.California Then
                 ' -4159 is the Excel xlToLeft constant, so the columns to the right close the gap.
                 Const xlToLeft As Integer = -4159
                 ExcelWorkBook.ActiveSheet.Columns(CONST_ATColumns).Delete(Shift:=xlToLeft)

@@ -427,10 +427,10 @@ Public Sub ExcelDump()
                     ' The added entry takes the person's earliest dated history entry, or now if
                     ' there is none.
                     If Not IsDate(_oDate) Then _oDate = DateTime.Now
-                    Dim _oHistory As New cConsumerHistory(m_oApp.DataClient, False) With {.PersonID = _oPerson.PersonID, .Date = CDate(_oDate), .Notes = "Do not delete this record, was missing and added by QC Function", .HistoryCodeID = 1}
+                    Dim _oHistory As New cConsumerHistory(m_oApp.DataClient, False) With {.PersonID = _oPerson.PersonID, .Date = CDate(_oDate), .Notes = "Do not delete this record, was missing and added by QC Function", .HistoryCodeID = GARVADOR.Core.Constants.HistoryCodes.InitialEntry}
                     _oHistory.Add()
                 End If
-                If _CheckInactive AndAlso _oPerson.ContactID = 7 Then
+                If _CheckInactive AndAlso _oPerson.ContactID = GARVADOR.Core.Constants.ContactTypes.Inactive Then
                     Dim _dtInactive As Date = _oPerson.InactiveDate(DateTime.Now)
                     If IsDate(_dtInactive) Then
                         _sSQL = "SELECT HID,GoalStartDate,GoalEndDate,GoalFinishDate,OutcomeScore From [Consumer Goal History] WHERE [Consumer Goal History].PersonID =" & _oPerson.PersonID & " And (GoalStartDate is Null OR GoalEndDate is Null OR GoalFinishDate is Null OR GoalStartDate >" & m_oApp.DataClient.FormatDate(_dtInactive, False) & " Or GoalEndDate >" & m_oApp.DataClient.FormatDate(_dtInactive, False) & " OR GoalFinishDate >" & m_oApp.DataClient.FormatDate(_dtInactive, False) & ")"

@@ -204,7 +204,7 @@ Public Class clsMichiganQuarterlyReport
             ExcelWorkBook.Sheets("Sheet1").Select()
             strReportTitle = "DHHS-MRS-CIL Quarterly Report Form "
             'See Case # 278 for Ohio state SPIL specifications
-            If m_oApp.State = 35 Then strReportTitle = "Ohio SPIL Report "
+            If m_oApp.State = Constants.States.Ohio Then strReportTitle = "Ohio SPIL Report "
 
             If m_b1stQtr Then
                 strReportTitle += "1st"
