@@ -306,7 +306,6 @@ Partial Public Class FloridaVRMonthly
                 If (Me.m_sCountyIDs.Length > 0) Then
                     sCounty = "People.CountyID in (" & Me.m_sCountyIDs & ") AND "
                 End If
-                'Input Req# D 126
                 sContactT = "People.ContactID IN (" & Constants.ContactTypes.Consumer & ", " & Constants.ContactTypes.Leaver & ", " & Constants.ContactTypes.Referral & ") AND "
 
                 'The FDVRS Report was not capturing all applicable records.

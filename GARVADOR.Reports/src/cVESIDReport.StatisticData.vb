@@ -39,7 +39,6 @@ Partial Public Class cVESIDReport
             ' Find Persons who were consumers during the report date span
             Dim oColAll As New cColPerson(m_oApp.DataClient, False)
 
-            ' Updated per Jira CFS-275 to use stop date in filter
             ' -------------------------------------------------------------------------
             lngRecordCount = 0
             RaiseEventStatusBarText("Finding Consumers")
@@ -534,8 +533,6 @@ Partial Public Class cVESIDReport
                 oPerson = oConsumer.Person
 
                 ' -------------------------------------------------------------------------
-                'Added for JIRA ITS-69
-                'Date : 03/18/2015
                 'The below change works only for the applicants. When filtering only applcants, if they are closed we need to set a IncludeInMailingList flag to false for the respective applicant.
 
                 If (oPerson.ContactID = Constants.ContactTypes.Inactive) Then

@@ -203,7 +203,6 @@ Public Class clsMichiganQuarterlyReport
             ' 8 to 11 hold quarters 1 to 4, and each row is one service line.
             ExcelWorkBook.Sheets("Sheet1").Select()
             strReportTitle = "DHHS-MRS-CIL Quarterly Report Form "
-            'See Case # 278 for Ohio state SPIL specifications
             If m_oApp.State = Constants.States.Ohio Then strReportTitle = "Ohio SPIL Report "
 
             If m_b1stQtr Then
