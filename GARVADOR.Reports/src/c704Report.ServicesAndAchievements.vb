@@ -165,7 +165,7 @@ Partial Public Class c704Report
             Dim drNewData As DataRow = Me.ReportDataSet.Tables("ConsumerAchievements").NewRow
 
             For Each c As Consumer In Me.People
-                person = CType(c.Person, GARVADOR.Core.cPerson)
+                person = c.Person
 
                 Achievements = New GARVADOR.Core.cColConsumerGoalHistory(Me.m_oApp.DataClient, False)
                 ' The goals are gathered per person for this grant and period. The date tests

@@ -113,7 +113,7 @@ Partial Public Class c704Report
                 .ActiveDocument.Bookmarks("HeaderUserInfo").Select()
                 ' The {0:M/d/yy h:mmt} format gives a one-letter AM/PM mark, so 14:05 prints as
                 ' 2:05P. Trim applies to the printed/user text before sCN is appended.
-                .Selection.TypeText("Printed: " & CStr(String.Format("{0:M/d/yy h:mmt}", DateTime.Now) & " User: " & m_oApp.User.Initials).Trim & " " & sCN)
+                .Selection.TypeText("Printed: " & (String.Format("{0:M/d/yy h:mmt}", DateTime.Now) & " User: " & m_oApp.User.Initials).Trim & " " & sCN)
 
                 .ActiveDocument.Bookmarks("NameofCenter").Select()
                 strSQL = "SELECT Top 1 [Site Profile].CenterName FROM [Site Profile]"

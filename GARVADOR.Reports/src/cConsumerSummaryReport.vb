@@ -643,7 +643,7 @@ Imports GARVADOR.Core.Constants
                                     'carried over or new during
                                     analyzeConsumer(oPerson, False)
                                 ElseIf oPerson.BecameConsumerDuringPeriod(m_dThisStopDate, Date.MaxValue) Then
-                                    If ReportingFunctions.NYReceivedIRService(m_oApp.DataClient, CInt(oPerson.PersonID), m_dThisStartDate, m_dThisStopDate) Then
+                                    If ReportingFunctions.NYReceivedIRService(m_oApp.DataClient, oPerson.PersonID, m_dThisStartDate, m_dThisStopDate) Then
                                         analyzeIandR(oPerson)
                                     Else
                                         analyzeIandR(oPerson, , True)
@@ -653,7 +653,7 @@ Imports GARVADOR.Core.Constants
                                     analyzeConsumer(oPerson, True)
                                 End If
                             ElseIf oPerson.ContactID = ContactTypes.Inactive AndAlso Not oPerson.BecameInactiveDuringPeriod(m_dThisStartDate, Date.MaxValue) Then
-                                If ReportingFunctions.NYReceivedIRService(m_oApp.DataClient, CInt(oPerson.PersonID), m_dThisStartDate, m_dThisStopDate) Then
+                                If ReportingFunctions.NYReceivedIRService(m_oApp.DataClient, oPerson.PersonID, m_dThisStartDate, m_dThisStopDate) Then
                                     analyzeIandR(oPerson)
                                 Else
                                     analyzeIandR(oPerson, , True)
@@ -664,7 +664,7 @@ Imports GARVADOR.Core.Constants
                                 analyzeIandR(oPerson, True)
                             End If
                             If Not IsDBNull(oPerson.DisabilityID) AndAlso oPerson.DisabilityID > Integer.MinValue Then
-                                If ReportingFunctions.NYReceivedIRService(m_oApp.DataClient, CInt(oPerson.PersonID), m_dThisStartDate, m_dThisStopDate) Then
+                                If ReportingFunctions.NYReceivedIRService(m_oApp.DataClient, oPerson.PersonID, m_dThisStartDate, m_dThisStopDate) Then
                                     analyzeIandR(oPerson)
                                 Else
                                     analyzeIandR(oPerson, , True)
@@ -876,13 +876,13 @@ Imports GARVADOR.Core.Constants
         oRow("Zip") = oPerson.ZipCode.Trim
 
         Dim countyID As Integer = 0
-        countyID = ReportingFunctions.CountyIDByReportDate(m_oApp.DataClient, CInt(oPerson.PersonID), m_dThisStopDate)
+        countyID = ReportingFunctions.CountyIDByReportDate(m_oApp.DataClient, oPerson.PersonID, m_dThisStopDate)
         oRow("County") = CountyName(countyID)
 
         oRow("CommFormat") = CommFormat(oPerson.CommFormatID)
         oRow("Staff") = StaffInitials(oPerson.UserID)
 
-        Dim dcAnnualIncome As Decimal = cIncomeHistory.GetIncomeAmount(m_oApp.DataClient, m_dThisStopDate, CInt(oPerson.PersonID))
+        Dim dcAnnualIncome As Decimal = cIncomeHistory.GetIncomeAmount(m_oApp.DataClient, m_dThisStopDate, oPerson.PersonID)
 
         If Not dcAnnualIncome = 0 Then
             oRow("AnnualIncome") = (dcAnnualIncome * 12).ToString("c0")
@@ -1076,8 +1076,8 @@ Imports GARVADOR.Core.Constants
 
         oRow("QCStatus") = QCStatus(oPerson)
 
-        oRow("RecentStaff") = GetRecentStaffInitials(CInt(oPerson.PersonID))
-        oRow("RecentCaseNote") = GetMostRecentCaseNoteDate(CInt(oPerson.PersonID))
+        oRow("RecentStaff") = GetRecentStaffInitials(oPerson.PersonID)
+        oRow("RecentCaseNote") = GetMostRecentCaseNoteDate(oPerson.PersonID)
         'Veteran! 
         oRow("Veteran") = IIf(oPerson.Veteran, "Yes", "No")
         'FamilySize! 
@@ -1330,7 +1330,7 @@ Imports GARVADOR.Core.Constants
         oRow("Zip") = oPerson.ZipCode.Trim
 
         Dim countyID As Integer = 0
-        countyID = ReportingFunctions.CountyIDByReportDate(m_oApp.DataClient, CInt(oPerson.PersonID), m_dThisStopDate)
+        countyID = ReportingFunctions.CountyIDByReportDate(m_oApp.DataClient, oPerson.PersonID, m_dThisStopDate)
         oRow("County") = CountyName(countyID)
 
         oRow("CommFormat") = CommFormat(oPerson.CommFormatID)
@@ -1470,7 +1470,7 @@ Imports GARVADOR.Core.Constants
 
         counties = PersonCounty(oPerson.PersonID)
         If counties.Length = 0 Then
-            countyID = ReportingFunctions.CountyIDByReportDate(m_oApp.DataClient, CInt(oPerson.PersonID), m_dThisStopDate)
+            countyID = ReportingFunctions.CountyIDByReportDate(m_oApp.DataClient, oPerson.PersonID, m_dThisStopDate)
             counties = CountyName(countyID)
         End If
         oRow("County") = counties
@@ -1885,7 +1885,7 @@ Imports GARVADOR.Core.Constants
 
                 counties = PersonCounty(operson.PersonID)
                 If counties.Length = 0 Then
-                    countyID = ReportingFunctions.CountyIDByReportDate(m_oApp.DataClient, CInt(operson.PersonID), m_dThisStopDate)
+                    countyID = ReportingFunctions.CountyIDByReportDate(m_oApp.DataClient, operson.PersonID, m_dThisStopDate)
                     counties = CountyName(countyID)
                 End If
                 oRow("County") = counties

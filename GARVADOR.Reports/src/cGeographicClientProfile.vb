@@ -65,7 +65,7 @@ Imports fenvibex.DataTools
         m_iUserID = _oApp.User.UserID
         m_iAnonymousID = m_oApp.AnonPersonID
         With Me
-            .m_oPeople = New GARVADOR.Core.cColPerson(CType(_oApp.DataClient, fenvibex.DataTools.CDataClientBase), False)
+            .m_oPeople = New GARVADOR.Core.cColPerson(_oApp.DataClient, False)
             .m_dsGeoProfile = New DataSet
             ' The BuildDataSet sub builds an empty dataset with
             ' tables and columns but no data.  We fill the dataset 
@@ -84,7 +84,7 @@ Imports fenvibex.DataTools
             Dim oPeople As cColPerson
             Dim dTempTable As DataTable
             Dim dTempTableDist As DataTable
-            oPeople = New cColPerson(CType(m_oApp.DataClient, fenvibex.DataTools.CDataClientBase), False)
+            oPeople = New cColPerson(m_oApp.DataClient, False)
             oPeople.CollectAll("", Date.MinValue)
             ' The first progress pass counts every person loaded, not only the active ones.
             RaiseEventStatusBarInitProgress(oPeople.Count)

@@ -193,14 +193,14 @@ Public Class cP2PSpreadsheetReport
 
             ' The range shown subtracts the day added in the constructor. Month names follow
             ' the current culture.
-            Me.ExcelWorkBook.ActiveSheet.Cells(3, 2) = CStr(Me.m_dThisStartDate.ToString("MMMM d yyyy") & " to " & Me.m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy"))
+            Me.ExcelWorkBook.ActiveSheet.Cells(3, 2) = Me.m_dThisStartDate.ToString("MMMM d yyyy") & " to " & Me.m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy")
 
             oSite = New cSiteProfile(Me.m_oApp.DataClient)
             oSite.Load()
-            Me.ExcelWorkBook.ActiveSheet.Cells(1, 2) = CStr(oSite.CenterName)
-            Me.ExcelWorkBook.ActiveSheet.Cells(2, 2) = CStr(oSite.Address)
+            Me.ExcelWorkBook.ActiveSheet.Cells(1, 2) = oSite.CenterName
+            Me.ExcelWorkBook.ActiveSheet.Cells(2, 2) = oSite.Address
             ' This cell records when the report was generated, not the reporting range.
-            Me.ExcelWorkBook.ActiveSheet.Cells(4, 2) = CStr(DateTime.Now.ToString("MMMM d yyyy h:mm tt"))
+            Me.ExcelWorkBook.ActiveSheet.Cells(4, 2) = DateTime.Now.ToString("MMMM d yyyy h:mm tt")
 
 
             ' Each row writes the same fixed cells, so only the last row's values would
@@ -351,7 +351,7 @@ Public Class cP2PSpreadsheetReport
                         rsTemp.Close()
                         rsTemp.Dispose()
                     End If
-                    drNewRow("TrainingUnitsHealthCareNotebook") = CDec(dTotalHours)
+                    drNewRow("TrainingUnitsHealthCareNotebook") = dTotalHours
 
 
                     lTemp = 1
@@ -376,7 +376,7 @@ Public Class cP2PSpreadsheetReport
                         rsTemp.Close()
                         rsTemp.Dispose()
                     End If
-                    drNewRow("TrainingUnitsCommunityBuilding") = CDec(dTotalHours)
+                    drNewRow("TrainingUnitsCommunityBuilding") = dTotalHours
 
                     lTemp = 1
                     'People     
@@ -400,7 +400,7 @@ Public Class cP2PSpreadsheetReport
                         rsTemp.Close()
                         rsTemp.Dispose()
                     End If
-                    drNewRow("TrainingHousingUnits") = CDec(dTotalHours)
+                    drNewRow("TrainingHousingUnits") = dTotalHours
 
                     lTemp = 1
                     'People     
@@ -423,7 +423,7 @@ Public Class cP2PSpreadsheetReport
                         rsTemp.Close()
                         rsTemp.Dispose()
                     End If
-                    drNewRow("RecordkeepingHealthcareUnits") = CDec(dTotalHours)
+                    drNewRow("RecordkeepingHealthcareUnits") = dTotalHours
 
                     lTemp = 1
                     'People     
@@ -446,7 +446,7 @@ Public Class cP2PSpreadsheetReport
                         rsTemp.Close()
                         rsTemp.Dispose()
                     End If
-                    drNewRow("RecordkeepingEducationUnits") = CDec(dTotalHours)
+                    drNewRow("RecordkeepingEducationUnits") = dTotalHours
 
                     lTemp = 1
                     'People     
@@ -469,7 +469,7 @@ Public Class cP2PSpreadsheetReport
                         rsTemp.Close()
                         rsTemp.Dispose()
                     End If
-                    drNewRow("LetterwritingUnits") = CDec(dTotalHours)
+                    drNewRow("LetterwritingUnits") = dTotalHours
 
                     lTemp = 1
                     'People     
@@ -492,7 +492,7 @@ Public Class cP2PSpreadsheetReport
                         rsTemp.Close()
                         rsTemp.Dispose()
                     End If
-                    drNewRow("FathersForumUnits") = CDec(dTotalHours)
+                    drNewRow("FathersForumUnits") = dTotalHours
 
                     lTemp = 1
                     'People     
@@ -515,7 +515,7 @@ Public Class cP2PSpreadsheetReport
                         rsTemp.Close()
                         rsTemp.Dispose()
                     End If
-                    drNewRow("TransitionForumUnits") = CDec(dTotalHours)
+                    drNewRow("TransitionForumUnits") = dTotalHours
 
                     lTemp = 1
                     'People     
@@ -539,7 +539,7 @@ Public Class cP2PSpreadsheetReport
                         rsTemp.Close()
                         rsTemp.Dispose()
                     End If
-                    drNewRow("AHCAForumUnits") = CDec(dTotalHours)
+                    drNewRow("AHCAForumUnits") = dTotalHours
 
                     lTemp = 1
                     'People     
@@ -562,7 +562,7 @@ Public Class cP2PSpreadsheetReport
                         rsTemp.Close()
                         rsTemp.Dispose()
                     End If
-                    drNewRow("AutismForumUnits") = CDec(dTotalHours)
+                    drNewRow("AutismForumUnits") = dTotalHours
 
                     lTemp = 1
                     'People     
@@ -585,7 +585,7 @@ Public Class cP2PSpreadsheetReport
                         rsTemp.Close()
                         rsTemp.Dispose()
                     End If
-                    drNewRow("OtherFamilyForumUnits") = CDec(dTotalHours)
+                    drNewRow("OtherFamilyForumUnits") = dTotalHours
 
                 Else
 
@@ -726,7 +726,7 @@ Public Class cP2PSpreadsheetReport
                                         dTotalHours += (lTemp * dHours)
                                     End While
                                 End If
-                                drNewRow("TrainingUnitsMSC") = CDec(dTotalHours)
+                                drNewRow("TrainingUnitsMSC") = dTotalHours
 
                                 lTemp = 1
                                 'People     
@@ -748,7 +748,7 @@ Public Class cP2PSpreadsheetReport
                                         dTotalHours += (lTemp * dHours)
                                     End While
                                 End If
-                                drNewRow("TrainingUnitsMSCPartnership") = CDec(dTotalHours)
+                                drNewRow("TrainingUnitsMSCPartnership") = dTotalHours
 
                                 lTemp = 1
                                 'People     
@@ -771,7 +771,7 @@ Public Class cP2PSpreadsheetReport
                                     End While
                                 End If
 
-                                drNewRow("NavigatingUnits") = CDec(dTotalHours)
+                                drNewRow("NavigatingUnits") = dTotalHours
 
                             ' Grant 3 uses project code 6, the same code that pass 0 used for
                             ' TrainingHousing. TrainingPeopleNYSCares and
@@ -800,7 +800,7 @@ Public Class cP2PSpreadsheetReport
                                     rsTemp.Close()
                                     rsTemp.Dispose()
                                 End If
-                                drNewRow("TrainingUnitsNYSCares") = CDec(dTotalHours)
+                                drNewRow("TrainingUnitsNYSCares") = dTotalHours
                         End Select
                     End If
                 End If

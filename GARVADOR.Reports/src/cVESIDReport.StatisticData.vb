@@ -553,7 +553,7 @@ Partial Public Class cVESIDReport
                     ' A DOB of Date.MinValue means unknown. Age is taken at the stop date and
                     ' bucketed at 5, 20, 25 and 60, so 19 goes to Age_6to17, 22 to Age_18to22 and
                     ' 59 to Age_23to54. A negative age counts as unknown.
-                    i = ReportingFunctions.PersonsAgebyReportDate(m_oApp.DataClient, CDate(oPerson.DOB), m_dThisStopDate)
+                    i = ReportingFunctions.PersonsAgebyReportDate(m_oApp.DataClient, oPerson.DOB, m_dThisStopDate)
                     If i < 0 Then
                         drDemographicData("Age_Unknown") += 1
                     ElseIf i < 5 Then

@@ -621,7 +621,7 @@ Public Class clsMIDemographics
         Get
             ' This is True when any setter has recorded a change since the last Load, Update,
             ' Add or Clear.
-            Return CBool((m_UpdateHash.Count <> 0))
+            Return m_UpdateHash.Count <> 0
         End Get
     End Property
 

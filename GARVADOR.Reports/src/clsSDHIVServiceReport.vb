@@ -180,7 +180,7 @@ Public Class clsSDHIVServiceReport
             ' 2.5 hours becomes 10 units.
             If _Count = False Then
                 If lHours > 0 Then
-                    lHours = CDec(lHours * 4)
+                    lHours = lHours * 4
                 End If
             End If
 

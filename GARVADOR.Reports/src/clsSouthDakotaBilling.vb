@@ -390,7 +390,7 @@ Imports GARVADOR.Core
                         If dtcurrent.Date <= drASF("Date") Then
                             ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 5) = drASF("Hours")
 
-                            If IsNumeric(CType(drASF("Hours"), Object)) Then
+                            If IsNumeric(drASF("Hours")) Then
                                 dCurrentTotal = CType(dCurrentTotal + drASF("Hours"), Decimal)
                             End If
                         ElseIf drASF("StateServiceCode") = 3 Then 'only add hours if ones that count...statecode 3
@@ -426,7 +426,7 @@ Imports GARVADOR.Core
                             If dtcurrent.AddDays(1) >= drASF("Date") Then
                                 ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 5) = drASF("Hours")
 
-                                If IsNumeric(CType(drASF("Hours"), Object)) Then
+                                If IsNumeric(drASF("Hours")) Then
                                     dCurrentTotal = CType(dCurrentTotal + drASF("Hours"), Decimal)
                                 End If
                             ElseIf iPersonID <> drASF("PersonID") OrElse sServiceCheck <> drASF("Service").ToString() OrElse dtCompare.ToShortDateString <> Format(drASF("Date"), "d") Then
