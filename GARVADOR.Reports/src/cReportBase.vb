@@ -434,7 +434,6 @@ Public MustInherit Class cReportBase
     ''' </summary>
     Protected Shared Function GetTemplateStream(ByVal templateFileName As String) As Stream
         Dim fullTemplateFileName As String = String.Empty
-        Dim stmTemplate As Stream = Nothing
 
         'get the names of all the embedded resources
         Static resourceNames() As String
@@ -454,8 +453,7 @@ Public MustInherit Class cReportBase
         If fullTemplateFileName = String.Empty Then
             Throw New ArgumentException("The templateFileName '" & templateFileName & "' was not found to be a valid resource.")
         End If
-        stmTemplate = Assembly.GetExecutingAssembly.GetManifestResourceStream(fullTemplateFileName)
-        Return stmTemplate
+        Return Assembly.GetExecutingAssembly.GetManifestResourceStream(fullTemplateFileName)
     End Function
 
     ''' <summary>
