@@ -125,11 +125,11 @@
                 If Not IsDBNull(dr1("Gender")) Then
                     ' Codes other than 1, 2 and 3 leave the column default of an empty string.
                     Select Case CInt(dr1("Gender"))
-                        Case 1 'Female
+                        Case GARVADOR.Core.Constants.Gender.Female
                             dr_new("Gender") = "Female"
-                        Case 2 'Male
+                        Case GARVADOR.Core.Constants.Gender.Male
                             dr_new("Gender") = "Male"
-                        Case 3 'Other
+                        Case GARVADOR.Core.Constants.Gender.Other
                             dr_new("Gender") = "Other"
                     End Select
                 Else

@@ -139,11 +139,11 @@ Partial Public Class cP2PSummaryReport
                     ' Only codes 1 to 3 are mapped. Any other code leaves Gender at the new row's
                     ' default.
                     Select Case CType(drQueryResults.Item("Gender"), Integer)
-                        Case 1
+                        Case Constants.Gender.Female
                             drNew.Item("Gender") = "Female"
-                        Case 2
+                        Case Constants.Gender.Male
                             drNew.Item("Gender") = "Male"
-                        Case 3
+                        Case Constants.Gender.Other
                             drNew.Item("Gender") = "Other"
                     End Select
                 Else
@@ -184,11 +184,11 @@ Partial Public Class cP2PSummaryReport
 
                 If Not IsDBNull(drQueryResults.Item("Gender")) Then
                     Select Case CType(drQueryResults.Item("Gender"), Integer)
-                        Case 1
+                        Case Constants.Gender.Female
                             drNew.Item("Gender") = "Female"
-                        Case 2
+                        Case Constants.Gender.Male
                             drNew.Item("Gender") = "Male"
-                        Case 3
+                        Case Constants.Gender.Other
                             drNew.Item("Gender") = "Other"
                     End Select
                 Else

@@ -179,11 +179,11 @@ Partial Public Class cP2PSummaryReport
                 If Not IsDBNull(oDR.Item("Gender")) Then
                     ' Codes other than 1, 2 and 3 leave Gender unassigned.
                     Select Case CInt(oDR.Item("Gender"))
-                        Case 1
+                        Case GARVADOR.Core.Constants.Gender.Female
                             odrData.Item("Gender") = "Female"
-                        Case 2
+                        Case GARVADOR.Core.Constants.Gender.Male
                             odrData.Item("Gender") = "Male"
-                        Case 3
+                        Case GARVADOR.Core.Constants.Gender.Other
                             odrData.Item("Gender") = "Other"
                     End Select
                 Else

@@ -140,11 +140,11 @@ Public Class cParentMatches
                     ' Codes other than 1, 2 or 3 set nothing, so the column keeps its default of
                     ' "".
                     Select Case CInt(drMatch("Gender"))
-                        Case 1
+                        Case Constants.Gender.Female
                             drThisRow("Gender") = "Female"
-                        Case 2
+                        Case Constants.Gender.Male
                             drThisRow("Gender") = "Male"
-                        Case 3
+                        Case Constants.Gender.Other
                             drThisRow("Gender") = "Other"
                     End Select
                 Else
