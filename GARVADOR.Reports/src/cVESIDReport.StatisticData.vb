@@ -39,7 +39,6 @@ Partial Public Class cVESIDReport
             ' Find Persons who were consumers during the report date span
             Dim oColAll As New cColPerson(m_oApp.DataClient, False)
 
-            ' Updated per Jira CFS-275 to use stop date in filter
             ' -------------------------------------------------------------------------
             lngRecordCount = 0
             RaiseEventStatusBarText("Finding Consumers")
@@ -534,8 +533,6 @@ Partial Public Class cVESIDReport
                 oPerson = oConsumer.Person
 
                 ' -------------------------------------------------------------------------
-                'Added for JIRA ITS-69
-                'Date : 03/18/2015
                 'The below change works only for the applicants. When filtering only applcants, if they are closed we need to set a IncludeInMailingList flag to false for the respective applicant.
 
                 If (oPerson.ContactID = Constants.ContactTypes.Inactive) Then
@@ -556,7 +553,7 @@ Partial Public Class cVESIDReport
                     ' A DOB of Date.MinValue means unknown. Age is taken at the stop date and
                     ' bucketed at 5, 20, 25 and 60, so 19 goes to Age_6to17, 22 to Age_18to22 and
                     ' 59 to Age_23to54. A negative age counts as unknown.
-                    i = ReportingFunctions.PersonsAgebyReportDate(m_oApp.DataClient, CDate(oPerson.DOB), m_dThisStopDate)
+                    i = ReportingFunctions.PersonsAgebyReportDate(m_oApp.DataClient, oPerson.DOB, m_dThisStopDate)
                     If i < 0 Then
                         drDemographicData("Age_Unknown") += 1
                     ElseIf i < 5 Then
