@@ -1483,11 +1483,11 @@ Public Class cCILRReport
             Dim Path As String = Me.CreateTemplateCopy("CILR.xls", Nothing, True)
             Dim sSiteCSZ As String
 
-            ' Despite its name, ExcelWorkBook holds the Excel application object. Workbooks,
+            ' Despite its name, ExcelApp holds the Excel application object. Workbooks,
             ' Sheets, ScreenUpdating and Visible are all reached through it late bound.
-            ExcelWorkBook = CreateObject("Excel.Application")
+            ExcelApp = CreateObject("Excel.Application")
 
-            ExcelWorkBook.Workbooks.Open(Path)
+            ExcelApp.Workbooks.Open(Path)
             decExcelVersion = 0
             vAccessVersion = Nothing
 
@@ -1508,20 +1508,20 @@ Public Class cCILRReport
             ' ScreenUpdating is turned off only when the version reads 14 or higher, and
             ' turned back on further down under the same test.
             If decExcelVersion >= 14 Then
-                ExcelWorkBook.Screenupdating = False
+                ExcelApp.Screenupdating = False
             End If
 
 
             ' Sheets are selected by exact name and each write goes to ActiveSheet, so a
             ' renamed template sheet makes the write land on the wrong sheet or fail.
-            ExcelWorkBook.Sheets("Summary").Select()
+            ExcelApp.Sheets("Summary").Select()
 
             'NOTE DON'T change this identifier anymore.
-            ExcelWorkBook.ActiveSheet.Cells(6, 1) = "Report Period: " & Me.m_dThisStartDate.ToString("MMMM d yyyy") & " to " & Me.m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy")
+            ExcelApp.ActiveSheet.Cells(6, 1) = "Report Period: " & Me.m_dThisStartDate.ToString("MMMM d yyyy") & " to " & Me.m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy")
             Dim oSiteProfile As New cSiteProfile(m_oApp.DataClient)
             oSiteProfile.Load()
-            ExcelWorkBook.ActiveSheet.Cells(8, 1) = oSiteProfile.CenterName
-            ExcelWorkBook.ActiveSheet.Cells(9, 1) = oSiteProfile.Address
+            ExcelApp.ActiveSheet.Cells(8, 1) = oSiteProfile.CenterName
+            ExcelApp.ActiveSheet.Cells(9, 1) = oSiteProfile.Address
             sSiteCSZ = ""
             If oSiteProfile.City <> Nothing Then sSiteCSZ = oSiteProfile.City.Trim
             If sSiteCSZ.Length > 0 Then sSiteCSZ &= ", "
@@ -1532,20 +1532,20 @@ Public Class cCILRReport
                 If oSiteProfile.Zip9 <> Nothing Then sSiteCSZ &= "-" & oSiteProfile.Zip9
 
             End If
-            ExcelWorkBook.ActiveSheet.Cells(10, 1) = sSiteCSZ
+            ExcelApp.ActiveSheet.Cells(10, 1) = sSiteCSZ
 
 
-            ExcelWorkBook.ActiveSheet.Cells(16, 1) = "Created: " & DateTime.Now.ToString("MMMM d yyyy h:mm tt")
-            ExcelWorkBook.ActiveSheet.Cells(16, 4) = "By: " & Me.m_oApp.User.Initials
-            ExcelWorkBook.ActiveSheet.Cells(16, 6) = "Software Version: " & Me.m_oApp.DisplayVersion
+            ExcelApp.ActiveSheet.Cells(16, 1) = "Created: " & DateTime.Now.ToString("MMMM d yyyy h:mm tt")
+            ExcelApp.ActiveSheet.Cells(16, 4) = "By: " & Me.m_oApp.User.Initials
+            ExcelApp.ActiveSheet.Cells(16, 6) = "Software Version: " & Me.m_oApp.DisplayVersion
             If Me.m_oApp.ServerType = DatabaseType.Access Then
-                ExcelWorkBook.ActiveSheet.Cells(18, 1) = "Database File: " & Me.m_oApp.AccessPath
+                ExcelApp.ActiveSheet.Cells(18, 1) = "Database File: " & Me.m_oApp.AccessPath
             Else
-                ExcelWorkBook.ActiveSheet.Cells(18, 1) = "Database: " & Me.m_oApp.SQLServer & ", " & Me.m_oApp.SQLDb
+                ExcelApp.ActiveSheet.Cells(18, 1) = "Database: " & Me.m_oApp.SQLServer & ", " & Me.m_oApp.SQLDb
             End If
 
 
-            ExcelWorkBook.Sheets("Consumers Served").Select()
+            ExcelApp.Sheets("Consumers Served").Select()
             strPeriod = ""
             ' The quarter is named from the last day of the period (the stored stop minus
             ' one), on a year whose first quarter is October to December. A period ending in
@@ -1560,238 +1560,238 @@ Public Class cCILRReport
                 strPeriod &= "4th"
             End If
             strPeriod &= " Quarter C.I.L.R. Spreadsheet" & vbCrLf & Format(m_dThisStartDate, "MMMM d, yyyy") & " through " & Format(m_dThisStopDate.AddDays(-1), "MMMM d, yyyy")
-            ExcelWorkBook.ActiveSheet.Cells(3, 1) = strPeriod
+            ExcelApp.ActiveSheet.Cells(3, 1) = strPeriod
 
             ' The reporting year is taken as one year from the period's start date, ending the
             ' day before the anniversary.
             strPeriod = "For Reporting Year (" & m_dThisStartDate.Date & " To " & m_dThisStartDate.AddYears(1).AddDays(-1) & ")"
-            ExcelWorkBook.ActiveSheet.Cells(4, 1) = strPeriod
+            ExcelApp.ActiveSheet.Cells(4, 1) = strPeriod
             strPeriod = "FY " & m_dThisStartDate.Year & "-" & m_dThisStartDate.AddYears(1).Year
-            ExcelWorkBook.ActiveSheet.Cells(5, 1) = strPeriod
+            ExcelApp.ActiveSheet.Cells(5, 1) = strPeriod
             strPeriod = "(B)    Consumers Active on " & _
                 m_dThisStartDate.AddDays(-1) & ", and Carried Over on " & m_dThisStartDate
             'consumers active on a quarter's last day are carried over on the next quarter's first day
 
-            ExcelWorkBook.ActiveSheet.Cells(6, 2) = strPeriod
+            ExcelApp.ActiveSheet.Cells(6, 2) = strPeriod
 
             Dim u As cDatabaseUser = New cDatabaseUser(m_oApp.DataClient)
             u.Load(Me.m_iUserID)
 
-            With ExcelWorkBook
+            With ExcelApp
 
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed + 1, 1) = u.FirstName & " " & u.LastName & ": " & u.Email
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed + 2, 1) = u.OfficePhone
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed + 1, 1) = u.FirstName & " " & u.LastName & ": " & u.Email
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed + 2, 1) = u.OfficePhone
                 u = Nothing
 
                 ' The center name on this sheet is read straight from the Site Profile table.
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 1) = m_oApp.DataClient.ExecuteScalar("SELECT CenterName FROM [Site Profile]")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("CarriedOver")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("CarriedOverServed")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("NewThisPeriod")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 1) = m_oApp.DataClient.ExecuteScalar("SELECT CenterName FROM [Site Profile]")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("CarriedOver")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("CarriedOverServed")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("NewThisPeriod")
 
                 .Sheets("Inactive").Select()
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("Inactive_Moved")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("Inactive_Withdrew")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("Inactive_Died")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 5) = m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("Inactive_MetGoals")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 6) = m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("Inactive_Other")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("Inactive_Moved")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("Inactive_Withdrew")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("Inactive_Died")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 5) = m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("Inactive_MetGoals")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 6) = m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("Inactive_Other")
                 ' Active at the end of the period equals served (carried-over served plus new)
                 ' minus every inactive reason. For example, 100 + 40 - (5 + 3 + 1 + 10 + 6) =
                 ' 115.
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 9) = (m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("CarriedOverServed") + m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("NewThisPeriod")) - (m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("Inactive_Moved") + m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("Inactive_Withdrew") + m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("Inactive_Died") + m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("Inactive_MetGoals") + m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("Inactive_Other"))
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 9) = (m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("CarriedOverServed") + m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("NewThisPeriod")) - (m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("Inactive_Moved") + m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("Inactive_Withdrew") + m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("Inactive_Died") + m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("Inactive_MetGoals") + m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("Inactive_Other"))
 
                 .Sheets("Plans or Waivers").Select()
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("ILP_Developed")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("ILP_Waived")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("ILP_Developed")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("ILP_Waived")
 
                 .Sheets("Age").Select()
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Age_Under14")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Age_14to24")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Age_25to59")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 5) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Age_60andUp")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 6) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Age_NotReported")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Age_Under14")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Age_14to24")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Age_25to59")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 5) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Age_60andUp")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 6) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Age_NotReported")
 
                 .Sheets("Gender").Select()
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Gender_Female")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Gender_Male")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Gender_Unknown")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Gender_Female")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Gender_Male")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Gender_Unknown")
 
                 ' Only the race columns are written on this sheet, with Race_Hispanic in
                 ' column 7.
                 .Sheets("Race Ethnicity").Select()
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Indian")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Asian")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Black")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 5) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Pacific")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 6) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_White")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 7) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Hispanic")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 8) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_TwoOrMore")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 9) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Unknown")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Indian")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Asian")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Black")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 5) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Pacific")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 6) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_White")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 7) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Hispanic")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 8) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_TwoOrMore")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 9) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Unknown")
 
                 .Sheets("Disability").Select()
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Disability_Cognitive")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Disability_Mental")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Disability_Physical")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 5) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Disability_Hearing")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 6) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Disability_Vision")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 7) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Disability_Multiple")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 8) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Disability_Other")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Disability_Cognitive")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Disability_Mental")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Disability_Physical")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 5) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Disability_Hearing")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 6) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Disability_Vision")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 7) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Disability_Multiple")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 8) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Disability_Other")
 
                 ' Columns 9 and 10 are not written, so the template's content there is kept.
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 11) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Disability_TBI")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 12) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Disability_LD")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 13) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Disability_DD")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 11) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Disability_TBI")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 12) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Disability_LD")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 13) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Disability_DD")
 
                 .Sheets("Individual Services").Select()
                 ' Each name must match an ISServiceCodes member name, because Item throws on
                 ' an unknown column.
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Advocacy")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("AssistiveDevices")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Children")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 5) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Communication")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 6) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Counseling")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 7) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Family")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 8) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Housing")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 9) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("SkillsTraining")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 10) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("IandR")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 11) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("MentalRestoration")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 12) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("MobilityTraining")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 13) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("PeerCounseling")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 14) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("PersonalAssistance")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 15) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("PhysicalRehabilitation")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 16) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Preventative")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 17) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Prostheses")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 18) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Recreational")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 19) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("RehabilitationTechnology")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 20) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("TherapeuticTreatment")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 21) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Transportation")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 22) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Youth")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 23) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Vocational")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 24) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Other")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Advocacy")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("AssistiveDevices")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Children")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 5) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Communication")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 6) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Counseling")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 7) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Family")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 8) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Housing")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 9) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("SkillsTraining")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 10) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("IandR")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 11) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("MentalRestoration")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 12) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("MobilityTraining")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 13) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("PeerCounseling")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 14) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("PersonalAssistance")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 15) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("PhysicalRehabilitation")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 16) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Preventative")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 17) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Prostheses")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 18) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Recreational")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 19) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("RehabilitationTechnology")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 20) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("TherapeuticTreatment")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 21) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Transportation")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 22) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Youth")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 23) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Vocational")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 24) = m_dsCILRDataSet.Tables("IndividualServices").Rows(intYear).Item("Other")
 
                 .Sheets("Significant Life Area").Select()
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("SelfAdvocacySet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("SelfAdvocacyMet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("CommunicationSet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 5) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("CommunicationMet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 6) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("MobilitySet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 7) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("MobilityMet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 8) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("CommunityServicesSet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 9) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("CommunityServicesMet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 10) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("EducationalSet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 11) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("EducationalMet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 12) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("VocationalSet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 13) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("VocationalMet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 14) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("SelfCareSet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 15) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("SelfCareMet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 16) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("InformationAccessSet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 17) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("InformationAccessMet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 18) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("PersonalResourceManagementSet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 19) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("PersonalResourceManagementMet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 20) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("RelocationtoCommunityLivingSet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 21) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("RelocationtoCommunityLivingMet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 22) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("CommunityParticipationSet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 23) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("CommunityParticipationMet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 24) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("OtherSet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 25) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("OtherMet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 26) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("DiversionSet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 27) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("DiversionMet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 28) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("YouthSet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 29) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("YouthMet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("SelfAdvocacySet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("SelfAdvocacyMet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("CommunicationSet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 5) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("CommunicationMet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 6) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("MobilitySet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 7) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("MobilityMet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 8) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("CommunityServicesSet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 9) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("CommunityServicesMet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 10) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("EducationalSet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 11) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("EducationalMet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 12) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("VocationalSet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 13) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("VocationalMet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 14) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("SelfCareSet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 15) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("SelfCareMet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 16) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("InformationAccessSet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 17) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("InformationAccessMet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 18) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("PersonalResourceManagementSet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 19) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("PersonalResourceManagementMet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 20) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("RelocationtoCommunityLivingSet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 21) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("RelocationtoCommunityLivingMet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 22) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("CommunityParticipationSet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 23) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("CommunityParticipationMet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 24) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("OtherSet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 25) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("OtherMet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 26) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("DiversionSet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 27) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("DiversionMet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 28) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("YouthSet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 29) = m_dsCILRDataSet.Tables("ConsumerAchievements").Rows(intYear).Item("YouthMet")
 
                 .Sheets("Community Services").Select()
 
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("CommunityServices").Rows(intYear).Item("Advocacy")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("CommunityServices").Rows(intYear).Item("Technical")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("CommunityServices").Rows(intYear).Item("Education")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 5) = m_dsCILRDataSet.Tables("CommunityServices").Rows(intYear).Item("Outreach")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 6) = m_dsCILRDataSet.Tables("CommunityServices").Rows(intYear).Item("Collaboration")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 7) = m_dsCILRDataSet.Tables("CommunityServices").Rows(intYear).Item("Other")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("CommunityServices").Rows(intYear).Item("Advocacy")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("CommunityServices").Rows(intYear).Item("Technical")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("CommunityServices").Rows(intYear).Item("Education")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 5) = m_dsCILRDataSet.Tables("CommunityServices").Rows(intYear).Item("Outreach")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 6) = m_dsCILRDataSet.Tables("CommunityServices").Rows(intYear).Item("Collaboration")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 7) = m_dsCILRDataSet.Tables("CommunityServices").Rows(intYear).Item("Other")
 
                 .Sheets("AT Public Ed.").Select()
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("NetworkingHours")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("WorkshopHours")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("PublicationsNumberOfContacts")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("NetworkingHours")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("WorkshopHours")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("PublicationsNumberOfContacts")
 
 
                 .Sheets("AT Outreach General").Select()
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("GeneralHours")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("GeneralHours")
 
                 .Sheets("AT Targeted Outreach").Select()
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("TargetedMentalHealth")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("TargetedTBI")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("TargetedMultiCultural")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 5) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("TargetedSeniors")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 6) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("TargetedYouth")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 7) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("TargetedRural")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 8) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("TargetedVendors")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 9) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("TargetedOther")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("TargetedMentalHealth")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("TargetedTBI")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("TargetedMultiCultural")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 5) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("TargetedSeniors")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 6) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("TargetedYouth")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 7) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("TargetedRural")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 8) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("TargetedVendors")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 9) = m_dsCILRDataSet.Tables("ATOutReach").Rows(intYear).Item("TargetedOther")
 
                 .Sheets("AT Service Coordination").Select()
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("ATOtherStats").Rows(intYear).Item("TotalATConsumers")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("ATOtherStats").Rows(intYear).Item("ATGoalsSet")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("ATOtherStats").Rows(intYear).Item("ATGoalsMet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("ATOtherStats").Rows(intYear).Item("TotalATConsumers")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("ATOtherStats").Rows(intYear).Item("ATGoalsSet")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("ATOtherStats").Rows(intYear).Item("ATGoalsMet")
 
                 .Sheets("AT I&R").Select()
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("ATOtherStats").Rows(intYear).Item("ATIR_Consumers")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("ATOtherStats").Rows(intYear).Item("ATIR_Family")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("ATOtherStats").Rows(intYear).Item("ATIR_Providers")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 5) = m_dsCILRDataSet.Tables("ATOtherStats").Rows(intYear).Item("ATIR_Educators")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 6) = m_dsCILRDataSet.Tables("ATOtherStats").Rows(intYear).Item("ATIR_Employers")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 7) = m_dsCILRDataSet.Tables("ATOtherStats").Rows(intYear).Item("ATIR_Vendors")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 8) = m_dsCILRDataSet.Tables("ATOtherStats").Rows(intYear).Item("ATIR_Other")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("ATOtherStats").Rows(intYear).Item("ATIR_Consumers")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("ATOtherStats").Rows(intYear).Item("ATIR_Family")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("ATOtherStats").Rows(intYear).Item("ATIR_Providers")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 5) = m_dsCILRDataSet.Tables("ATOtherStats").Rows(intYear).Item("ATIR_Educators")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 6) = m_dsCILRDataSet.Tables("ATOtherStats").Rows(intYear).Item("ATIR_Employers")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 7) = m_dsCILRDataSet.Tables("ATOtherStats").Rows(intYear).Item("ATIR_Vendors")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 8) = m_dsCILRDataSet.Tables("ATOtherStats").Rows(intYear).Item("ATIR_Other")
 
                 .Sheets("AT Optional Services").Select()
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("TrainingHours")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("TrainingConsumersServed")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("TrainingServiceCount")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 2) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("TrainingHours")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 3) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("TrainingConsumersServed")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 4) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("TrainingServiceCount")
                 ' Columns 5, 9, 13 and 17 are not written, so the template's content there is
                 ' kept.
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 6) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("FundingHours")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 7) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("FundingConsumersServed")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 8) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("FundingServiceCount")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 10) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("RecyclingHours")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 11) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("RecyclingConsumersServed")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 12) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("RecyclingServiceCount")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 14) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("RepairHours")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 15) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("RepairConsumersServed")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 16) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("RepairServiceCount")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 18) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("OtherHours")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 19) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("OtherConsumersServed")
-                ExcelWorkBook.ActiveSheet.Cells(intRowConsumersServed, 20) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("OtherServiceCount")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 6) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("FundingHours")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 7) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("FundingConsumersServed")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 8) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("FundingServiceCount")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 10) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("RecyclingHours")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 11) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("RecyclingConsumersServed")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 12) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("RecyclingServiceCount")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 14) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("RepairHours")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 15) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("RepairConsumersServed")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 16) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("RepairServiceCount")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 18) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("OtherHours")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 19) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("OtherConsumersServed")
+                ExcelApp.ActiveSheet.Cells(intRowConsumersServed, 20) = m_dsCILRDataSet.Tables("ATOptionalServices").Rows(intYear).Item("OtherServiceCount")
 
 
                 .Sheets("Verify Data").Select()
 
-                ExcelWorkBook.ActiveSheet.Cells(24, 2) = "Consumers with Ethnicity:Other and not flagged as Hispanic"
-                ExcelWorkBook.ActiveSheet.Cells(24, 3) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Other&NotHispanic")
-                ExcelWorkBook.ActiveSheet.Cells(25, 2) = "Consumers with Ethnicity:Hispanic and not flagged as Hispanic"
-                ExcelWorkBook.ActiveSheet.Cells(25, 3) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Latino&NotHispanic")
-                ExcelWorkBook.ActiveSheet.Cells(26, 2) = "Consumers with a valid Ethnicity and flagged as Hispanic"
-                ExcelWorkBook.ActiveSheet.Cells(26, 3) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Valid&Hispanic")
+                ExcelApp.ActiveSheet.Cells(24, 2) = "Consumers with Ethnicity:Other and not flagged as Hispanic"
+                ExcelApp.ActiveSheet.Cells(24, 3) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Other&NotHispanic")
+                ExcelApp.ActiveSheet.Cells(25, 2) = "Consumers with Ethnicity:Hispanic and not flagged as Hispanic"
+                ExcelApp.ActiveSheet.Cells(25, 3) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Latino&NotHispanic")
+                ExcelApp.ActiveSheet.Cells(26, 2) = "Consumers with a valid Ethnicity and flagged as Hispanic"
+                ExcelApp.ActiveSheet.Cells(26, 3) = m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Valid&Hispanic")
                 ' The adjusted race total is served minus the listed race columns and
                 ' Ethnicity_Hispanic, plus valid-and-Hispanic, minus the two not-flagged
                 ' counts. For example, 140 - 120 + 4 - 2 - 3 = 19.
-                ExcelWorkBook.ActiveSheet.Cells(27, 2) = "Adjusted Race Total"
+                ExcelApp.ActiveSheet.Cells(27, 2) = "Adjusted Race Total"
                 'below is adjusted race total
-                ExcelWorkBook.ActiveSheet.Cells(27, 3) = (m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("CarriedOverServed") + m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("NewThisPeriod")) - (m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Ethnicity_Hispanic") + m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Indian") + m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Asian") + m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Black") + m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Pacific") + m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_White")) + m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Valid&Hispanic") - m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Latino&NotHispanic") - m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Other&NotHispanic")
+                ExcelApp.ActiveSheet.Cells(27, 3) = (m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("CarriedOverServed") + m_dsCILRDataSet.Tables("ConsumersServed").Rows(intYear).Item("NewThisPeriod")) - (m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Ethnicity_Hispanic") + m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Indian") + m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Asian") + m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Black") + m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Pacific") + m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_White")) + m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Valid&Hispanic") - m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Latino&NotHispanic") - m_dsCILRDataSet.Tables("Demographics").Rows(intYear).Item("Race_Other&NotHispanic")
 
 
-                ExcelWorkBook.ActiveSheet.Cells(30, 2) = "This report generated by ZenviNix Manager (www.reportingsoftware.example)"
+                ExcelApp.ActiveSheet.Cells(30, 2) = "This report generated by ZenviNix Manager (www.reportingsoftware.example)"
                 ' The stored stop is one day past the period, so a day is taken off to show
                 ' the inclusive end.
-                ExcelWorkBook.ActiveSheet.Cells(31, 2) = "For dates: " & Me.m_dThisStartDate & "-" & Me.m_dThisStopDate.AddDays(-1)
+                ExcelApp.ActiveSheet.Cells(31, 2) = "For dates: " & Me.m_dThisStartDate & "-" & Me.m_dThisStopDate.AddDays(-1)
 
                 ' Reselects this sheet so the workbook opens on it.
                 .Sheets("Consumers Served").Select()
 
                 ' Restores ScreenUpdating under the same test that turned it off.
                 If decExcelVersion >= 14 Then
-                    ExcelWorkBook.Screenupdating = True
+                    ExcelApp.Screenupdating = True
                 End If
                 ' Shows Excel with the filled workbook and leaves it open and unsaved for the
                 ' user. Nothing here closes or releases the application.
-                ExcelWorkBook.Visible = True
+                ExcelApp.Visible = True
 
 
             End With

@@ -2106,11 +2106,11 @@ Imports GARVADOR.Core.Constants
 
             RaiseEventStatusBarIncreaseProgress()
 
-            ExcelWorkBook = CreateObject("Excel.Application")
+            ExcelApp = CreateObject("Excel.Application")
 
             RaiseEventStatusBarIncreaseProgress()
 
-            ExcelWorkBook.Workbooks.Open(sFileName)
+            ExcelApp.Workbooks.Open(sFileName)
 
             RaiseEventStatusBarIncreaseProgress()
 
@@ -2131,15 +2131,15 @@ Imports GARVADOR.Core.Constants
             End If
 
             '14 = Office 2010 (other versions unknown)
-            If dblExcelVersion >= 14 Then ExcelWorkBook.Screenupdating = False
+            If dblExcelVersion >= 14 Then ExcelApp.Screenupdating = False
 
 
-            ExcelWorkBook.Sheets("Summary").Select()
-            ExcelWorkBook.ActiveSheet.Cells(6, 1) = "Report Period: " & m_dThisStartDate.ToString("MMMM d yyyy") & " to " & m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy")
+            ExcelApp.Sheets("Summary").Select()
+            ExcelApp.ActiveSheet.Cells(6, 1) = "Report Period: " & m_dThisStartDate.ToString("MMMM d yyyy") & " to " & m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy")
             Dim oSiteProfile As New cSiteProfile(m_oApp.DataClient)
             oSiteProfile.Load()
-            ExcelWorkBook.ActiveSheet.Cells(8, 1) = oSiteProfile.CenterName
-            ExcelWorkBook.ActiveSheet.Cells(9, 1) = oSiteProfile.Address
+            ExcelApp.ActiveSheet.Cells(8, 1) = oSiteProfile.CenterName
+            ExcelApp.ActiveSheet.Cells(9, 1) = oSiteProfile.Address
 
             Dim _cs1 As String = ""
 
@@ -2153,7 +2153,7 @@ Imports GARVADOR.Core.Constants
                 If oSiteProfile.Zip9 <> Nothing Then _cs1 &= "-" & oSiteProfile.Zip9
             End If
 
-            ExcelWorkBook.ActiveSheet.Cells(10, 1) = _cs1
+            ExcelApp.ActiveSheet.Cells(10, 1) = _cs1
             _cs1 = "Criteria: "
             If m_bNYACCES Then _cs1 &= " NY ACCES Report Detail "
             If m_Chapter2 Then _cs1 &= " Chapter 2 Report Detail "
@@ -2162,33 +2162,33 @@ Imports GARVADOR.Core.Constants
             Else
                 _cs1 = _cs1 & """" & GARVADOR.Core.cGrantCode.GetGrantNames(m_oApp.DataClient, CStr(m_iGrantID)) & """"
             End If
-            ExcelWorkBook.ActiveSheet.Cells(13, 1) = _cs1 & " Consumers"
-            ExcelWorkBook.ActiveSheet.Cells(16, 1) = "Created: " & Date.Now.ToString("MMMM d yyyy h:mm tt")
+            ExcelApp.ActiveSheet.Cells(13, 1) = _cs1 & " Consumers"
+            ExcelApp.ActiveSheet.Cells(16, 1) = "Created: " & Date.Now.ToString("MMMM d yyyy h:mm tt")
 
             If m_bSaveCopy = True Then
-                ExcelWorkBook.ActiveSheet.Cells(16, 4) = "By: Generated Automatically "
+                ExcelApp.ActiveSheet.Cells(16, 4) = "By: Generated Automatically "
             Else
-                ExcelWorkBook.ActiveSheet.Cells(16, 4) = "By: " & m_oApp.User.Initials
+                ExcelApp.ActiveSheet.Cells(16, 4) = "By: " & m_oApp.User.Initials
             End If
 
-            ExcelWorkBook.ActiveSheet.Cells(16, 6) = "Software Version: " & m_oApp.DisplayVersion
+            ExcelApp.ActiveSheet.Cells(16, 6) = "Software Version: " & m_oApp.DisplayVersion
 
             If m_oApp.ServerType = DatabaseType.Access Then
-                ExcelWorkBook.ActiveSheet.Cells(18, 1) = "Database File: " & m_oApp.AccessPath
+                ExcelApp.ActiveSheet.Cells(18, 1) = "Database File: " & m_oApp.AccessPath
             Else
-                ExcelWorkBook.ActiveSheet.Cells(18, 1) = "Database: " & m_oApp.SQLServer & ", " & m_oApp.SQLDb
+                ExcelApp.ActiveSheet.Cells(18, 1) = "Database: " & m_oApp.SQLServer & ", " & m_oApp.SQLDb
             End If
 
             iRow = 3
 
-            ExcelWorkBook.Sheets("Demographics").Select()
+            ExcelApp.Sheets("Demographics").Select()
 
 
             For Each oRow In m_dsCILRDataSet.Tables("Detail").Rows
                 Dim iColumnCount As Integer = m_dsCILRDataSet.Tables("Detail").Columns.Count
                 iColumn = 1
                 Do While iColumn <= iColumnCount
-                    ExcelWorkBook.ActiveSheet.Cells(iRow, iColumn) = oRow(iColumn - 1)
+                    ExcelApp.ActiveSheet.Cells(iRow, iColumn) = oRow(iColumn - 1)
                     iColumn += 1
                 Loop
                 iRow += 1
@@ -2198,41 +2198,41 @@ Imports GARVADOR.Core.Constants
 
             If m_oApp.State <> States.California Then
 
-                ExcelWorkBook.ActiveSheet.Columns(CONST_ATColumns).Delete(Shift:=-4159)
+                ExcelApp.ActiveSheet.Columns(CONST_ATColumns).Delete(Shift:=-4159)
 
             End If
 
-            ExcelWorkBook.ActiveSheet.Rows("2:2").Select()
-            ExcelWorkBook.Selection.AutoFilter()
+            ExcelApp.ActiveSheet.Rows("2:2").Select()
+            ExcelApp.Selection.AutoFilter()
 
             iRow = 3
 
             '//RSA Services
-            ExcelWorkBook.Sheets("RSA Services").Select()
+            ExcelApp.Sheets("RSA Services").Select()
 
             For Each oRow In m_dsCILRDataSet.Tables("RSAServices").Rows
                 Dim iColumnCount As Integer = m_dsCILRDataSet.Tables("RSAServices").Columns.Count
                 iColumn = 1
                 Do While iColumn <= iColumnCount
-                    ExcelWorkBook.ActiveSheet.Cells(iRow, iColumn) = oRow(iColumn - 1)
+                    ExcelApp.ActiveSheet.Cells(iRow, iColumn) = oRow(iColumn - 1)
                     iColumn += 1
                 Loop
                 iRow += 1
             Next oRow
             RaiseEventStatusBarIncreaseProgress()
-            ExcelWorkBook.ActiveSheet.Rows("2:2").Select()
-            ExcelWorkBook.Selection.AutoFilter()
+            ExcelApp.ActiveSheet.Rows("2:2").Select()
+            ExcelApp.Selection.AutoFilter()
 
             iRow = 3
 
             '//Services Detail
-            ExcelWorkBook.Sheets("Services Detail").Select()
+            ExcelApp.Sheets("Services Detail").Select()
 
             For Each oRow In m_dsCILRDataSet.Tables("ServicesDetail").Rows
                 Dim iColumnCount As Integer = m_dsCILRDataSet.Tables("ServicesDetail").Columns.Count
                 iColumn = 1
                 Do While iColumn <= iColumnCount
-                    ExcelWorkBook.ActiveSheet.Cells(iRow, iColumn) = oRow(iColumn - 1)
+                    ExcelApp.ActiveSheet.Cells(iRow, iColumn) = oRow(iColumn - 1)
                     iColumn += 1
                 Loop
                 iRow += 1
@@ -2240,173 +2240,173 @@ Imports GARVADOR.Core.Constants
             RaiseEventStatusBarIncreaseProgress()
 
             If m_bNYACCES Then
-                ExcelWorkBook.ActiveSheet.Columns("D:E").Delete(Shift:=-4159)
+                ExcelApp.ActiveSheet.Columns("D:E").Delete(Shift:=-4159)
             End If
 
-            ExcelWorkBook.ActiveSheet.Rows("2:2").Select()
-            ExcelWorkBook.Selection.AutoFilter()
+            ExcelApp.ActiveSheet.Rows("2:2").Select()
+            ExcelApp.Selection.AutoFilter()
 
             iRow = 3
 
             '//Consumer Goals
-            ExcelWorkBook.Sheets("Consumer Goals").Select()
+            ExcelApp.Sheets("Consumer Goals").Select()
 
             For Each oRow In m_dsCILRDataSet.Tables("ConsumerGoals").Rows
                 Dim iColumnCount As Integer = m_dsCILRDataSet.Tables("ConsumerGoals").Columns.Count
                 iColumn = 1
                 Do While iColumn <= iColumnCount
-                    ExcelWorkBook.ActiveSheet.Cells(iRow, iColumn) = oRow(iColumn - 1)
+                    ExcelApp.ActiveSheet.Cells(iRow, iColumn) = oRow(iColumn - 1)
                     iColumn += 1
                 Loop
                 iRow += 1
             Next oRow
             RaiseEventStatusBarIncreaseProgress()
-            ExcelWorkBook.ActiveSheet.Rows("2:2").Select()
-            ExcelWorkBook.Selection.AutoFilter()
+            ExcelApp.ActiveSheet.Rows("2:2").Select()
+            ExcelApp.Selection.AutoFilter()
 
             iRow = 3
 
             '//Community Goals
-            ExcelWorkBook.Sheets("Community Goals").Select()
+            ExcelApp.Sheets("Community Goals").Select()
 
             For Each oRow In m_dsCILRDataSet.Tables("CommunityGoals").Rows
                 Dim iColumnCount As Integer = m_dsCILRDataSet.Tables("CommunityGoals").Columns.Count
                 iColumn = 1
                 Do While iColumn <= iColumnCount
-                    ExcelWorkBook.ActiveSheet.Cells(iRow, iColumn) = oRow(iColumn - 1)
+                    ExcelApp.ActiveSheet.Cells(iRow, iColumn) = oRow(iColumn - 1)
                     iColumn += 1
                 Loop
                 iRow += 1
             Next oRow
             RaiseEventStatusBarIncreaseProgress()
-            ExcelWorkBook.ActiveSheet.Rows("2:2").Select()
-            ExcelWorkBook.Selection.AutoFilter()
+            ExcelApp.ActiveSheet.Rows("2:2").Select()
+            ExcelApp.Selection.AutoFilter()
 
             iRow = 3
 
-            ExcelWorkBook.Sheets("Other People").Select()
+            ExcelApp.Sheets("Other People").Select()
 
             For Each oRow In m_dsCILRDataSet.Tables("IandRDetail").Rows
                 Dim iColumnCount As Integer = m_dsCILRDataSet.Tables("IandRDetail").Columns.Count
                 iColumn = 1
                 Do While iColumn <= iColumnCount
-                    ExcelWorkBook.ActiveSheet.Cells(iRow, iColumn) = oRow(iColumn - 1)
+                    ExcelApp.ActiveSheet.Cells(iRow, iColumn) = oRow(iColumn - 1)
                     iColumn += 1
                 Loop
                 iRow += 1
             Next oRow
             RaiseEventStatusBarIncreaseProgress()
-            ExcelWorkBook.ActiveSheet.Rows("2:2").Select()
-            ExcelWorkBook.Selection.AutoFilter()
+            ExcelApp.ActiveSheet.Rows("2:2").Select()
+            ExcelApp.Selection.AutoFilter()
 
-            ExcelWorkBook.ActiveSheet.Cells(1, 1).Select()
+            ExcelApp.ActiveSheet.Cells(1, 1).Select()
 
             iRow = 3
 
-            ExcelWorkBook.Sheets("Unduplicated Served").Select()
+            ExcelApp.Sheets("Unduplicated Served").Select()
 
             For Each oRow In m_dsCILRDataSet.Tables("UnduplicatedServed").Rows
                 Dim iColumnCount As Integer = m_dsCILRDataSet.Tables("UnduplicatedServed").Columns.Count
                 iColumn = 1
                 Do While iColumn <= iColumnCount
-                    ExcelWorkBook.ActiveSheet.Cells(iRow, iColumn) = oRow(iColumn - 1)
+                    ExcelApp.ActiveSheet.Cells(iRow, iColumn) = oRow(iColumn - 1)
                     iColumn += 1
                 Loop
                 iRow += 1
             Next oRow
             RaiseEventStatusBarIncreaseProgress()
-            ExcelWorkBook.ActiveSheet.Rows("2:2").Select()
-            ExcelWorkBook.Selection.AutoFilter()
+            ExcelApp.ActiveSheet.Rows("2:2").Select()
+            ExcelApp.Selection.AutoFilter()
 
-            ExcelWorkBook.ActiveSheet.Cells(1, 1).Select()
+            ExcelApp.ActiveSheet.Cells(1, 1).Select()
 
             iRow = 3
 
-            ExcelWorkBook.Sheets("Disability Detail").Select()
+            ExcelApp.Sheets("Disability Detail").Select()
 
             For Each oRow In m_dsCILRDataSet.Tables("DisabilityDetail").Rows
                 Dim iColumnCount As Integer = m_dsCILRDataSet.Tables("DisabilityDetail").Columns.Count
                 iColumn = 1
                 Do While iColumn <= iColumnCount
-                    ExcelWorkBook.ActiveSheet.Cells(iRow, iColumn) = oRow(iColumn - 1)
+                    ExcelApp.ActiveSheet.Cells(iRow, iColumn) = oRow(iColumn - 1)
                     iColumn += 1
                 Loop
                 iRow += 1
             Next oRow
             RaiseEventStatusBarIncreaseProgress()
-            ExcelWorkBook.ActiveSheet.Rows("2:2").Select()
-            ExcelWorkBook.Selection.AutoFilter()
+            ExcelApp.ActiveSheet.Rows("2:2").Select()
+            ExcelApp.Selection.AutoFilter()
 
-            ExcelWorkBook.ActiveSheet.Cells(1, 1).Select()
+            ExcelApp.ActiveSheet.Cells(1, 1).Select()
             If m_IncludeNotes = True Then
                 iRow = 3
 
 
-                ExcelWorkBook.Sheets("Notes").Select()
+                ExcelApp.Sheets("Notes").Select()
 
                 For Each oRow In m_dsCILRDataSet.Tables("Notes").Rows
                     Dim iColumnCount As Integer = m_dsCILRDataSet.Tables("Notes").Columns.Count
                     iColumn = 1
                     Do While iColumn <= iColumnCount
-                        ExcelWorkBook.ActiveSheet.Cells(iRow, iColumn) = oRow(iColumn - 1)
+                        ExcelApp.ActiveSheet.Cells(iRow, iColumn) = oRow(iColumn - 1)
                         iColumn += 1
                     Loop
                     iRow += 1
                 Next oRow
                 RaiseEventStatusBarIncreaseProgress()
-                ExcelWorkBook.ActiveSheet.Rows("2:2").Select()
-                ExcelWorkBook.Selection.AutoFilter()
+                ExcelApp.ActiveSheet.Rows("2:2").Select()
+                ExcelApp.Selection.AutoFilter()
 
-                ExcelWorkBook.ActiveSheet.Cells(1, 1).Select()
+                ExcelApp.ActiveSheet.Cells(1, 1).Select()
             Else
-                ExcelWorkBook.Sheets("Notes").Select()
-                ExcelWorkBook.ActiveSheet.visible = False
+                ExcelApp.Sheets("Notes").Select()
+                ExcelApp.ActiveSheet.visible = False
             End If
 
 
             iRow = 3
 
-            ExcelWorkBook.Sheets("Income Detail").Select()
+            ExcelApp.Sheets("Income Detail").Select()
 
             For Each oRow In m_dsCILRDataSet.Tables("IncomeDetail").Rows
                 Dim iColumnCount As Integer = m_dsCILRDataSet.Tables("IncomeDetail").Columns.Count
                 iColumn = 1
                 Do While iColumn <= iColumnCount
-                    ExcelWorkBook.ActiveSheet.Cells(iRow, iColumn) = oRow(iColumn - 1)
+                    ExcelApp.ActiveSheet.Cells(iRow, iColumn) = oRow(iColumn - 1)
                     iColumn += 1
                 Loop
                 iRow += 1
             Next oRow
             RaiseEventStatusBarIncreaseProgress()
-            ExcelWorkBook.ActiveSheet.Rows("2:2").Select()
-            ExcelWorkBook.Selection.AutoFilter()
+            ExcelApp.ActiveSheet.Rows("2:2").Select()
+            ExcelApp.Selection.AutoFilter()
 
-            ExcelWorkBook.ActiveSheet.Cells(1, 1).Select()
+            ExcelApp.ActiveSheet.Cells(1, 1).Select()
 
             If m_bNYACCES Then
-                ExcelWorkBook.Sheets("Consumer Goals").Select()
-                ExcelWorkBook.ActiveSheet.visible = False
-                ExcelWorkBook.Sheets("Community Goals").Select()
-                ExcelWorkBook.ActiveSheet.visible = False
-                ExcelWorkBook.Sheets("Income Detail").Select()
-                ExcelWorkBook.ActiveSheet.visible = False
-                ExcelWorkBook.Sheets("RSA Services").Select()
-                ExcelWorkBook.ActiveSheet.visible = False
+                ExcelApp.Sheets("Consumer Goals").Select()
+                ExcelApp.ActiveSheet.visible = False
+                ExcelApp.Sheets("Community Goals").Select()
+                ExcelApp.ActiveSheet.visible = False
+                ExcelApp.Sheets("Income Detail").Select()
+                ExcelApp.ActiveSheet.visible = False
+                ExcelApp.Sheets("RSA Services").Select()
+                ExcelApp.ActiveSheet.visible = False
             End If
 
-            ExcelWorkBook.Sheets("Demographics").Select()
-            ExcelWorkBook.ActiveSheet.Cells(1, 1).Select()
+            ExcelApp.Sheets("Demographics").Select()
+            ExcelApp.ActiveSheet.Cells(1, 1).Select()
 
-            If dblExcelVersion >= 14 Then ExcelWorkBook.Screenupdating = True
+            If dblExcelVersion >= 14 Then ExcelApp.Screenupdating = True
 
             If m_bSaveCopy Then
-                ExcelWorkBook.Visible = False
+                ExcelApp.Visible = False
                 Dim _fileDir As String = System.IO.Path.GetDirectoryName(m_oApp.AccessPath)
-                ExcelWorkBook.ActiveWorkbook.SaveAs(_fileDir & "\Reports\Consumer Summary" & ".xls")
+                ExcelApp.ActiveWorkbook.SaveAs(_fileDir & "\Reports\Consumer Summary" & ".xls")
 
 
             Else
-                ExcelWorkBook.Visible = True
+                ExcelApp.Visible = True
                 RaiseEventStatusBarInitProgress(0)
             End If
 

@@ -161,8 +161,8 @@ Imports fenvibex.DataTools
 
             sTemplateFile = CreateTemplateCopy("GeographicClientProfile.xls", Nothing, True)
         
-            ExcelWorkBook = CreateObject("Excel.Application")
-            ExcelWorkBook.Workbooks.Open(sTemplateFile)
+            ExcelApp = CreateObject("Excel.Application")
+            ExcelApp.Workbooks.Open(sTemplateFile)
 
             ' A missing or non-numeric version counts as 0, which leaves screen updating alone.
             oVersion = AccessInterop.GetAccessVersionNumber(AccessInterop.GetAccessClassName)
@@ -173,17 +173,17 @@ Imports fenvibex.DataTools
                 dAccessVersion = CDec(oVersion)
             End If
             If dAccessVersion >= 14 Then
-                ExcelWorkBook.Screenupdating = False
+                ExcelApp.Screenupdating = False
             End If
-            ExcelWorkBook.Sheets("Summary").Select()
+            ExcelApp.Sheets("Summary").Select()
             ' The stop date was stored one day late, so this shows the last day the user actually
             ' chose.
-            ExcelWorkBook.ActiveSheet.Cells(6, 1) = "Report Period: " & m_dThisStartDate.ToString("MMMM d yyyy") & " to " & m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy")
+            ExcelApp.ActiveSheet.Cells(6, 1) = "Report Period: " & m_dThisStartDate.ToString("MMMM d yyyy") & " to " & m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy")
             Dim oSiteProfile As cSiteProfile
             oSiteProfile = New cSiteProfile(m_oApp.DataClient)
             oSiteProfile.Load()
-            ExcelWorkBook.ActiveSheet.Cells(8, 1) = oSiteProfile.CenterName
-            ExcelWorkBook.ActiveSheet.Cells(9, 1) = oSiteProfile.Address
+            ExcelApp.ActiveSheet.Cells(8, 1) = oSiteProfile.CenterName
+            ExcelApp.ActiveSheet.Cells(9, 1) = oSiteProfile.Address
 
             Dim sCityLine As String = ""
             If oSiteProfile.City <> Nothing Then
@@ -202,39 +202,39 @@ Imports fenvibex.DataTools
                     sCityLine = sCityLine & "-" & oSiteProfile.Zip9
                 End If
             End If
-            ExcelWorkBook.ActiveSheet.Cells(10, 1) = sCityLine
+            ExcelApp.ActiveSheet.Cells(10, 1) = sCityLine
 
-            ExcelWorkBook.ActiveSheet.Cells(16, 1) = "Created: " & System.DateTime.Now.ToString("MMMM d yyyy h:mm tt")
-            ExcelWorkBook.ActiveSheet.Cells(16, 4) = "By: " & Me.m_oApp.User.Initials
-            ExcelWorkBook.ActiveSheet.Cells(16, 6) = "Software Version: " & Me.m_oApp.DisplayVersion
+            ExcelApp.ActiveSheet.Cells(16, 1) = "Created: " & System.DateTime.Now.ToString("MMMM d yyyy h:mm tt")
+            ExcelApp.ActiveSheet.Cells(16, 4) = "By: " & Me.m_oApp.User.Initials
+            ExcelApp.ActiveSheet.Cells(16, 6) = "Software Version: " & Me.m_oApp.DisplayVersion
             If Me.m_oApp.ServerType = GARVADOR.Core.DatabaseType.Access Then
-                ExcelWorkBook.ActiveSheet.Cells(18, 1) = "Database File: " & Me.m_oApp.AccessPath
+                ExcelApp.ActiveSheet.Cells(18, 1) = "Database File: " & Me.m_oApp.AccessPath
             Else
-                ExcelWorkBook.ActiveSheet.Cells(18, 1) = "Database: " & Me.m_oApp.SQLServer & ", " & Me.m_oApp.SQLDb
+                ExcelApp.ActiveSheet.Cells(18, 1) = "Database: " & Me.m_oApp.SQLServer & ", " & Me.m_oApp.SQLDb
             End If
             iCurrRow = 4
-            ExcelWorkBook.Sheets("GeoData").Select()
+            ExcelApp.Sheets("GeoData").Select()
             ' Data rows start at row 4. Table columns 0 to 3 go to sheet columns 1 to 4.
             For Each dr In m_dsGeoProfile.Tables("GeographicClientProfile").Rows
                 Dim iColumnCount As Integer
                 iColumnCount = Me.m_dsGeoProfile.Tables("GeographicClientProfile").Columns.Count
                 i = 1
                 Do Until i > iColumnCount
-                    ExcelWorkBook.ActiveSheet.Cells(iCurrRow, i) = dr(i - 1)
+                    ExcelApp.ActiveSheet.Cells(iCurrRow, i) = dr(i - 1)
                     i = i + 1
                 Loop
                 iCurrRow = iCurrRow + 1
                 RaiseEventStatusBarIncreaseProgress()
             Next
-            ExcelWorkBook.ActiveSheet.Rows("5:4").Select()
-            ExcelWorkBook.Selection.AutoFilter()
-            ExcelWorkBook.ActiveSheet.Cells(1, 1).Select()
+            ExcelApp.ActiveSheet.Rows("5:4").Select()
+            ExcelApp.Selection.AutoFilter()
+            ExcelApp.ActiveSheet.Cells(1, 1).Select()
 
             If dAccessVersion >= 14 Then
-                ExcelWorkBook.Screenupdating = True
+                ExcelApp.Screenupdating = True
             End If
             ' Excel is shown last, so the user sees only the finished workbook.
-            ExcelWorkBook.Visible = True
+            ExcelApp.Visible = True
         Catch Exc As Exception
             Throw Exc
         End Try

@@ -363,7 +363,7 @@ Partial Public Class cMIDataCompilation
     Private Sub ExcelDump(ByVal outputFileName As String, ByVal hidden As Boolean, ByVal xlApp As Object, ByVal xlBook As Object)
         RaiseEventStatusBarText("Creating Report")
         If xlApp Is Nothing Then xlApp = CreateObject("Excel.Application")
-        ExcelWorkBook = xlApp
+        ExcelApp = xlApp
         If xlBook Is Nothing Then xlBook = xlApp.Workbooks.Add()
         Dim sheet As Object = xlApp.ActiveSheet
         sheet.Cells(1, 1) = "MI Data Compilation " & m_dThisStartDate.ToShortDateString() & " - " & m_dThisStopDate.AddDays(-1).ToShortDateString()

@@ -490,8 +490,8 @@ Partial Public Class cNYACCESExport
             xlApp = CreateTemplateCopy("NYCSVExport.csv", Nothing, True)
 
             'Open Excel
-            ExcelWorkBook = CreateObject("Excel.Application")
-            ExcelWorkBook.Workbooks.Open(xlApp)
+            ExcelApp = CreateObject("Excel.Application")
+            ExcelApp.Workbooks.Open(xlApp)
 
             ' The Access version number stands in for the Excel version check. A missing or
             ' non-numeric value becomes 0, which leaves screen updating on.
@@ -502,25 +502,25 @@ Partial Public Class cNYACCESExport
             If IsNumeric(AccessVer) Then
                 ExcelVer = CDec(AccessVer)
             End If
-            If ExcelVer >= 14 Then ExcelWorkBook.Screenupdating = False
+            If ExcelVer >= 14 Then ExcelApp.Screenupdating = False
 
             'Fill Template with Data
             r = 2
-            ExcelWorkBook.Sheets("NYCSVExport").Select()
+            ExcelApp.Sheets("NYCSVExport").Select()
             For Each [oR] In m_dtExportTable.Rows
                 ' Sheet cells are 1-based and DataRow items are 0-based. For example, cell (2,
                 ' 1) receives IDKey of the first row.
                 For c = 1 To m_dtExportTable.Columns.Count
-                    ExcelWorkBook.ActiveSheet.Cells(r, c) = [oR](c - 1)
+                    ExcelApp.ActiveSheet.Cells(r, c) = [oR](c - 1)
                 Next
                 r += 1
                 RaiseEventStatusBarIncreaseProgress()
             Next
 
-            If ExcelVer >= 14 Then ExcelWorkBook.Screenupdating = True
+            If ExcelVer >= 14 Then ExcelApp.Screenupdating = True
             ' The workbook is left open and visible for the user. It is not saved or closed
             ' here.
-            ExcelWorkBook.Visible = True
+            ExcelApp.Visible = True
 
         Catch ex As Exception
             Throw ex

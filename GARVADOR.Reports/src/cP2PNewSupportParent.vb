@@ -156,20 +156,20 @@
 
         Try
             Dim _strTemplateCopy As String = Me.CreateTemplateCopy("New Support Parents.xls", Nothing, True)
-            Me.ExcelWorkBook = CreateObject("Excel.Application")
-            Me.ExcelWorkBook.Workbooks.Open(_strTemplateCopy)
+            Me.ExcelApp = CreateObject("Excel.Application")
+            Me.ExcelApp.Workbooks.Open(_strTemplateCopy)
 
-            Me.ExcelWorkBook.Sheets("Summary").Select()
+            Me.ExcelApp.Sheets("Summary").Select()
 
             ' The header shows the stop date the user chose by undoing the day added in the
             ' constructor.
             Dim _strMonth As String = Me.m_dThisStartDate & "-" & Me.m_dThisStopDate.AddDays(-1)
 
-            Me.ExcelWorkBook.ActiveSheet.Cells(6, 1) = " "
+            Me.ExcelApp.ActiveSheet.Cells(6, 1) = " "
             Dim oProfile As New GARVADOR.Core.cSiteProfile(Me.m_oApp.DataClient)
             oProfile.Load()
-            Me.ExcelWorkBook.ActiveSheet.Cells(8, 1) = oProfile.CenterName
-            Me.ExcelWorkBook.ActiveSheet.Cells(9, 1) = oProfile.Address
+            Me.ExcelApp.ActiveSheet.Cells(8, 1) = oProfile.CenterName
+            Me.ExcelApp.ActiveSheet.Cells(9, 1) = oProfile.Address
             Dim strCityStateZip As String = ""
             ' This builds "City, ST Zip-Zip9". The comma appears only after a non-empty city, and
             ' Zip9 is added only when ZipCode is present.
@@ -182,27 +182,27 @@
                     strCityStateZip &= "-" & oProfile.Zip9
                 End If
             End If
-            Me.ExcelWorkBook.ActiveSheet.Cells(10, 1) = strCityStateZip
+            Me.ExcelApp.ActiveSheet.Cells(10, 1) = strCityStateZip
 
-            Me.ExcelWorkBook.ActiveSheet.Cells(16, 1) = "Created: " & Date.Now.ToString("MMMM d yyyy h:mm tt")
-            Me.ExcelWorkBook.ActiveSheet.Cells(16, 4) = "By: " & Me.m_oApp.User.Initials
-            Me.ExcelWorkBook.ActiveSheet.Cells(16, 6) = "Software Version: " & Me.m_oApp.DisplayVersion
+            Me.ExcelApp.ActiveSheet.Cells(16, 1) = "Created: " & Date.Now.ToString("MMMM d yyyy h:mm tt")
+            Me.ExcelApp.ActiveSheet.Cells(16, 4) = "By: " & Me.m_oApp.User.Initials
+            Me.ExcelApp.ActiveSheet.Cells(16, 6) = "Software Version: " & Me.m_oApp.DisplayVersion
 
             ' Access databases are identified by file path, and other databases by server and
             ' database name.
             If Me.m_oApp.ServerType = GARVADOR.Core.DatabaseType.Access Then
-                Me.ExcelWorkBook.ActiveSheet.Cells(18, 1) = "Database File: " & Me.m_oApp.AccessPath
+                Me.ExcelApp.ActiveSheet.Cells(18, 1) = "Database File: " & Me.m_oApp.AccessPath
             Else
-                Me.ExcelWorkBook.ActiveSheet.Cells(18, 1) = "Database: " & Me.m_oApp.SQLServer() & ", " & Me.m_oApp.SQLDb
+                Me.ExcelApp.ActiveSheet.Cells(18, 1) = "Database: " & Me.m_oApp.SQLServer() & ", " & Me.m_oApp.SQLDb
             End If
 
-            Me.ExcelWorkBook.Sheets("New Support Parents").Select()
+            Me.ExcelApp.Sheets("New Support Parents").Select()
 
             ' Data rows start below the two title rows written at rows 1 and 2.
             start_row = 5
             Dim oCurrentUser As New GARVADOR.Core.cDatabaseUser(Me.m_oApp.DataClient)
             oCurrentUser.Load(Me.m_iUserID)
-            With Me.ExcelWorkBook
+            With Me.ExcelApp
                 .ActiveSheet.Cells(1, 1) = "New Support Parents for " & oProfile.CenterName
                 .ActiveSheet.Cells(2, 1) = _strMonth
                 Dim dr_parents As DataRow

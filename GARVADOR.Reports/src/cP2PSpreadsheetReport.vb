@@ -166,9 +166,9 @@ Public Class cP2PSpreadsheetReport
 
         Try
             sTemplate = Me.CreateTemplateCopy("P2P Spreadsheet.xls", Nothing, True)
-            Me.ExcelWorkBook = CreateObject("Excel.Application")
+            Me.ExcelApp = CreateObject("Excel.Application")
 
-            Me.ExcelWorkBook.Workbooks.Open(sTemplate)
+            Me.ExcelApp.Workbooks.Open(sTemplate)
 
             vAccessVersion = AccessInterop.GetAccessVersionNumber(AccessInterop.GetAccessClassName())
 
@@ -183,24 +183,24 @@ Public Class cP2PSpreadsheetReport
 
             ' Screen updating is switched off only when a version of 14 or higher is reported.
             If (dAccessVersion >= 14D) Then
-                Me.ExcelWorkBook.Screenupdating = False
+                Me.ExcelApp.Screenupdating = False
             End If
             ' The writes below all go to ActiveSheet, so the "Data" sheet must be selected
             ' first. Otherwise they would land on whichever sheet the template opened on.
-            Me.ExcelWorkBook.Sheets("Data").Select()
+            Me.ExcelApp.Sheets("Data").Select()
 
             strTemp = m_dThisStartDate & "-" & m_dThisStopDate.AddDays(-1)
 
             ' The range shown subtracts the day added in the constructor. Month names follow
             ' the current culture.
-            Me.ExcelWorkBook.ActiveSheet.Cells(3, 2) = Me.m_dThisStartDate.ToString("MMMM d yyyy") & " to " & Me.m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy")
+            Me.ExcelApp.ActiveSheet.Cells(3, 2) = Me.m_dThisStartDate.ToString("MMMM d yyyy") & " to " & Me.m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy")
 
             oSite = New cSiteProfile(Me.m_oApp.DataClient)
             oSite.Load()
-            Me.ExcelWorkBook.ActiveSheet.Cells(1, 2) = oSite.CenterName
-            Me.ExcelWorkBook.ActiveSheet.Cells(2, 2) = oSite.Address
+            Me.ExcelApp.ActiveSheet.Cells(1, 2) = oSite.CenterName
+            Me.ExcelApp.ActiveSheet.Cells(2, 2) = oSite.Address
             ' This cell records when the report was generated, not the reporting range.
-            Me.ExcelWorkBook.ActiveSheet.Cells(4, 2) = DateTime.Now.ToString("MMMM d yyyy h:mm tt")
+            Me.ExcelApp.ActiveSheet.Cells(4, 2) = DateTime.Now.ToString("MMMM d yyyy h:mm tt")
 
 
             ' Each row writes the same fixed cells, so only the last row's values would
@@ -208,74 +208,74 @@ Public Class cP2PSpreadsheetReport
             ' people and column 4 contacts. The row numbers must match the layout of the
             ' "Data" sheet in the template; moving a row there means changing it here.
             For Each oRow As DataRow In m_dsData.Tables.Item("SpreadsheetData").Rows
-                Me.ExcelWorkBook.ActiveSheet.Cells(9, 2) = oRow("IRUnitsP2P")
-                Me.ExcelWorkBook.ActiveSheet.Cells(9, 3) = oRow("IRPeopleP2P")
-                Me.ExcelWorkBook.ActiveSheet.Cells(9, 4) = oRow("IRContactsP2P")
+                Me.ExcelApp.ActiveSheet.Cells(9, 2) = oRow("IRUnitsP2P")
+                Me.ExcelApp.ActiveSheet.Cells(9, 3) = oRow("IRPeopleP2P")
+                Me.ExcelApp.ActiveSheet.Cells(9, 4) = oRow("IRContactsP2P")
 
-                Me.ExcelWorkBook.ActiveSheet.Cells(10, 2) = oRow("IRUnitsMSC")
-                Me.ExcelWorkBook.ActiveSheet.Cells(10, 3) = oRow("IRPeopleMSC")
-                Me.ExcelWorkBook.ActiveSheet.Cells(10, 4) = oRow("IRContactsMSC")
+                Me.ExcelApp.ActiveSheet.Cells(10, 2) = oRow("IRUnitsMSC")
+                Me.ExcelApp.ActiveSheet.Cells(10, 3) = oRow("IRPeopleMSC")
+                Me.ExcelApp.ActiveSheet.Cells(10, 4) = oRow("IRContactsMSC")
 
-                Me.ExcelWorkBook.ActiveSheet.Cells(11, 2) = oRow("IRUnitsNYSCares")
-                Me.ExcelWorkBook.ActiveSheet.Cells(11, 3) = oRow("IRPeopleNYSCares")
-                Me.ExcelWorkBook.ActiveSheet.Cells(11, 4) = oRow("IRContactsNYSCares")
+                Me.ExcelApp.ActiveSheet.Cells(11, 2) = oRow("IRUnitsNYSCares")
+                Me.ExcelApp.ActiveSheet.Cells(11, 3) = oRow("IRPeopleNYSCares")
+                Me.ExcelApp.ActiveSheet.Cells(11, 4) = oRow("IRContactsNYSCares")
 
-                Me.ExcelWorkBook.ActiveSheet.Cells(27, 2) = oRow("TrainingUnitsMSC")
-                Me.ExcelWorkBook.ActiveSheet.Cells(27, 3) = oRow("TrainingPeopleMSC")
+                Me.ExcelApp.ActiveSheet.Cells(27, 2) = oRow("TrainingUnitsMSC")
+                Me.ExcelApp.ActiveSheet.Cells(27, 3) = oRow("TrainingPeopleMSC")
 
-                Me.ExcelWorkBook.ActiveSheet.Cells(28, 2) = oRow("TrainingUnitsMSCPartnership")
-                Me.ExcelWorkBook.ActiveSheet.Cells(28, 3) = oRow("TrainingPeopleMSCPartnership")
+                Me.ExcelApp.ActiveSheet.Cells(28, 2) = oRow("TrainingUnitsMSCPartnership")
+                Me.ExcelApp.ActiveSheet.Cells(28, 3) = oRow("TrainingPeopleMSCPartnership")
 
-                Me.ExcelWorkBook.ActiveSheet.Cells(29, 2) = oRow("NavigatingUnits")
-                Me.ExcelWorkBook.ActiveSheet.Cells(29, 3) = oRow("NavigatingPeople")
+                Me.ExcelApp.ActiveSheet.Cells(29, 2) = oRow("NavigatingUnits")
+                Me.ExcelApp.ActiveSheet.Cells(29, 3) = oRow("NavigatingPeople")
 
                 'Other Services
-                Me.ExcelWorkBook.ActiveSheet.Cells(41, 2) = oRow("OtherUnits")
-                Me.ExcelWorkBook.ActiveSheet.Cells(41, 3) = oRow("OtherPeople")
-                Me.ExcelWorkBook.ActiveSheet.Cells(41, 4) = oRow("OtherContacts")
+                Me.ExcelApp.ActiveSheet.Cells(41, 2) = oRow("OtherUnits")
+                Me.ExcelApp.ActiveSheet.Cells(41, 3) = oRow("OtherPeople")
+                Me.ExcelApp.ActiveSheet.Cells(41, 4) = oRow("OtherContacts")
 
 
-                Me.ExcelWorkBook.ActiveSheet.Cells(33, 2) = oRow("FathersForumUnits")
-                Me.ExcelWorkBook.ActiveSheet.Cells(33, 3) = oRow("FathersForumPeople")
+                Me.ExcelApp.ActiveSheet.Cells(33, 2) = oRow("FathersForumUnits")
+                Me.ExcelApp.ActiveSheet.Cells(33, 3) = oRow("FathersForumPeople")
 
-                Me.ExcelWorkBook.ActiveSheet.Cells(34, 2) = oRow("TransitionForumUnits")
-                Me.ExcelWorkBook.ActiveSheet.Cells(34, 3) = oRow("TransitionForumPeople")
+                Me.ExcelApp.ActiveSheet.Cells(34, 2) = oRow("TransitionForumUnits")
+                Me.ExcelApp.ActiveSheet.Cells(34, 3) = oRow("TransitionForumPeople")
 
-                Me.ExcelWorkBook.ActiveSheet.Cells(35, 2) = oRow("AHCAForumUnits")
-                Me.ExcelWorkBook.ActiveSheet.Cells(35, 3) = oRow("AHCAForumPeople")
+                Me.ExcelApp.ActiveSheet.Cells(35, 2) = oRow("AHCAForumUnits")
+                Me.ExcelApp.ActiveSheet.Cells(35, 3) = oRow("AHCAForumPeople")
 
-                Me.ExcelWorkBook.ActiveSheet.Cells(36, 2) = oRow("AutismForumUnits")
-                Me.ExcelWorkBook.ActiveSheet.Cells(36, 3) = oRow("AutismForumPeople")
+                Me.ExcelApp.ActiveSheet.Cells(36, 2) = oRow("AutismForumUnits")
+                Me.ExcelApp.ActiveSheet.Cells(36, 3) = oRow("AutismForumPeople")
 
-                Me.ExcelWorkBook.ActiveSheet.Cells(37, 2) = oRow("OtherFamilyForumUnits")
-                Me.ExcelWorkBook.ActiveSheet.Cells(37, 3) = oRow("OtherFamilyForumPeople")
+                Me.ExcelApp.ActiveSheet.Cells(37, 2) = oRow("OtherFamilyForumUnits")
+                Me.ExcelApp.ActiveSheet.Cells(37, 3) = oRow("OtherFamilyForumPeople")
 
-                Me.ExcelWorkBook.ActiveSheet.Cells(16, 2) = oRow("TrainingUnitsP2P")
-                Me.ExcelWorkBook.ActiveSheet.Cells(16, 3) = oRow("TrainingPeopleP2P")
-                Me.ExcelWorkBook.ActiveSheet.Cells(16, 4) = oRow("TrainingContactsP2P")
+                Me.ExcelApp.ActiveSheet.Cells(16, 2) = oRow("TrainingUnitsP2P")
+                Me.ExcelApp.ActiveSheet.Cells(16, 3) = oRow("TrainingPeopleP2P")
+                Me.ExcelApp.ActiveSheet.Cells(16, 4) = oRow("TrainingContactsP2P")
 
-                Me.ExcelWorkBook.ActiveSheet.Cells(19, 2) = oRow("TrainingHousingUnits")
-                Me.ExcelWorkBook.ActiveSheet.Cells(19, 3) = oRow("TrainingHousingPeople")
+                Me.ExcelApp.ActiveSheet.Cells(19, 2) = oRow("TrainingHousingUnits")
+                Me.ExcelApp.ActiveSheet.Cells(19, 3) = oRow("TrainingHousingPeople")
 
-                Me.ExcelWorkBook.ActiveSheet.Cells(20, 2) = oRow("TrainingUnitsCommunityBuilding")
-                Me.ExcelWorkBook.ActiveSheet.Cells(20, 3) = oRow("TrainingPeopleCommunityBuilding")
+                Me.ExcelApp.ActiveSheet.Cells(20, 2) = oRow("TrainingUnitsCommunityBuilding")
+                Me.ExcelApp.ActiveSheet.Cells(20, 3) = oRow("TrainingPeopleCommunityBuilding")
 
-                Me.ExcelWorkBook.ActiveSheet.Cells(21, 2) = oRow("RecordkeepingHealthcareUnits")
-                Me.ExcelWorkBook.ActiveSheet.Cells(21, 3) = oRow("RecordkeepingHealthcarePeople")
+                Me.ExcelApp.ActiveSheet.Cells(21, 2) = oRow("RecordkeepingHealthcareUnits")
+                Me.ExcelApp.ActiveSheet.Cells(21, 3) = oRow("RecordkeepingHealthcarePeople")
 
 
-                Me.ExcelWorkBook.ActiveSheet.Cells(22, 2) = oRow("RecordkeepingEducationUnits")
-                Me.ExcelWorkBook.ActiveSheet.Cells(22, 3) = oRow("RecordkeepingEducationPeople")
+                Me.ExcelApp.ActiveSheet.Cells(22, 2) = oRow("RecordkeepingEducationUnits")
+                Me.ExcelApp.ActiveSheet.Cells(22, 3) = oRow("RecordkeepingEducationPeople")
 
-                Me.ExcelWorkBook.ActiveSheet.Cells(23, 2) = oRow("LetterwritingUnits")
-                Me.ExcelWorkBook.ActiveSheet.Cells(23, 3) = oRow("LetterwritingPeople")
+                Me.ExcelApp.ActiveSheet.Cells(23, 2) = oRow("LetterwritingUnits")
+                Me.ExcelApp.ActiveSheet.Cells(23, 3) = oRow("LetterwritingPeople")
             Next
 
             ' Screen updating is switched back on under the same test that switched it off.
             ' This happens before the application is made visible, so the user sees the filled
             ' sheet.
-            If (dAccessVersion >= 14D) Then Me.ExcelWorkBook.Screenupdating = True
-            Me.ExcelWorkBook.Visible = True
+            If (dAccessVersion >= 14D) Then Me.ExcelApp.Screenupdating = True
+            Me.ExcelApp.Visible = True
 
         Catch ex As Exception
             Throw ex

@@ -172,11 +172,11 @@ Public Class cParentMatches
             Dim sNewFile As String = CreateTemplateCopy("Parent Matches.xls", Nothing, True)
 
             'Create the Excel Object
-            ExcelWorkBook = CreateObject("Excel.Application")
+            ExcelApp = CreateObject("Excel.Application")
 
             'Add a workbook. 
-            ExcelWorkBook.Workbooks.Open(sNewFile)
-            ExcelWorkBook.Sheets("Summary").Select()
+            ExcelApp.Workbooks.Open(sNewFile)
+            ExcelApp.Sheets("Summary").Select()
 
             'Add the date range and center info
             Dim sDateRange As String
@@ -184,13 +184,13 @@ Public Class cParentMatches
             ' the user chose.
             sDateRange = (m_dThisStartDate & "-" & m_dThisStopDate.AddDays(-1))
 
-            ExcelWorkBook.ActiveSheet.Cells(6, 1) = " "
+            ExcelApp.ActiveSheet.Cells(6, 1) = " "
 
             Dim oSiteProfile As New cSiteProfile(m_oApp.DataClient)
             oSiteProfile.Load()
 
-            ExcelWorkBook.ActiveSheet.Cells(8, 1) = (oSiteProfile.CenterName)
-            ExcelWorkBook.ActiveSheet.Cells(9, 1) = (oSiteProfile.Address)
+            ExcelApp.ActiveSheet.Cells(8, 1) = (oSiteProfile.CenterName)
+            ExcelApp.ActiveSheet.Cells(9, 1) = (oSiteProfile.Address)
             Dim sAddress As String = ""
             ' Comparing a string with Nothing in VB also matches "", so an empty city adds no
             ' comma.
@@ -203,18 +203,18 @@ Public Class cParentMatches
                 ' "12345-6789".
                 If oSiteProfile.Zip9 <> Nothing Then sAddress = sAddress & "-" & oSiteProfile.Zip9
             End If
-            ExcelWorkBook.ActiveSheet.Cells(10, 1) = (sAddress)
+            ExcelApp.ActiveSheet.Cells(10, 1) = (sAddress)
 
-            ExcelWorkBook.ActiveSheet.Cells(16, 1) = ("Created: " & Date.Now.ToString("MMMM d yyyy h:mm tt"))
-            ExcelWorkBook.ActiveSheet.Cells(16, 4) = ("By: " & m_oApp.User.Initials)
-            ExcelWorkBook.ActiveSheet.Cells(16, 6) = ("Software Version: " & m_oApp.DisplayVersion)
+            ExcelApp.ActiveSheet.Cells(16, 1) = ("Created: " & Date.Now.ToString("MMMM d yyyy h:mm tt"))
+            ExcelApp.ActiveSheet.Cells(16, 4) = ("By: " & m_oApp.User.Initials)
+            ExcelApp.ActiveSheet.Cells(16, 6) = ("Software Version: " & m_oApp.DisplayVersion)
             If m_oApp.ServerType = DatabaseType.Access Then
-                ExcelWorkBook.ActiveSheet.Cells(18, 1) = ("Database File: " & m_oApp.AccessPath)
+                ExcelApp.ActiveSheet.Cells(18, 1) = ("Database File: " & m_oApp.AccessPath)
             Else
-                ExcelWorkBook.ActiveSheet.Cells(18, 1) = ("Database: " & m_oApp.SQLServer & ", " & m_oApp.SQLDb)
+                ExcelApp.ActiveSheet.Cells(18, 1) = ("Database: " & m_oApp.SQLServer & ", " & m_oApp.SQLDb)
             End If
 
-            ExcelWorkBook.Sheets("Parent Matches").Select()
+            ExcelApp.Sheets("Parent Matches").Select()
             ' Match rows start at sheet row 5, below the title in row 1 and the date range in row
             ' 2.
             i = 5
@@ -222,27 +222,27 @@ Public Class cParentMatches
             Dim oUser As New cDatabaseUser(m_oApp.DataClient)
             oUser.Load(m_iUserID)
 
-            Dim oSheet As Object = ExcelWorkBook
+            Dim oSheet As Object = ExcelApp
 
-            ExcelWorkBook.ActiveSheet.Cells(1, 1) = "Parent Matches for " & oSiteProfile.CenterName
-            ExcelWorkBook.ActiveSheet.Cells(2, 1) = (sDateRange)
+            ExcelApp.ActiveSheet.Cells(1, 1) = "Parent Matches for " & oSiteProfile.CenterName
+            ExcelApp.ActiveSheet.Cells(2, 1) = (sDateRange)
 
             For Each drMatch As DataRow In m_dsParentMatches.Tables("ParentMatches").Rows
                 For j = 1 To m_dsParentMatches.Tables("ParentMatches").Columns.Count
                     ' Sheet columns are 1-based and DataRow items are 0-based. The order set in
                     ' BuildDataSet (County, Diagnosis, Age, Gender) fills sheet columns 1 to 4.
-                    ExcelWorkBook.ActiveSheet.Cells(i, j) = (drMatch.Item(j - 1))
+                    ExcelApp.ActiveSheet.Cells(i, j) = (drMatch.Item(j - 1))
                 Next
                 i = i + 1
             Next
 
-            ExcelWorkBook.ActiveSheet.Rows("5:4").Select()
-            ExcelWorkBook.Selection.AutoFilter()
+            ExcelApp.ActiveSheet.Rows("5:4").Select()
+            ExcelApp.Selection.AutoFilter()
 
-            ExcelWorkBook.ActiveSheet.Cells(1, 1).Select()
+            ExcelApp.ActiveSheet.Cells(1, 1).Select()
             ' The workbook is left open and visible for the user to use. It is not saved or closed
             ' here.
-            ExcelWorkBook.Visible = True
+            ExcelApp.Visible = True
         Catch ex As Exception
             Throw (ex)
         End Try

@@ -784,10 +784,10 @@ Imports System.IO
 
             Dim sPath As String = CreateTemplateCopy("PeopleReport.xls", , True)
 
-            ' ExcelWorkBook holds the late-bound Excel application object, not a workbook. At the
+            ' ExcelApp holds the late-bound Excel application object, not a workbook. At the
             ' end it is left open and visible for the user instead of being closed.
-            ExcelWorkBook = CreateObject("Excel.Application")
-            ExcelWorkBook.Workbooks.Open(sPath)
+            ExcelApp = CreateObject("Excel.Application")
+            ExcelApp.Workbooks.Open(sPath)
             Dim vAccessVersion As Object = AccessInterop.GetAccessVersionNumber(AccessInterop.GetAccessClassName)
 
             If IsNothing(vAccessVersion) OrElse IsDBNull(vAccessVersion) Then
@@ -803,19 +803,19 @@ Imports System.IO
             ' call at the end uses the same test, so updating is always turned back on whenever it
             ' was turned off.
             If dAccessVersion >= 14 Then
-                ExcelWorkBook.Screenupdating = False
+                ExcelApp.Screenupdating = False
             End If
 
-            ExcelWorkBook.Sheets("Summary").Select()
+            ExcelApp.Sheets("Summary").Select()
 
             ' AddDays(-1) undoes the extra day added in the constructor, so the printed period
             ' ends on the StopDate the user chose.
-            ExcelWorkBook.ActiveSheet.Cells(6, 1) = "Report Period: " & m_dThisStartDate.ToString("MMMM d yyyy") & " to " & m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy")
+            ExcelApp.ActiveSheet.Cells(6, 1) = "Report Period: " & m_dThisStartDate.ToString("MMMM d yyyy") & " to " & m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy")
 
             Dim oSiteProfile As New cSiteProfile(m_oApp.DataClient)
             oSiteProfile.Load()
-            ExcelWorkBook.ActiveSheet.Cells(8, 1) = oSiteProfile.CenterName
-            ExcelWorkBook.ActiveSheet.Cells(9, 1) = oSiteProfile.Address
+            ExcelApp.ActiveSheet.Cells(8, 1) = oSiteProfile.CenterName
+            ExcelApp.ActiveSheet.Cells(9, 1) = oSiteProfile.Address
             Dim sCSZ As String = ""
             If oSiteProfile.City <> Nothing Then sCSZ = oSiteProfile.City.Trim
             If sCSZ.Length > 0 Then sCSZ &= ", "
@@ -826,7 +826,7 @@ Imports System.IO
                 sCSZ = sCSZ & " " & oSiteProfile.ZipCode.Trim
                 If oSiteProfile.Zip9 <> Nothing Then sCSZ = sCSZ & "-" & oSiteProfile.Zip9
             End If
-            ExcelWorkBook.ActiveSheet.Cells(10, 1) = sCSZ
+            ExcelApp.ActiveSheet.Cells(10, 1) = sCSZ
 
             sCSZ = "Criteria: "
             If m_iGrantID = 0 Then
@@ -835,22 +835,22 @@ Imports System.IO
                 sCSZ &= """" & cGrantCode.GetGrantNames(Me.m_oApp.DataClient, CStr(Me.m_iGrantID)) & """"
             End If
 
-            ExcelWorkBook.ActiveSheet.Cells(13, 1) = sCSZ & " Consumers"
+            ExcelApp.ActiveSheet.Cells(13, 1) = sCSZ & " Consumers"
 
-            ExcelWorkBook.ActiveSheet.Cells(16, 1) = "Created: " & DateTime.Now.ToString("MMMM d yyyy h:mm tt")
-            ExcelWorkBook.ActiveSheet.Cells(16, 4) = "By: " & Me.m_oApp.User.Initials
-            ExcelWorkBook.ActiveSheet.Cells(16, 6) = "Software Version: " & m_oApp.DisplayVersion
+            ExcelApp.ActiveSheet.Cells(16, 1) = "Created: " & DateTime.Now.ToString("MMMM d yyyy h:mm tt")
+            ExcelApp.ActiveSheet.Cells(16, 4) = "By: " & Me.m_oApp.User.Initials
+            ExcelApp.ActiveSheet.Cells(16, 6) = "Software Version: " & m_oApp.DisplayVersion
 
             If Me.m_oApp.ServerType = DatabaseType.Access Then
-                ExcelWorkBook.ActiveSheet.Cells(18, 1) = "Database File: " & Me.m_oApp.AccessPath
+                ExcelApp.ActiveSheet.Cells(18, 1) = "Database File: " & Me.m_oApp.AccessPath
             Else
-                ExcelWorkBook.ActiveSheet.Cells(18, 1) = "Database: " & Me.m_oApp.SQLServer & ", " & Me.m_oApp.SQLDb
+                ExcelApp.ActiveSheet.Cells(18, 1) = "Database: " & Me.m_oApp.SQLServer & ", " & Me.m_oApp.SQLDb
             End If
 
             ' Row 2 of the template holds the headers and gets the AutoFilter below. Data rows
             ' start at row 3.
             iRow = 3
-            ExcelWorkBook.Sheets("Demographics").Select()
+            ExcelApp.Sheets("Demographics").Select()
 
             'Data starts at row 3
             For Each dr As DataRow In m_dsPeople.Tables("Detail").Rows
@@ -860,7 +860,7 @@ Imports System.IO
 
                     ' Cells are written one at a time by index, so iCol 1 is Detail column 0,
                     ' DBID.
-                    ExcelWorkBook.ActiveSheet.Cells(iRow, iCol) = dr(iCol - 1)
+                    ExcelApp.ActiveSheet.Cells(iRow, iCol) = dr(iCol - 1)
 
                 Next
                 iRow += 1
@@ -872,18 +872,18 @@ Imports System.IO
             If Me.m_oApp.State <> Constants.States.California Then
                 ' -4159 is the Excel xlToLeft constant, so the columns to the right close the gap.
                 Const xlToLeft As Integer = -4159
-                ExcelWorkBook.ActiveSheet.Columns(CONST_ATColumns).Delete(Shift:=xlToLeft)
+                ExcelApp.ActiveSheet.Columns(CONST_ATColumns).Delete(Shift:=xlToLeft)
             End If
 
-            ExcelWorkBook.ActiveSheet.Rows("2:2").Select()
-            ExcelWorkBook.Selection.AutoFilter()
+            ExcelApp.ActiveSheet.Rows("2:2").Select()
+            ExcelApp.Selection.AutoFilter()
 
             ' Clean up and show
-            ExcelWorkBook.ActiveSheet.Cells(1, 1).Select()
+            ExcelApp.ActiveSheet.Cells(1, 1).Select()
             If dAccessVersion >= 14 Then
-                ExcelWorkBook.Screenupdating = True
+                ExcelApp.Screenupdating = True
             End If
-            ExcelWorkBook.Visible = True
+            ExcelApp.Visible = True
 
             RaiseEventStatusBarInitProgress(0)
         Catch ex As Exception

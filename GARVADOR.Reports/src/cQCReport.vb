@@ -136,8 +136,8 @@ Public Sub ExcelDump()
             ' The workbook is filled on a copy, so the template itself stays unchanged.
             _sCurrentFile = CreateTemplateCopy("QCReport.xls", Nothing, True)
 
-            ExcelWorkBook = CreateObject("Excel.Application")
-            ExcelWorkBook.Workbooks.Open(_sCurrentFile)
+            ExcelApp = CreateObject("Excel.Application")
+            ExcelApp.Workbooks.Open(_sCurrentFile)
 
             '***************************************************************************
             'The following code checks the installed version of Access or Office. 
@@ -151,17 +151,17 @@ Public Sub ExcelDump()
 
             If _dAccessVersion >= 14 Then
                 ' this deactivates the screen rendering while building a workbook which ends in a failure in previous versions
-                ExcelWorkBook.Screenupdating = False
+                ExcelApp.Screenupdating = False
             End If
 
-            ExcelWorkBook.Sheets("Summary").Select()
-            ExcelWorkBook.ActiveSheet.Cells(6, 1) = " "
+            ExcelApp.Sheets("Summary").Select()
+            ExcelApp.ActiveSheet.Cells(6, 1) = " "
             _dcDataClient = m_oApp.DataClient
             _oSite = New cSiteProfile(_dcDataClient)
             _oSite.Load()
 
-            ExcelWorkBook.ActiveSheet.Cells(8, 1) = _oSite.CenterName
-            ExcelWorkBook.ActiveSheet.Cells(9, 1) = _oSite.Address
+            ExcelApp.ActiveSheet.Cells(8, 1) = _oSite.CenterName
+            ExcelApp.ActiveSheet.Cells(9, 1) = _oSite.Address
             ' A Nothing City or ZipCode compares equal to vbNullString in VB, so it is skipped.
             ' Example: City "Springfield ", state "IL", ZipCode "62701", Zip9 "1234" gives
             ' "Springfield, IL 62701-1234". Zip9 is used only when ZipCode is set.
@@ -175,24 +175,24 @@ Public Sub ExcelDump()
                 _sTemp &= " " & _oSite.ZipCode.Trim
                 If _oSite.Zip9 <> vbNullString Then _sTemp &= "-" & _oSite.Zip9
             End If
-            ExcelWorkBook.ActiveSheet.Cells(10, 1) = _sTemp
-            ExcelWorkBook.ActiveSheet.Cells(16, 1) = "Created: " & Date.Now().ToString("MMMM d yyyy h:mm tt")
-            ExcelWorkBook.ActiveSheet.Cells(16, 4) = "By: " & m_oApp.User.Initials
-            ExcelWorkBook.ActiveSheet.Cells(16, 6) = "Software Version: " & m_oApp.DisplayVersion
+            ExcelApp.ActiveSheet.Cells(10, 1) = _sTemp
+            ExcelApp.ActiveSheet.Cells(16, 1) = "Created: " & Date.Now().ToString("MMMM d yyyy h:mm tt")
+            ExcelApp.ActiveSheet.Cells(16, 4) = "By: " & m_oApp.User.Initials
+            ExcelApp.ActiveSheet.Cells(16, 6) = "Software Version: " & m_oApp.DisplayVersion
             If m_oApp.ServerType = DatabaseType.Access Then
-                ExcelWorkBook.ActiveSheet.Cells(18, 1) = "Database File: " & m_oApp.AccessPath
+                ExcelApp.ActiveSheet.Cells(18, 1) = "Database File: " & m_oApp.AccessPath
             Else
-                ExcelWorkBook.ActiveSheet.Cells(18, 1) = "Database: " & m_oApp.SQLServer & ", " & m_oApp.SQLDb
+                ExcelApp.ActiveSheet.Cells(18, 1) = "Database: " & m_oApp.SQLServer & ", " & m_oApp.SQLDb
             End If
 
             ' Rows 1 and 2 of this sheet are left to the template.
             _iRows = 3 'first row of data
-            ExcelWorkBook.Sheets("Consumer History Errors").Select()
+            ExcelApp.Sheets("Consumer History Errors").Select()
             For Each _rowReportLine In m_dsQCReport.Tables("ConsumerHistoryErrors").Rows
                 _iCount = m_dsQCReport.Tables("ConsumerHistoryErrors").Columns.Count
                 ' Excel cells are 1-based and DataRow items are 0-based, hence the -1.
                 For _ilCounter = 1 To _iCount
-                    ExcelWorkBook.ActiveSheet.Cells(_iRows, _ilCounter) = _rowReportLine.Item(_ilCounter - 1)
+                    ExcelApp.ActiveSheet.Cells(_iRows, _ilCounter) = _rowReportLine.Item(_ilCounter - 1)
                 Next
                 _iRows += 1
                 RaiseEventStatusBarIncreaseProgress()
@@ -200,10 +200,10 @@ Public Sub ExcelDump()
 
             ' this reavivates the screen after closing the workbook in previous version to handle the Access\Excel Bug
             If _dAccessVersion >= 14 Then
-                ExcelWorkBook.Screenupdating = True
+                ExcelApp.Screenupdating = True
             End If
             ' Excel is left running and visible for the user. Nothing here saves or closes it.
-            ExcelWorkBook.Visible = True
+            ExcelApp.Visible = True
 
         Catch ex As Exception
             Throw ex

@@ -20,11 +20,11 @@ Public MustInherit Class cReportBase
     Protected m_sReportFileName As String = String.Empty
 
     ''' <summary>
-    ''' Holds a COM reference to Excel's WorkBook object (as an Object) if GetExcelWorkBook() has been called, 
+    ''' Holds a COM reference to Excel's Application object (as an Object) once a report has created it, 
     ''' otherwise it is Nothing 
     ''' </summary>
     ''' <remarks></remarks>
-    Protected ExcelWorkBook
+    Protected ExcelApp
 
     ''' <summary>
     ''' Holds a COM reference to Word's Application object (as an Object) if GetWordApp() has been called, 
@@ -264,7 +264,7 @@ Public MustInherit Class cReportBase
                 Dim appName As String = "the Office Application"
                 If WordApp IsNot Nothing Then appName = "Microsoft Word"
                 ' When both Word and Excel are set, Excel's name is used in the message.
-                If ExcelWorkBook IsNot Nothing Then appName = "Microsoft Excel"
+                If ExcelApp IsNot Nothing Then appName = "Microsoft Excel"
                 RaiseEventReportFinished(New ReportFinishedEventArgs(True, False, _
                 New Exception("An error occurred when trying to bring " & appName & " to the front." _
                 & Environment.NewLine & "If " & appName & " didn't open, you may need to restart your computer." _
@@ -502,8 +502,8 @@ Public MustInherit Class cReportBase
         If WordApp IsNot Nothing Then
             OfficeAutomation.BringToFront(WordApp)
         Else
-            If ExcelWorkBook IsNot Nothing Then
-                OfficeAutomation.BringToFront(ExcelWorkBook)
+            If ExcelApp IsNot Nothing Then
+                OfficeAutomation.BringToFront(ExcelApp)
             End If
         End If
     End Sub
@@ -513,7 +513,7 @@ Public MustInherit Class cReportBase
     ''' </summary>
     ''' <remarks></remarks>
     Protected Sub CleanupCOM(ByVal killOfficeApps As Boolean)
-        If ExcelWorkBook IsNot Nothing Then OfficeAutomation.CleanupExcel(Nothing, ExcelWorkBook, Nothing, killOfficeApps)
+        If ExcelApp IsNot Nothing Then OfficeAutomation.CleanupExcel(Nothing, ExcelApp, Nothing, killOfficeApps)
         If WordApp IsNot Nothing Then OfficeAutomation.CleanupWord(WordApp, killOfficeApps)
     End Sub
 

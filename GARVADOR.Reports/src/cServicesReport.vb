@@ -44,14 +44,14 @@ Public Class cServicesReport
         'Add steps in progress bar for services
         Call RaiseEventStatusBarInitProgress(colServices.Count)
 
-        ExcelWorkBook = CreateObject("Excel.Application")
+        ExcelApp = CreateObject("Excel.Application")
         Dim strFileName As String, intRow As Integer, intColumn As Integer, hlKeyValuePair As Hashtable
         strFileName = CreateTemplateCopy("Services.xls", Nothing, True)
 
         'Open Excel
-        ExcelWorkBook.Workbooks.Open(strFileName)
+        ExcelApp.Workbooks.Open(strFileName)
 
-        ExcelWorkBook.Sheets("Services").Select()
+        ExcelApp.Sheets("Services").Select()
 
         ' Service headings go in row 2. Columns 1 to 3 hold staff, client last name and client
         ' first name.
@@ -60,7 +60,7 @@ Public Class cServicesReport
         hlKeyValuePair = New Hashtable
 
         For Each oService As cService In colServices
-            ExcelWorkBook.ActiveSheet.Cells(intRow, intColumn) = oService.Service
+            ExcelApp.ActiveSheet.Cells(intRow, intColumn) = oService.Service
             ' Hashtable.Add throws on a duplicate key, so each ServiceID must appear only once in
             ' the collection.
             hlKeyValuePair.Add(oService.ServiceID, intColumn)
@@ -87,9 +87,9 @@ Public Class cServicesReport
 
         For i = 0 To dv.Count - 1
             Dim dr As DataRowView = dv(i)
-            ExcelWorkBook.ActiveSheet.Cells(intRow, 1) = dr.Item("UserLast") & ", " & dr.Item("UserFirst")
-            ExcelWorkBook.ActiveSheet.Cells(intRow, 2) = dr.Item("ConsumerLast")
-            ExcelWorkBook.ActiveSheet.Cells(intRow, 3) = dr.Item("ConsumerFirst")
+            ExcelApp.ActiveSheet.Cells(intRow, 1) = dr.Item("UserLast") & ", " & dr.Item("UserFirst")
+            ExcelApp.ActiveSheet.Cells(intRow, 2) = dr.Item("ConsumerLast")
+            ExcelApp.ActiveSheet.Cells(intRow, 3) = dr.Item("ConsumerFirst")
 
             For Each oService As cService In colServices
                 If hlKeyValuePair.Contains(oService.ServiceID) Then
@@ -110,7 +110,7 @@ Public Class cServicesReport
                         hlTotals.Add(oService.ServiceID, intCount)
                     End If
 
-                    ExcelWorkBook.ActiveSheet.Cells(intRow, intColumn) = IIf(intCount > 0, "X", "")
+                    ExcelApp.ActiveSheet.Cells(intRow, intColumn) = IIf(intCount > 0, "X", "")
                 End If
             Next
 
@@ -120,20 +120,20 @@ Public Class cServicesReport
         Next
 
         ' After the loop, intRow is one past the last data row, so the totals go there.
-        ExcelWorkBook.ActiveSheet.Cells(intRow, 1) = "Total"
+        ExcelApp.ActiveSheet.Cells(intRow, 1) = "Total"
 
         For Each oService As cService In colServices
             If hlKeyValuePair.Contains(oService.ServiceID) Then
                 intColumn = CType(hlKeyValuePair.Item(oService.ServiceID), Integer)
 
-                ExcelWorkBook.ActiveSheet.Columns(intColumn).ColumnWidth = 4.0F
+                ExcelApp.ActiveSheet.Columns(intColumn).ColumnWidth = 4.0F
                 ' -4108 is the Excel centre alignment.
-                ExcelWorkBook.ActiveSheet.Columns(intColumn).HorizontalAlignment = -4108
+                ExcelApp.ActiveSheet.Columns(intColumn).HorizontalAlignment = -4108
 
                 Dim intCount As Integer = 0
                 If hlTotals.Contains(oService.ServiceID) Then intCount = CInt(hlTotals(oService.ServiceID))
 
-                ExcelWorkBook.ActiveSheet.Cells(intRow, intColumn) = intCount.ToString
+                ExcelApp.ActiveSheet.Cells(intRow, intColumn) = intCount.ToString
             End If
         Next
 
@@ -142,37 +142,37 @@ Public Class cServicesReport
         dtData.Dispose()
 
         ' Wrapping lets long service names fit the narrow width-4 columns.
-        ExcelWorkBook.ActiveSheet.Rows(2).WrapText = True
+        ExcelApp.ActiveSheet.Rows(2).WrapText = True
 
-        ExcelWorkBook.ActiveSheet.Rows(intRow).Font.Bold = True
+        ExcelApp.ActiveSheet.Rows(intRow).Font.Bold = True
 
-        Dim xlCells As Object = ExcelWorkBook.ActiveSheet.Range("A2", )
+        Dim xlCells As Object = ExcelApp.ActiveSheet.Range("A2", )
         ' This covers the header row and the data rows but leaves out the totals row at intRow.
         ' For example, 4 data rows give intRow 7, and 5 services make A2 resized to 5 rows by 8
         ' columns, which is A2:H6.
         xlCells = xlCells.Resize(intRow - 2, hlKeyValuePair.Count + 3)
         AddBorderToCellRange(xlCells)
 
-        xlCells = ExcelWorkBook.ActiveSheet.Range("A2", )
+        xlCells = ExcelApp.ActiveSheet.Range("A2", )
         xlCells = xlCells.Resize(1, hlKeyValuePair.Count + 3)
 
         xlCells.Interior.ColorIndex = 15
 
-        xlCells = ExcelWorkBook.ActiveSheet.Range("B1", )
+        xlCells = ExcelApp.ActiveSheet.Range("B1", )
         ' This spans from B1 to the last service column. With 5 services, 7 columns gives B1:H1.
         xlCells = xlCells.Resize(1, hlKeyValuePair.Count + 2)
 
         xlCells.MergeCells = True
 
-        ExcelWorkBook.ActiveSheet.Columns("A:A").EntireColumn.AutoFit()
+        ExcelApp.ActiveSheet.Columns("A:A").EntireColumn.AutoFit()
         ' -4131 is the Excel left alignment.
-        ExcelWorkBook.ActiveSheet.Columns("A:A").HorizontalAlignment = -4131
+        ExcelApp.ActiveSheet.Columns("A:A").HorizontalAlignment = -4131
 
-        ExcelWorkBook.ActiveSheet.Columns("B:B").EntireColumn.AutoFit()
-        ExcelWorkBook.ActiveSheet.Columns("B:B").HorizontalAlignment = -4131
+        ExcelApp.ActiveSheet.Columns("B:B").EntireColumn.AutoFit()
+        ExcelApp.ActiveSheet.Columns("B:B").HorizontalAlignment = -4131
 
-        ExcelWorkBook.ActiveSheet.Columns("C:C").EntireColumn.AutoFit()
-        ExcelWorkBook.ActiveSheet.Columns("C:C").HorizontalAlignment = -4131
+        ExcelApp.ActiveSheet.Columns("C:C").EntireColumn.AutoFit()
+        ExcelApp.ActiveSheet.Columns("C:C").HorizontalAlignment = -4131
 
         'Hide the status bar progress bar
         RaiseEventStatusBarInitProgress(0)
@@ -180,7 +180,7 @@ Public Class cServicesReport
         Call RaiseEventReportStatusMessage("Services Report Finished")
 
         'Open it for the user
-        ExcelWorkBook.Visible = True
+        ExcelApp.Visible = True
 
     End Sub
 

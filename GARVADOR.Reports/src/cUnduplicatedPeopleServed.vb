@@ -53,9 +53,9 @@ Public Class cUnduplicatedPeopleServed
         Next
 
         RaiseEventStatusBarText("Creating Report")
-        ExcelWorkBook = CreateObject("Excel.Application")
-        ExcelWorkBook.Workbooks.Add()
-        Dim sheet As Object = ExcelWorkBook.ActiveSheet
+        ExcelApp = CreateObject("Excel.Application")
+        ExcelApp.Workbooks.Add()
+        Dim sheet As Object = ExcelApp.ActiveSheet
         sheet.Cells(1, 1) = "Unduplicated People Served " & m_dThisStartDate.ToShortDateString() & " - " & m_dThisStopDate.AddDays(-1).ToShortDateString()
         For c As Integer = 0 To headings.Length - 1
             sheet.Cells(2, c + 1) = headings(c)
@@ -72,9 +72,9 @@ Public Class cUnduplicatedPeopleServed
         ' The workbook is saved in the temp folder, as the other reports' template copies are.
         Dim fileName As String = Path.Combine(Path.GetTempPath(), "Unduplicated People Served.xlsx")
         If File.Exists(fileName) Then File.Delete(fileName)
-        ExcelWorkBook.ActiveWorkbook.SaveAs(fileName)
+        ExcelApp.ActiveWorkbook.SaveAs(fileName)
         m_sReportFileName = fileName
-        ExcelWorkBook.Visible = True
+        ExcelApp.Visible = True
     End Sub
 
 End Class

@@ -211,9 +211,9 @@ Public Class cWorkLogReport
             ' by this run.
             sNewFileName = CreateTemplateCopy("WorkLogReport.xls", Nothing, True)
 
-            ExcelWorkBook = CreateObject("Excel.Application")
+            ExcelApp = CreateObject("Excel.Application")
 
-            ExcelWorkBook.Workbooks.Open(sNewFileName)
+            ExcelApp.Workbooks.Open(sNewFileName)
 
             'If Access version is 14 or greater turn off screenupdating for a runtime boost
             objAccessVersion = AccessInterop.GetAccessVersionNumber(AccessInterop.GetAccessClassName())
@@ -223,15 +223,15 @@ Public Class cWorkLogReport
             ' A non-numeric version leaves dAccessVersion at 0, with the same effect as a
             ' missing one.
             If IsNumeric(objAccessVersion) Then dAccessVersion = CType(objAccessVersion, Decimal)
-            If dAccessVersion >= 14 Then ExcelWorkBook.Screenupdating = False
-            ExcelWorkBook.Sheets("Summary").Select()
-            ExcelWorkBook.ActiveSheet.Cells(6, 1) = "Report Period: " &
+            If dAccessVersion >= 14 Then ExcelApp.Screenupdating = False
+            ExcelApp.Sheets("Summary").Select()
+            ExcelApp.ActiveSheet.Cells(6, 1) = "Report Period: " &
                 m_dThisStartDate.ToString("MMMM d yyyy") & " to " & m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy")
 
             clsSite = New GARVADOR.Core.cSiteProfile(m_oApp.DataClient)
             clsSite.Load()
-            ExcelWorkBook.ActiveSheet.Cells(8, 1) = clsSite.CenterName
-            ExcelWorkBook.ActiveSheet.Cells(9, 1) = clsSite.Address
+            ExcelApp.ActiveSheet.Cells(8, 1) = clsSite.CenterName
+            ExcelApp.ActiveSheet.Cells(9, 1) = clsSite.Address
 
             Dim sState As String = ""
             ' In Visual Basic, comparing a string with Nothing treats Nothing as empty, so
@@ -256,54 +256,54 @@ Public Class cWorkLogReport
                     sState &= "-" & clsSite.Zip9
                 End If
             End If
-            ExcelWorkBook.ActiveSheet.Cells(10, 1) = sState
+            ExcelApp.ActiveSheet.Cells(10, 1) = sState
 
-            ExcelWorkBook.ActiveSheet.Cells(16, 1) = "Created: " & DateTime.Now.ToString("MMMM d yyyy h:mm tt")
-            ExcelWorkBook.ActiveSheet.Cells(16, 4) = "By: " & m_oApp.User.Initials
-            ExcelWorkBook.ActiveSheet.Cells(16, 6) = "Software Version: " & m_oApp.DisplayVersion
+            ExcelApp.ActiveSheet.Cells(16, 1) = "Created: " & DateTime.Now.ToString("MMMM d yyyy h:mm tt")
+            ExcelApp.ActiveSheet.Cells(16, 4) = "By: " & m_oApp.User.Initials
+            ExcelApp.ActiveSheet.Cells(16, 6) = "Software Version: " & m_oApp.DisplayVersion
             If m_oApp.ServerType = GARVADOR.Core.DatabaseType.Access Then
-                ExcelWorkBook.ActiveSheet.Cells(18, 1) = "Database File: " & m_oApp.AccessPath
+                ExcelApp.ActiveSheet.Cells(18, 1) = "Database File: " & m_oApp.AccessPath
             Else
-                ExcelWorkBook.ActiveSheet.Cells(18, 1) = "Database: " & m_oApp.SQLServer & ", " & m_oApp.SQLDb
+                ExcelApp.ActiveSheet.Cells(18, 1) = "Database: " & m_oApp.SQLServer & ", " & m_oApp.SQLDb
             End If
 
             'This block to Load the WorkLogData
 
             IRow = 3
-            ExcelWorkBook.Sheets("WorkLog").Select()
+            ExcelApp.Sheets("WorkLog").Select()
             If m_bIsP2P Then    'This is a Pick2Priority Report so go the extra mile
                 ' Columns 10 to 12 hold the fields that differ in P2P queries, so only their
                 ' template headers are overwritten here.
-                ExcelWorkBook.activesheet.cells(2, 10) = "Activity"
-                ExcelWorkBook.activesheet.cells(2, 11) = "Work Log Activity Type"
-                ExcelWorkBook.activesheet.cells(2, 12) = "Underserved"
+                ExcelApp.activesheet.cells(2, 10) = "Activity"
+                ExcelApp.activesheet.cells(2, 11) = "Work Log Activity Type"
+                ExcelApp.activesheet.cells(2, 12) = "Underserved"
             End If
             For Each oRow In m_dsWorkLogReport.Tables("WorkLogReport").Rows
                 For ICol = 1 To m_dsWorkLogReport.Tables("WorkLogReport").Columns.Count
                     ' DataRow columns start at 0 and Excel columns at 1, hence ICol - 1.
                     ' Values land by SELECT position, so the column order of every query must
                     ' match the template headers on row 2.
-                    ExcelWorkBook.ActiveSheet.Cells(IRow, ICol) = oRow(ICol - 1)
+                    ExcelApp.ActiveSheet.Cells(IRow, ICol) = oRow(ICol - 1)
                 Next
                 IRow += 1
                 RaiseEventStatusBarIncreaseProgress()
             Next oRow
-            ExcelWorkBook.ActiveSheet.Rows("2:2").Select()
+            ExcelApp.ActiveSheet.Rows("2:2").Select()
             ' AutoFilter is applied after the rows are written, so the filter covers every
             ' data row.
-            ExcelWorkBook.Selection.AutoFilter()
+            ExcelApp.Selection.AutoFilter()
             ' Columns 5 to 7 hold Notes, Organization and Community Activity, the longest
             ' free-text fields.
-            ExcelWorkBook.ActiveSheet.Columns(5).WrapText = True
-            ExcelWorkBook.ActiveSheet.Columns(6).WrapText = True
-            ExcelWorkBook.ActiveSheet.Columns(7).WrapText = True
-            ExcelWorkBook.ActiveSheet.Cells(1, 1).Select()
+            ExcelApp.ActiveSheet.Columns(5).WrapText = True
+            ExcelApp.ActiveSheet.Columns(6).WrapText = True
+            ExcelApp.ActiveSheet.Columns(7).WrapText = True
+            ExcelApp.ActiveSheet.Cells(1, 1).Select()
 
             'If Access version is 14 or greater screenupdating was turned off for a runtime boost - turning back on here
-            If dAccessVersion >= 14 Then ExcelWorkBook.Screenupdating = True
+            If dAccessVersion >= 14 Then ExcelApp.Screenupdating = True
             ' The workbook is not saved or closed here. Excel is shown with the filled copy
             ' open for the user.
-            ExcelWorkBook.Visible = True
+            ExcelApp.Visible = True
 
         Catch ex As Exception
             Throw ex

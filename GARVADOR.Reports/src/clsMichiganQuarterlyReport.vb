@@ -182,8 +182,8 @@ Public Class clsMichiganQuarterlyReport
         Try
             Dim strTempPath As String = CreateTemplateCopy("Michigan Quarterly Report Form.xlsx", Nothing, True)
             Dim strReportTitle As String
-            ExcelWorkBook = CreateObject("Excel.Application")
-            ExcelWorkBook.Workbooks.Open(strTempPath)
+            ExcelApp = CreateObject("Excel.Application")
+            ExcelApp.Workbooks.Open(strTempPath)
             Dim oVersionNum As Object
             Dim oVersion As Decimal
             ' The version check controls only whether screen updating is switched off during
@@ -197,11 +197,11 @@ Public Class clsMichiganQuarterlyReport
                 oVersion = CDec(oVersionNum)
             End If
 
-            If oVersion >= 14 Then ExcelWorkBook.Screenupdating = False
+            If oVersion >= 14 Then ExcelApp.Screenupdating = False
 
             ' The cell coordinates below are fixed positions in the template's Sheet1. Columns
             ' 8 to 11 hold quarters 1 to 4, and each row is one service line.
-            ExcelWorkBook.Sheets("Sheet1").Select()
+            ExcelApp.Sheets("Sheet1").Select()
             strReportTitle = "DHHS-MRS-CIL Quarterly Report Form "
             If m_oApp.State = Constants.States.Ohio Then strReportTitle = "Ohio SPIL Report "
 
@@ -219,10 +219,10 @@ Public Class clsMichiganQuarterlyReport
             ' the stored value is exclusive.
             strReportTitle += " Quarter: " & Format(m_dReportStartDate, "MMMM d, yyyy") & " through " & Format(m_dReportStopDate.AddDays(-1), "MMMM d, yyyy")
 
-            ExcelWorkBook.ActiveSheet.Cells(1, 1) = strReportTitle
+            ExcelApp.ActiveSheet.Cells(1, 1) = strReportTitle
             Dim oUser As cDatabaseUser = New cDatabaseUser(m_oApp.DataClient)
             oUser.Load(m_iUserID)
-            With ExcelWorkBook
+            With ExcelApp
                 .ActiveSheet.Cells(2, 6) = m_oApp.DataClient.ExecuteScalar("SELECT CenterName FROM [Site Profile]")
                 ' iRowCount stays 0, because the table only ever holds one row.
                 .ActiveSheet.Cells(12, 8) = m_dsData.Tables("MIQTRDATA").Rows(iRowCount).Item("PeerRelationshipsQtr1")
@@ -272,11 +272,11 @@ Public Class clsMichiganQuarterlyReport
             End With
             ' Screen updating is restored under the same version test that turned it off.
             If oVersion >= 14 Then
-                ExcelWorkBook.Screenupdating = True
+                ExcelApp.Screenupdating = True
             End If
             ' The workbook is left open and visible for the user, and nothing here saves or
             ' closes it.
-            ExcelWorkBook.Visible = True
+            ExcelApp.Visible = True
         Catch ex As Exception
             Throw ex
         End Try

@@ -212,9 +212,9 @@ Public Class clsSDHIVServiceReport
             template = Me.CreateTemplateCopy("SD HIV Related Services.xlsx", , True)
 
 
-            Me.ExcelWorkBook = CreateObject("Excel.Application")
+            Me.ExcelApp = CreateObject("Excel.Application")
 
-            Me.ExcelWorkBook.Workbooks.Open(template)
+            Me.ExcelApp.Workbooks.Open(template)
             vAppVersion = AccessInterop.GetAccessVersionNumber(AccessInterop.GetAccessClassName)
 
             ' If the version cannot be read, nApp stays 0 and screen updating is left unchanged.
@@ -223,44 +223,44 @@ Public Class clsSDHIVServiceReport
 
 
             If nApp >= 14 Then
-                Me.ExcelWorkBook.Screenupdating = False
+                Me.ExcelApp.Screenupdating = False
             End If
 
-            Me.ExcelWorkBook.Sheets("MPR Data").Select()
+            Me.ExcelApp.Sheets("MPR Data").Select()
 
             Dim nTBYear As String = CStr(m_dThisStartDate) & "-" & CStr(m_dThisStopDate.AddDays(-1))
 
 
             'report start and end date
-            Me.ExcelWorkBook.ActiveSheet.Cells(4, 11) = m_dThisStartDate.ToString("MM/d/yyyy") & " to " & _
+            Me.ExcelApp.ActiveSheet.Cells(4, 11) = m_dThisStartDate.ToString("MM/d/yyyy") & " to " & _
                 m_dThisStopDate.AddDays(-1).ToString("MM/d/yyyy")
             ' Writes the number of the last month in the report period, taken from the inclusive
             ' stop date.
-            Me.ExcelWorkBook.ActiveSheet.Cells(7, 10) = m_dThisStopDate.AddDays(-1).Month
+            Me.ExcelApp.ActiveSheet.Cells(7, 10) = m_dThisStopDate.AddDays(-1).Month
 
             For Each dRow As DataRow In m_dsData.Tables("SpreadsheetData").Rows
                 ' The Row value picks the worksheet row. March through February fill columns 3
                 ' through 14 in order.
-                Me.ExcelWorkBook.ActiveSheet.Cells(dRow.Item("Row"), 3) = dRow.Item("Mar")
-                Me.ExcelWorkBook.ActiveSheet.Cells(dRow.Item("Row"), 4) = dRow.Item("Apr")
-                Me.ExcelWorkBook.ActiveSheet.Cells(dRow.Item("Row"), 5) = dRow.Item("May")
-                Me.ExcelWorkBook.ActiveSheet.Cells(dRow.Item("Row"), 6) = dRow.Item("Jun")
-                Me.ExcelWorkBook.ActiveSheet.Cells(dRow.Item("Row"), 7) = dRow.Item("Jul")
-                Me.ExcelWorkBook.ActiveSheet.Cells(dRow.Item("Row"), 8) = dRow.Item("Aug")
-                Me.ExcelWorkBook.ActiveSheet.Cells(dRow.Item("Row"), 9) = dRow.Item("Sep")
-                Me.ExcelWorkBook.ActiveSheet.Cells(dRow.Item("Row"), 10) = dRow.Item("Oct")
-                Me.ExcelWorkBook.ActiveSheet.Cells(dRow.Item("Row"), 11) = dRow.Item("Nov")
-                Me.ExcelWorkBook.ActiveSheet.Cells(dRow.Item("Row"), 12) = dRow.Item("Dec")
-                Me.ExcelWorkBook.ActiveSheet.Cells(dRow.Item("Row"), 13) = dRow.Item("Jan")
-                Me.ExcelWorkBook.ActiveSheet.Cells(dRow.Item("Row"), 14) = dRow.Item("Feb")
+                Me.ExcelApp.ActiveSheet.Cells(dRow.Item("Row"), 3) = dRow.Item("Mar")
+                Me.ExcelApp.ActiveSheet.Cells(dRow.Item("Row"), 4) = dRow.Item("Apr")
+                Me.ExcelApp.ActiveSheet.Cells(dRow.Item("Row"), 5) = dRow.Item("May")
+                Me.ExcelApp.ActiveSheet.Cells(dRow.Item("Row"), 6) = dRow.Item("Jun")
+                Me.ExcelApp.ActiveSheet.Cells(dRow.Item("Row"), 7) = dRow.Item("Jul")
+                Me.ExcelApp.ActiveSheet.Cells(dRow.Item("Row"), 8) = dRow.Item("Aug")
+                Me.ExcelApp.ActiveSheet.Cells(dRow.Item("Row"), 9) = dRow.Item("Sep")
+                Me.ExcelApp.ActiveSheet.Cells(dRow.Item("Row"), 10) = dRow.Item("Oct")
+                Me.ExcelApp.ActiveSheet.Cells(dRow.Item("Row"), 11) = dRow.Item("Nov")
+                Me.ExcelApp.ActiveSheet.Cells(dRow.Item("Row"), 12) = dRow.Item("Dec")
+                Me.ExcelApp.ActiveSheet.Cells(dRow.Item("Row"), 13) = dRow.Item("Jan")
+                Me.ExcelApp.ActiveSheet.Cells(dRow.Item("Row"), 14) = dRow.Item("Feb")
             Next
 
             If nApp >= 14 Then
-                Me.ExcelWorkBook.Screenupdating = True
+                Me.ExcelApp.Screenupdating = True
             End If
 
             ' The workbook is left open and visible for the user instead of being saved or closed.
-            Me.ExcelWorkBook.Visible = True
+            Me.ExcelApp.Visible = True
 
         Catch ex As Exception
             Throw ex

@@ -135,11 +135,11 @@ Imports GARVADOR.Core
 
         Try
             sFileName = CreateTemplateCopy("SD Billing.xls", Nothing, True)
-            ' ExcelWorkBook holds the Excel Application object. Workbooks, Sheets, Selection
+            ' ExcelApp holds the Excel Application object. Workbooks, Sheets, Selection
             ' and ActiveSheet are all late-bound through it.
-            ExcelWorkBook = CreateObject("Excel.Application")
+            ExcelApp = CreateObject("Excel.Application")
 
-            ExcelWorkBook.Workbooks.Open(sFileName)
+            ExcelApp.Workbooks.Open(sFileName)
 
             vVersion = AccessInterop.GetAccessVersionNumber(AccessInterop.GetAccessClassName)
 
@@ -156,16 +156,16 @@ Imports GARVADOR.Core
             ' Screen updating is switched off only at version 14 or later, and switched back
             ' on under the same test at the end.
             If dVersion >= 14 Then
-                ExcelWorkBook.Screenupdating = False
+                ExcelApp.Screenupdating = False
             End If
 
-            ExcelWorkBook.Sheets("TOTALS").Select()
-            ExcelWorkBook.ActiveSheet.Cells(2, 1) = "Report Period: " & m_dThisStartDate.ToString("MMMM d yyyy") & " to " & m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy")
+            ExcelApp.Sheets("TOTALS").Select()
+            ExcelApp.ActiveSheet.Cells(2, 1) = "Report Period: " & m_dThisStartDate.ToString("MMMM d yyyy") & " to " & m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy")
 
             oSiteProfile = New cSiteProfile(m_oApp.DataClient)
             oSiteProfile.Load()
 
-            ExcelWorkBook.ActiveSheet.Cells(1, 1) = oSiteProfile.CenterName
+            ExcelApp.ActiveSheet.Cells(1, 1) = oSiteProfile.CenterName
 
             ' 16.3 is used whenever BillRate for UserID 1 is null, zero or negative.
             dHourlyRate = 16.3D
@@ -178,20 +178,20 @@ Imports GARVADOR.Core
 
             ' This is written before the staff rows are inserted, so it moves down along with
             ' the template layout.
-            ExcelWorkBook.ActiveSheet.Cells(12, 3) = dHourlyRate
+            ExcelApp.ActiveSheet.Cells(12, 3) = dHourlyRate
 
-            ExcelWorkBook.Sheets("Summary").Select()
+            ExcelApp.Sheets("Summary").Select()
 
             ' These Summary cells record when, by whom and against which database the report
             ' was made.
-            ExcelWorkBook.ActiveSheet.Cells(1, 1) = "Created: " & Date.Now().ToString("MMMM d yyyy h:mm tt")
+            ExcelApp.ActiveSheet.Cells(1, 1) = "Created: " & Date.Now().ToString("MMMM d yyyy h:mm tt")
 
-            ExcelWorkBook.ActiveSheet.Cells(2, 1) = "By: " & m_oApp.User.Initials
-            ExcelWorkBook.ActiveSheet.Cells(3, 1) = "Software Version: " & m_oApp.DisplayVersion
+            ExcelApp.ActiveSheet.Cells(2, 1) = "By: " & m_oApp.User.Initials
+            ExcelApp.ActiveSheet.Cells(3, 1) = "Software Version: " & m_oApp.DisplayVersion
             If m_oApp.ServerType = DatabaseType.Access Then
-                ExcelWorkBook.ActiveSheet.Cells(4, 1) = "Database File: " & m_oApp.AccessPath
+                ExcelApp.ActiveSheet.Cells(4, 1) = "Database File: " & m_oApp.AccessPath
             Else
-                ExcelWorkBook.ActiveSheet.Cells(4, 1) = "Database: " & m_oApp.SQLServer & ", " & m_oApp.SQLDb
+                ExcelApp.ActiveSheet.Cells(4, 1) = "Database: " & m_oApp.SQLServer & ", " & m_oApp.SQLDb
             End If
 
             'must do loop for everyone in term of Staff or person
@@ -206,53 +206,53 @@ Imports GARVADOR.Core
             For Each drStaff In dtStaffInitials.Rows
                 'take the first row, go to the summary area to populate the rows in the totals area
 
-                ExcelWorkBook.Sheets("TOTALS").Select()
-                ExcelWorkBook.ActiveSheet.Rows(iCurrentStaff).Select()
+                ExcelApp.Sheets("TOTALS").Select()
+                ExcelApp.ActiveSheet.Rows(iCurrentStaff).Select()
                 ' Shift -4121 is Excel's shift-down constant. Each staff row is inserted at
                 ' row 4 and onward, which pushes the template rows beneath it down. This
                 ' includes the hourly rate written to C12 earlier.
-                ExcelWorkBook.Selection.Insert(Shift:=-4121)
+                ExcelApp.Selection.Insert(Shift:=-4121)
 
                 'Adding new Staff to each new sheet
                 If Not IsDBNull(drStaff("UserID")) Then
                     ' A record with no UserID is labelled "No Staff ID" on TOTALS.
-                    ExcelWorkBook.ActiveSheet.Cells(iCurrentStaff, 1) = drStaff("Initials")
+                    ExcelApp.ActiveSheet.Cells(iCurrentStaff, 1) = drStaff("Initials")
                 Else
-                    ExcelWorkBook.ActiveSheet.Cells(iCurrentStaff, 1) = ("No Staff ID")
+                    ExcelApp.ActiveSheet.Cells(iCurrentStaff, 1) = ("No Staff ID")
                 End If
 
-                ExcelWorkBook.Sheets("Staff Initials").Select()
+                ExcelApp.Sheets("Staff Initials").Select()
                 ' Excel makes the copied sheet the active sheet, so the rename and cell writes
                 ' below apply to the copy. Each copy goes in at position 2, so later staff
                 ' sheets come before earlier ones.
-                ExcelWorkBook.ActiveSheet.Copy(Before:=ExcelWorkBook.Sheets(2))
+                ExcelApp.ActiveSheet.Copy(Before:=ExcelApp.Sheets(2))
 
                 'new sheets have the Staff ID as title
                 'rename Staff sheets here, based on column values
                 If Not IsDBNull(drStaff("Initials")) Then
                     ' Sheet names must be unique in the workbook. Staff without initials get
                     ' "No Staff" plus their UserID so their sheets do not collide.
-                    ExcelWorkBook.ActiveSheet.Name = drStaff("Initials")
+                    ExcelApp.ActiveSheet.Name = drStaff("Initials")
                 Else
                     'make sure name is unique...add id to it
                     If Not IsDBNull(drStaff("UserID")) Then
-                        ExcelWorkBook.ActiveSheet.Name = ("No Staff") & drStaff("UserID")
+                        ExcelApp.ActiveSheet.Name = ("No Staff") & drStaff("UserID")
                     Else
-                        ExcelWorkBook.ActiveSheet.Name = "No Staff ID"
+                        ExcelApp.ActiveSheet.Name = "No Staff ID"
                     End If
                 End If
 
                 'placed the Staff ID on to the new sheet, here we need their name...which requires a query
                 'get the Staff Name from Database using staff ID
                 If Not IsDBNull(drStaff("UserID")) Then
-                    ExcelWorkBook.ActiveSheet.Cells(1, 1) _
+                    ExcelApp.ActiveSheet.Cells(1, 1) _
                         = m_oApp.DataClient.ExecuteScalar("Select FirstName + ' ' + LastName from [Database Users] where UserID = " & drStaff("UserID"))
                 Else
-                    ExcelWorkBook.ActiveSheet.Cells(1, 1) _
+                    ExcelApp.ActiveSheet.Cells(1, 1) _
                             = m_oApp.DataClient.ExecuteScalar("Select FirstName + ' ' + LastName from [Database Users] where UserID is null")
                 End If
 
-                ExcelWorkBook.ActiveSheet.Cells(2, 1) = "Report Period: " & m_dThisStartDate.ToString("MMMM d yyyy") & " to " & m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy")
+                ExcelApp.ActiveSheet.Cells(2, 1) = "Report Period: " & m_dThisStartDate.ToString("MMMM d yyyy") & " to " & m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy")
 
                 If Not IsDBNull(drStaff("UserID")) Then
                     ' The merged table is not sorted as a whole, because each query was
@@ -279,17 +279,17 @@ Imports GARVADOR.Core
                     ' example, a group in rows 4 to 7 gets its subtotal in row 8, with the
                     ' formula R[-4]C:R[-1]C, since 8 - 4 = 4.
                     If drASF("Service").ToString() <> sService AndAlso iCurrentRow <> 4 Then
-                        ExcelWorkBook.ActiveSheet.Rows(iCurrentRow).Font.Bold = True
-                        ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 1) = ("TOTAL")
-                        ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 2) = sService
-                        ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 5) = ("=SUM(R[-" & CStr(iCurrentRow - iCellRow) & "]C:R[-1]C)")
+                        ExcelApp.ActiveSheet.Rows(iCurrentRow).Font.Bold = True
+                        ExcelApp.ActiveSheet.Cells(iCurrentRow, 1) = ("TOTAL")
+                        ExcelApp.ActiveSheet.Cells(iCurrentRow, 2) = sService
+                        ExcelApp.ActiveSheet.Cells(iCurrentRow, 5) = ("=SUM(R[-" & CStr(iCurrentRow - iCellRow) & "]C:R[-1]C)")
 
                         ' The TOTALS column is chosen from vState, the state code of the group
                         ' just finished, not from the current row. The codes map to columns 2
                         ' to 24.
                         If Not IsDBNull(vState) AndAlso IsNumeric(vState) Then
                             If Convert.ToInt16(vState) > 0 Then
-                                ExcelWorkBook.Sheets("TOTALS").Select()
+                                ExcelApp.Sheets("TOTALS").Select()
                                 Select Case Convert.ToInt16(vState)
                                     Case 1
                                         iRowCheck = 2
@@ -341,11 +341,11 @@ Imports GARVADOR.Core
                                 ' Several services can share one state code, so a column that
                                 ' already holds hours for this staff row is added to rather
                                 ' than overwritten.
-                                If ExcelWorkBook.ActiveSheet.Cells(iCurrentStaff, iRowCheck).value > 0 Then
-                                    ExcelWorkBook.ActiveSheet.Cells(iCurrentStaff, iRowCheck) = _
-                                        dCurrentTotal + ExcelWorkBook.ActiveSheet.Cells(iCurrentStaff, iRowCheck).value
+                                If ExcelApp.ActiveSheet.Cells(iCurrentStaff, iRowCheck).value > 0 Then
+                                    ExcelApp.ActiveSheet.Cells(iCurrentStaff, iRowCheck) = _
+                                        dCurrentTotal + ExcelApp.ActiveSheet.Cells(iCurrentStaff, iRowCheck).value
                                 Else
-                                    ExcelWorkBook.ActiveSheet.Cells(iCurrentStaff, iRowCheck) = dCurrentTotal
+                                    ExcelApp.ActiveSheet.Cells(iCurrentStaff, iRowCheck) = dCurrentTotal
                                 End If
                                 ' The running total is cleared only after it has been posted
                                 ' to TOTALS.
@@ -354,12 +354,12 @@ Imports GARVADOR.Core
                                 ' rules as the rename above. The two must stay in step, or the
                                 ' lookup fails.
                                 If Not IsDBNull(drStaff("Initials")) Then
-                                    ExcelWorkBook.Sheets(drStaff("Initials")).Select()
+                                    ExcelApp.Sheets(drStaff("Initials")).Select()
                                 Else
                                     If Not IsDBNull(drStaff("UserID")) Then
-                                        ExcelWorkBook.Sheets(("No Staff") & drStaff("UserID")).Select()
+                                        ExcelApp.Sheets(("No Staff") & drStaff("UserID")).Select()
                                     Else
-                                        ExcelWorkBook.Sheets(("No Staff ID")).Select()
+                                        ExcelApp.Sheets(("No Staff ID")).Select()
                                     End If
                                 End If
                             End If
@@ -372,10 +372,10 @@ Imports GARVADOR.Core
                         iRowCounter += 1
                     End If
 
-                    ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 1) = drASF.Item("PFname") & " " & drASF.Item("PLname") 'name
-                    ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 2) = drASF.Item("PersonID") 'PersonID
-                    ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 3) = drASF.Item("Service").ToString() 'Service
-                    ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 4) = drASF.Item("Date")
+                    ExcelApp.ActiveSheet.Cells(iCurrentRow, 1) = drASF.Item("PFname") & " " & drASF.Item("PLname") 'name
+                    ExcelApp.ActiveSheet.Cells(iCurrentRow, 2) = drASF.Item("PersonID") 'PersonID
+                    ExcelApp.ActiveSheet.Cells(iCurrentRow, 3) = drASF.Item("Service").ToString() 'Service
+                    ExcelApp.ActiveSheet.Cells(iCurrentRow, 4) = drASF.Item("Date")
 
                     ' For a consumer, every record dated on or after the became-consumer day
                     ' counts in full. Before that day, only state code 3 counts, capped at
@@ -388,7 +388,7 @@ Imports GARVADOR.Core
 
                         ' A record dated on the became-consumer day itself counts in full.
                         If dtcurrent.Date <= drASF("Date") Then
-                            ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 5) = drASF("Hours")
+                            ExcelApp.ActiveSheet.Cells(iCurrentRow, 5) = drASF("Hours")
 
                             If IsNumeric(drASF("Hours")) Then
                                 dCurrentTotal = CType(dCurrentTotal + drASF("Hours"), Decimal)
@@ -396,18 +396,18 @@ Imports GARVADOR.Core
                         ElseIf drASF("StateServiceCode") = 3 Then 'only add hours if ones that count...statecode 3
                             ' Null hours are neither written nor totalled.
                             If Not IsDBNull(drASF("Hours")) AndAlso drASF("Hours") > 0.25 Then
-                                ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 5) = 0.25
+                                ExcelApp.ActiveSheet.Cells(iCurrentRow, 5) = 0.25
                                 dCurrentTotal = CDbl(dCurrentTotal) + 0.25
                             Else
                                 If Not IsDBNull(drASF("Hours")) Then
-                                    ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 5) = drASF("Hours")
+                                    ExcelApp.ActiveSheet.Cells(iCurrentRow, 5) = drASF("Hours")
                                     dCurrentTotal = CType(dCurrentTotal + drASF("Hours"), Decimal)
                                 End If
                             End If
                         Else
                             'Person's time does not count for this service
-                            ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 5) = 0
-                            ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 6) = "Person's time does not count for this service"
+                            ExcelApp.ActiveSheet.Cells(iCurrentRow, 5) = 0
+                            ExcelApp.ActiveSheet.Cells(iCurrentRow, 6) = "Person's time does not count for this service"
                         End If
 
                         'inactive consumers
@@ -424,7 +424,7 @@ Imports GARVADOR.Core
                             ' stamped at midnight of the following day. Later records fall
                             ' through to the capped or zero rules.
                             If dtcurrent.AddDays(1) >= drASF("Date") Then
-                                ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 5) = drASF("Hours")
+                                ExcelApp.ActiveSheet.Cells(iCurrentRow, 5) = drASF("Hours")
 
                                 If IsNumeric(drASF("Hours")) Then
                                     dCurrentTotal = CType(dCurrentTotal + drASF("Hours"), Decimal)
@@ -432,43 +432,43 @@ Imports GARVADOR.Core
                             ElseIf iPersonID <> drASF("PersonID") OrElse sServiceCheck <> drASF("Service").ToString() OrElse dtCompare.ToShortDateString <> Format(drASF("Date"), "d") Then
                                 If drASF("StateServiceCode") = 3 Then 'only add hours if ones that count...statecode 3
                                     If Not IsDBNull(drASF("Hours")) AndAlso drASF("Hours") > 0.25 Then
-                                        ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 5) = 0.25
+                                        ExcelApp.ActiveSheet.Cells(iCurrentRow, 5) = 0.25
                                         dCurrentTotal = CDbl(dCurrentTotal) + 0.25
                                     Else
                                         If Not IsDBNull(drASF("Hours")) Then
-                                            ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 5) = drASF("Hours")
+                                            ExcelApp.ActiveSheet.Cells(iCurrentRow, 5) = drASF("Hours")
                                             dCurrentTotal = CType(dCurrentTotal + drASF("Hours"), Decimal)
                                         End If
                                     End If
                                 Else
                                     'Person's time does not count for this service
-                                    ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 5) = 0
-                                    ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 6) = "Person's time does not count for this service"
+                                    ExcelApp.ActiveSheet.Cells(iCurrentRow, 5) = 0
+                                    ExcelApp.ActiveSheet.Cells(iCurrentRow, 6) = "Person's time does not count for this service"
                                 End If
                             Else
-                                ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 5) = 0
-                                ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 6) = "Person's time does not count for this service"
+                                ExcelApp.ActiveSheet.Cells(iCurrentRow, 5) = 0
+                                ExcelApp.ActiveSheet.Cells(iCurrentRow, 6) = "Person's time does not count for this service"
                             End If
                         End If
                     ElseIf drASF("PersonID") = m_iAnonymousID OrElse (iPersonID <> drASF("PersonID") OrElse sServiceCheck <> drASF("Service").ToString() OrElse dtCompare.ToShortDateString <> Format(drASF("Date"), "d")) Then
                         If drASF("StateServiceCode") = 3 Then 'only add hours if ones that count...statecode 3
                             If Not IsDBNull(drASF("Hours")) AndAlso drASF("Hours") > 0.25 Then
-                                ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 5) = 0.25
+                                ExcelApp.ActiveSheet.Cells(iCurrentRow, 5) = 0.25
                                 dCurrentTotal = CDbl(dCurrentTotal) + 0.25
                             Else
                                 If Not IsDBNull(drASF("Hours")) Then
-                                    ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 5) = drASF("Hours")
+                                    ExcelApp.ActiveSheet.Cells(iCurrentRow, 5) = drASF("Hours")
                                     dCurrentTotal = CType(dCurrentTotal + drASF("Hours"), Decimal)
                                 End If
                             End If
                         Else
                             'Person's time does not count for this service
-                            ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 5) = 0
-                            ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 6) = "Person's time does not count for this service"
+                            ExcelApp.ActiveSheet.Cells(iCurrentRow, 5) = 0
+                            ExcelApp.ActiveSheet.Cells(iCurrentRow, 6) = "Person's time does not count for this service"
                         End If
                     Else
-                        ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 5) = 0
-                        ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 6) = "Person's time does not count for this service"
+                        ExcelApp.ActiveSheet.Cells(iCurrentRow, 5) = 0
+                        ExcelApp.ActiveSheet.Cells(iCurrentRow, 6) = "Person's time does not count for this service"
                     End If
 
                     ' These values are kept for the next row's repeat check and the
@@ -485,15 +485,15 @@ Imports GARVADOR.Core
 
                 ' The last service group has no following service to trigger its TOTAL row, so
                 ' it is closed here.
-                ExcelWorkBook.ActiveSheet.Rows(iCurrentRow).Font.Bold = True
-                ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 1) = ("TOTAL")
-                ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 2) = sService
-                ExcelWorkBook.ActiveSheet.Cells(iCurrentRow, 5) = ("=SUM(R[-" & CStr(iCurrentRow - iCellRow) & "]C:R[-1]C)")
-                ExcelWorkBook.Sheets("TOTALS").Select()
+                ExcelApp.ActiveSheet.Rows(iCurrentRow).Font.Bold = True
+                ExcelApp.ActiveSheet.Cells(iCurrentRow, 1) = ("TOTAL")
+                ExcelApp.ActiveSheet.Cells(iCurrentRow, 2) = sService
+                ExcelApp.ActiveSheet.Cells(iCurrentRow, 5) = ("=SUM(R[-" & CStr(iCurrentRow - iCellRow) & "]C:R[-1]C)")
+                ExcelApp.Sheets("TOTALS").Select()
                 Dim iReturnCell As Integer = 0
                 If Not IsDBNull(vState) AndAlso IsNumeric(vState) Then
                     If Convert.ToInt16(vState) > 0 Then
-                        ExcelWorkBook.Sheets("TOTALS").Select()
+                        ExcelApp.Sheets("TOTALS").Select()
                         Select Case Convert.ToInt16(vState)
                             Case 1
                                 iReturnCell = 2
@@ -542,13 +542,13 @@ Imports GARVADOR.Core
                             Case 28
                                 iReturnCell = 8
                         End Select
-                        ExcelWorkBook.ActiveSheet.Cells(iCurrentStaff, iReturnCell) = dCurrentTotal
+                        ExcelApp.ActiveSheet.Cells(iCurrentStaff, iReturnCell) = dCurrentTotal
                         dCurrentTotal = 0
                     End If
                 End If
                 ' Column 25 sums columns 2 to 24 of this staff row. For example, at column 25,
                 ' RC[-23] is column 2 and RC[-1] is column 24.
-                ExcelWorkBook.ActiveSheet.Cells(iCurrentStaff, 25) = ("=SUM(RC[-23]:RC[-1])")
+                ExcelApp.ActiveSheet.Cells(iCurrentStaff, 25) = ("=SUM(RC[-23]:RC[-1])")
                 iCurrentStaff += 1
                 iCounter += 1
             Next
@@ -563,23 +563,23 @@ Imports GARVADOR.Core
             'BRACKETS FOR TOTALS PER SERVICE
             For iRow2 = 2 To 25
                 'TOP ROW IS 4, THEN KEEPS GOING UP A ROW
-                ExcelWorkBook.ActiveSheet.Cells(iCurrentStaff, iRow2) = "=SUM(R[" & CStr(4 - iCurrentStaff) & "]C:R[-1]C)"
+                ExcelApp.ActiveSheet.Cells(iCurrentStaff, iRow2) = "=SUM(R[" & CStr(4 - iCurrentStaff) & "]C:R[-1]C)"
             Next
 
             ' The template sheet is hidden only after all staff copies have been made from it.
             ' It still stays in the workbook.
-            ExcelWorkBook.Sheets("Staff Initials").Select()
-            ExcelWorkBook.ActiveWindow.SelectedSheets.Visible = False
-            ExcelWorkBook.Sheets("TOTALS").Select()
+            ExcelApp.Sheets("Staff Initials").Select()
+            ExcelApp.ActiveWindow.SelectedSheets.Visible = False
+            ExcelApp.Sheets("TOTALS").Select()
 
             If dVersion >= 14 Then
 
-                ExcelWorkBook.Screenupdating = True
+                ExcelApp.Screenupdating = True
             End If
 
             ' The workbook is left open in a visible Excel instance for the user rather than
             ' saved or closed here.
-            ExcelWorkBook.Visible = True
+            ExcelApp.Visible = True
             RaiseEventStatusBarInitProgress(0)
 
         Catch ex As Exception

@@ -89,8 +89,8 @@ Public Class clsSouthDakotaSpecialist
 		Try
 			Dim sXLTemplateCopy As String = CreateTemplateCopy("SD Specialist.xls", Nothing, True)
 
-			ExcelWorkBook = CreateObject("Excel.Application")
-			ExcelWorkBook.Workbooks.Open(sXLTemplateCopy)
+			ExcelApp = CreateObject("Excel.Application")
+			ExcelApp.Workbooks.Open(sXLTemplateCopy)
 
 			' A null or DBNull version becomes 0, which leaves screen updating on.
 			Dim vAccessVersion As Object = AccessInterop.GetAccessVersionNumber(AccessInterop.GetAccessClassName())
@@ -100,23 +100,23 @@ Public Class clsSouthDakotaSpecialist
 
 			'Speed up
 			If nVer >= 14 Then
-				ExcelWorkBook.Screenupdating = False
+				ExcelApp.Screenupdating = False
 			End If
-			ExcelWorkBook.Sheets("Summary").Select()
-			ExcelWorkBook.ActiveSheet.Cells(1, 1) = "South Dakota Specialist Service Report"
-			ExcelWorkBook.ActiveSheet.Cells(3, 1) = "Report Period: " & m_dThisStartDate.ToString("MMMM d yyyy") & " to " & m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy")
+			ExcelApp.Sheets("Summary").Select()
+			ExcelApp.ActiveSheet.Cells(1, 1) = "South Dakota Specialist Service Report"
+			ExcelApp.ActiveSheet.Cells(3, 1) = "Report Period: " & m_dThisStartDate.ToString("MMMM d yyyy") & " to " & m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy")
 
 			Dim oSiteProfile As New cSiteProfile(m_oApp.DataClient)
 			oSiteProfile.Load()
-			ExcelWorkBook.ActiveSheet.Cells(2, 1) = oSiteProfile.CenterName
-			ExcelWorkBook.ActiveSheet.Cells(4, 1) = "Created: " & System.DateTime.Now.ToString("MMMM d yyyy h:mm tt")
+			ExcelApp.ActiveSheet.Cells(2, 1) = oSiteProfile.CenterName
+			ExcelApp.ActiveSheet.Cells(4, 1) = "Created: " & System.DateTime.Now.ToString("MMMM d yyyy h:mm tt")
 
-			ExcelWorkBook.ActiveSheet.Cells(5, 1) = "By: " & m_oApp.User.Initials
-			ExcelWorkBook.ActiveSheet.Cells(6, 1) = "Software Version: " & m_oApp.DisplayVersion
+			ExcelApp.ActiveSheet.Cells(5, 1) = "By: " & m_oApp.User.Initials
+			ExcelApp.ActiveSheet.Cells(6, 1) = "Software Version: " & m_oApp.DisplayVersion
 			If m_oApp.ServerType = DatabaseType.Access Then
-				ExcelWorkBook.ActiveSheet.Cells(7, 1) = "Database File: " & m_oApp.AccessPath
+				ExcelApp.ActiveSheet.Cells(7, 1) = "Database File: " & m_oApp.AccessPath
 			Else
-				ExcelWorkBook.ActiveSheet.Cells(7, 1) = "Database: " & m_oApp.SQLServer & ", " & m_oApp.SQLDb
+				ExcelApp.ActiveSheet.Cells(7, 1) = "Database: " & m_oApp.SQLServer & ", " & m_oApp.SQLDb
 			End If
 
 			' Each distinct UserID/Initials pair gets its own sheet.
@@ -126,26 +126,26 @@ Public Class clsSouthDakotaSpecialist
 			RaiseEventStatusBarInitProgress(Me.DataTable.Rows.Count)
 
 			For Each row As DataRow In tblStaff.Rows
-				ExcelWorkBook.Sheets("Staff Initials").Select()
+				ExcelApp.Sheets("Staff Initials").Select()
 				' The copy becomes the active sheet, so all writes below go to it. Inserting
 				' before sheet 2 puts each new sheet directly after Summary, so sheets end up
 				' in reverse order.
-				ExcelWorkBook.ActiveSheet.Copy(Before:=ExcelWorkBook.Sheets(2))
+				ExcelApp.ActiveSheet.Copy(Before:=ExcelApp.Sheets(2))
 
 				If Not IsDBNull(row("Initials")) Then
-					ExcelWorkBook.ActiveSheet.Name = row("Initials")
+					ExcelApp.ActiveSheet.Name = row("Initials")
 				ElseIf Not IsDBNull(row("UserID")) Then
-					ExcelWorkBook.ActiveSheet.Name = "No Staff" & row("UserID")
+					ExcelApp.ActiveSheet.Name = "No Staff" & row("UserID")
 				Else
-					ExcelWorkBook.ActiveSheet.Name = "No Staff ID"
+					ExcelApp.ActiveSheet.Name = "No Staff ID"
 				End If
 
 				If Not IsDBNull(row("UserID")) Then
-					ExcelWorkBook.ActiveSheet.Cells(1, 1) = m_oApp.DataClient.ExecuteScalar("Select FirstName + ' ' + LastName from [Database Users] where UserID = " & row("UserID"))
+					ExcelApp.ActiveSheet.Cells(1, 1) = m_oApp.DataClient.ExecuteScalar("Select FirstName + ' ' + LastName from [Database Users] where UserID = " & row("UserID"))
 				Else
-					ExcelWorkBook.ActiveSheet.Cells(1, 1) = m_oApp.DataClient.ExecuteScalar("Select FirstName + ' ' + LastName from [Database Users] where UserID is null")
+					ExcelApp.ActiveSheet.Cells(1, 1) = m_oApp.DataClient.ExecuteScalar("Select FirstName + ' ' + LastName from [Database Users] where UserID is null")
 				End If
-				ExcelWorkBook.ActiveSheet.Cells(2, 1) = "Report Period: " & m_dThisStartDate.ToString("MMMM d yyyy") & " to " & m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy")
+				ExcelApp.ActiveSheet.Cells(2, 1) = "Report Period: " & m_dThisStartDate.ToString("MMMM d yyyy") & " to " & m_dThisStopDate.AddDays(-1).ToString("MMMM d yyyy")
 
 				Dim rows() As DataRow
 
@@ -173,21 +173,21 @@ Public Class clsSouthDakotaSpecialist
 					' dTopOfGroupDate holds the previous row's date, so a change of calendar
 					' day closes the previous day's group.
 					If dTopOfGroupDate.Date <> dDate.Date AndAlso i <> 4 Then
-						ExcelWorkBook.ActiveSheet.Rows(i).Font.Bold = True
+						ExcelApp.ActiveSheet.Rows(i).Font.Bold = True
 
-						ExcelWorkBook.ActiveSheet.Cells(i, 3) = "TOTAL for " & dTopOfGroupDate.Date
+						ExcelApp.ActiveSheet.Cells(i, 3) = "TOTAL for " & dTopOfGroupDate.Date
 						' Sums column 5 from the group's first row to the row above. Example:
 						' rows 4-6 and i = 7 give R[-3]C[-1]:R[-1]C[-1], which is E4:E6.
-						ExcelWorkBook.ActiveSheet.Cells(i, 6) = "=SUM(R[-" & i - iTopOfCurGroup & "]C[-1]:R[-1]C[-1])"
+						ExcelApp.ActiveSheet.Cells(i, 6) = "=SUM(R[-" & i - iTopOfCurGroup & "]C[-1]:R[-1]C[-1])"
 						i += 1
 						iTopOfCurGroup = i
 					End If
 
-					ExcelWorkBook.ActiveSheet.Cells(i, 1) = dr("PFname") & " " & dr("PLname")
-					ExcelWorkBook.ActiveSheet.Cells(i, 2) = dr("PersonID")
-					ExcelWorkBook.ActiveSheet.Cells(i, 3) = dr("Service").ToString()
+					ExcelApp.ActiveSheet.Cells(i, 1) = dr("PFname") & " " & dr("PLname")
+					ExcelApp.ActiveSheet.Cells(i, 2) = dr("PersonID")
+					ExcelApp.ActiveSheet.Cells(i, 3) = dr("Service").ToString()
 
-					ExcelWorkBook.ActiveSheet.Cells(i, 4) = dr("Date")
+					ExcelApp.ActiveSheet.Cells(i, 4) = dr("Date")
 
 					' Active consumers count in full from the day they became consumers.
 					' Before that, only service code 3 counts, capped at 0.25, and a null
@@ -197,19 +197,19 @@ Public Class clsSouthDakotaSpecialist
 						oPerson.Load(CType(dr("PersonID"), Integer))
 						Dim dConsumer As Date = oPerson.BecameConsumerDate()
 						If dConsumer.Date <= dr("Date") Then
-							ExcelWorkBook.ActiveSheet.Cells(i, 5) = dr("Hours")
+							ExcelApp.ActiveSheet.Cells(i, 5) = dr("Hours")
 							If IsNumeric(dr("Hours")) Then nTTLHours += dr("Hours")
 						ElseIf dr("StateServiceCode") = 3 Then
 							If Not IsDBNull(dr("Hours")) AndAlso dr("Hours") > 0.25 Then
-								ExcelWorkBook.ActiveSheet.Cells(i, 5) = 0.25
+								ExcelApp.ActiveSheet.Cells(i, 5) = 0.25
 								nTTLHours += 0.25
 							ElseIf Not IsDBNull(dr("Hours")) Then
-								ExcelWorkBook.ActiveSheet.Cells(i, 5) = dr("Hours")
+								ExcelApp.ActiveSheet.Cells(i, 5) = dr("Hours")
 								nTTLHours += dr("Hours")
 							End If
 						Else
-							ExcelWorkBook.ActiveSheet.Cells(i, 5) = 0
-							ExcelWorkBook.ActiveSheet.Cells(i, 6) = "Person's time does not count for this service"
+							ExcelApp.ActiveSheet.Cells(i, 5) = 0
+							ExcelApp.ActiveSheet.Cells(i, 6) = "Person's time does not count for this service"
 						End If
 					ElseIf dr("ContactID") = Constants.ContactTypes.Inactive Then
 						Dim oPerson As New cPerson(m_oApp.DataClient, False)
@@ -222,42 +222,42 @@ Public Class clsSouthDakotaSpecialist
 							' Comparing against midnight after the inactive day counts any
 							' time on that day in full.
 							If InactDate.AddDays(1) >= dr("Date") Then
-								ExcelWorkBook.ActiveSheet.Cells(i, 5) = dr("Hours")
+								ExcelApp.ActiveSheet.Cells(i, 5) = dr("Hours")
 								If IsNumeric(dr("Hours")) Then nTTLHours += dr("Hours")
 							ElseIf PreviousPersonID <> dr("PersonID") OrElse sPreviousService <> dr("Service").ToString() OrElse dPreviousDate.ToShortDateString <> Format(dr("Date"), "d") Then
 								If dr("StateServiceCode") = 3 Then
 									If Not IsDBNull(dr("Hours")) AndAlso dr("Hours") > 0.25 Then
-										ExcelWorkBook.ActiveSheet.Cells(i, 5) = 0.25
+										ExcelApp.ActiveSheet.Cells(i, 5) = 0.25
 										nTTLHours += 0.25
 									ElseIf Not IsDBNull(dr("Hours")) Then
-										ExcelWorkBook.ActiveSheet.Cells(i, 5) = dr("Hours")
+										ExcelApp.ActiveSheet.Cells(i, 5) = dr("Hours")
 										nTTLHours += dr("Hours")
 									End If
 								Else
-									ExcelWorkBook.ActiveSheet.Cells(i, 5) = 0
-									ExcelWorkBook.ActiveSheet.Cells(i, 6) = "Person's time does not count for this service"
+									ExcelApp.ActiveSheet.Cells(i, 5) = 0
+									ExcelApp.ActiveSheet.Cells(i, 6) = "Person's time does not count for this service"
 								End If
 							Else
-								ExcelWorkBook.ActiveSheet.Cells(i, 5) = 0
-								ExcelWorkBook.ActiveSheet.Cells(i, 6) = "Person's time does not count for this service"
+								ExcelApp.ActiveSheet.Cells(i, 5) = 0
+								ExcelApp.ActiveSheet.Cells(i, 6) = "Person's time does not count for this service"
 							End If
 						End If
 					ElseIf dr("PersonID") = m_iAnonymousID OrElse (PreviousPersonID <> dr("PersonID") OrElse sPreviousService <> dr("Service").ToString() OrElse dPreviousDate.ToShortDateString <> Format(dr("Date"), "d")) Then
 						If dr("StateServiceCode") = 3 Then
 							If Not IsDBNull(dr("Hours")) AndAlso dr("Hours") > 0.25 Then
-								ExcelWorkBook.ActiveSheet.Cells(i, 5) = 0.25
+								ExcelApp.ActiveSheet.Cells(i, 5) = 0.25
 								nTTLHours += 0.25
 							ElseIf Not IsDBNull(dr("Hours")) Then
-								ExcelWorkBook.ActiveSheet.Cells(i, 5) = dr("Hours")
+								ExcelApp.ActiveSheet.Cells(i, 5) = dr("Hours")
 								nTTLHours += dr("Hours")
 							End If
 						Else
-							ExcelWorkBook.ActiveSheet.Cells(i, 5) = 0
-							ExcelWorkBook.ActiveSheet.Cells(i, 6) = "Person's time does not count for this service"
+							ExcelApp.ActiveSheet.Cells(i, 5) = 0
+							ExcelApp.ActiveSheet.Cells(i, 6) = "Person's time does not count for this service"
 						End If
 					Else
-						ExcelWorkBook.ActiveSheet.Cells(i, 5) = 0
-						ExcelWorkBook.ActiveSheet.Cells(i, 6) = "Person's time does not count for this service"
+						ExcelApp.ActiveSheet.Cells(i, 5) = 0
+						ExcelApp.ActiveSheet.Cells(i, 6) = "Person's time does not count for this service"
 					End If
 					' Updated for every row, including rows scored 0, so the repeat checks
 					' always see the last row written.
@@ -271,33 +271,33 @@ Public Class clsSouthDakotaSpecialist
 				Next
 				' Closes the last day's group. Skipped when the staff member had no rows.
 				If i <> 4 Then
-					ExcelWorkBook.ActiveSheet.Rows(i).Font.Bold = True
+					ExcelApp.ActiveSheet.Rows(i).Font.Bold = True
 
-					ExcelWorkBook.ActiveSheet.Cells(i, 3) = "TOTAL for " & dTopOfGroupDate.Date
-					ExcelWorkBook.ActiveSheet.Cells(i, 6) = "=SUM(R[-" & i - iTopOfCurGroup & "]C[-1]:R[-1]C[-1])"
+					ExcelApp.ActiveSheet.Cells(i, 3) = "TOTAL for " & dTopOfGroupDate.Date
+					ExcelApp.ActiveSheet.Cells(i, 6) = "=SUM(R[-" & i - iTopOfCurGroup & "]C[-1]:R[-1]C[-1])"
 					i += 1
 				End If
 
 
-				ExcelWorkBook.ActiveSheet.Rows(i).Font.Bold = True
+				ExcelApp.ActiveSheet.Rows(i).Font.Bold = True
 
-				ExcelWorkBook.ActiveSheet.Cells(i, 1) = "GRAND TOTAL"
+				ExcelApp.ActiveSheet.Cells(i, 1) = "GRAND TOTAL"
 				' Sums column 6, which holds only the daily totals and text notes. SUM ignores
 				' the text, so hours are not counted twice.
-				ExcelWorkBook.ActiveSheet.Cells(i, 6) = "=SUM(R[-" & i - iTopOfGroup & "]C:R[-1]C)"
+				ExcelApp.ActiveSheet.Cells(i, 6) = "=SUM(R[-" & i - iTopOfGroup & "]C:R[-1]C)"
 
 			Next
 
 
 			' Hidden only after the loop because every staff sheet is copied from it.
-			ExcelWorkBook.Sheets("Staff Initials").Select()
-			ExcelWorkBook.ActiveWindow.SelectedSheets.Visible = False
+			ExcelApp.Sheets("Staff Initials").Select()
+			ExcelApp.ActiveWindow.SelectedSheets.Visible = False
 
 			If nVer >= 14 Then
-				ExcelWorkBook.Screenupdating = True
+				ExcelApp.Screenupdating = True
 			End If
 
-			ExcelWorkBook.Visible = True
+			ExcelApp.Visible = True
 
 			RaiseEventStatusBarInitProgress(0)
 		Catch ex As Exception
