@@ -1,4 +1,0 @@
-Partial Class frmMain
-    Inherits GARVADOR.WindowsForms.GARVADORForm
-
-End Class
