@@ -58,7 +58,7 @@ Partial Public Class frmMain
             Case -1, 0 ' No state selected
                 MessageBox.Show("You must select a state on the Site Profile Form before running this function", "ZenviNix Message", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Function
-            Case 22
+            Case Constants.States.Michigan
                 MessageBox.Show("Configuration checking not yet available for the State of Michigan", "ZenviNix Message", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Function
             Case Else
@@ -148,7 +148,7 @@ Partial Public Class frmMain
         Next
         ' Only state 5 expects contact IDs 0, 8 and 11. For every other state those entries stay
         ' empty and the loops skip them.
-        If GarvadorApp.State = 5 Then
+        If GarvadorApp.State = Constants.States.California Then
             ContactCodes(0) = "AT Consumer"
             ContactCodes(8) = "Staff Member"
             ContactCodes(11) = "Other Staff"
@@ -414,7 +414,7 @@ Partial Public Class frmMain
         '
         '----------------------------------------------------------------
         If Not ValueChanged AndAlso
-        GarvadorApp.State <> 34 Then ' This was reported as a duplicate problem on testing site
+        GarvadorApp.State <> Constants.States.NewYork Then ' This was reported as a duplicate problem on testing site
             txtOutput.Text &= "Checking Community Goal Codes..." & vbCrLf
             For Value = 1 To 10
                 SQL = "SELECT [Community Goal Codes].Goal From [Community Goal Codes] WHERE ((([Community Goal Codes].GoalID)=" & Value & "))"

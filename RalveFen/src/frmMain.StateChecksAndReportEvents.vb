@@ -23,7 +23,7 @@ Partial Public Class frmMain
     ''' Several New York repairs run on every call whether or not a rebuild follows.
     ''' </summary>
     Private Sub CheckStateReportConfig()
-        If (GarvadorApp.State = 5 OrElse GarvadorApp.State = 34 OrElse GarvadorApp.State = 41) Then
+        If (GarvadorApp.State = GARVADOR.Core.Constants.States.California OrElse GarvadorApp.State = GARVADOR.Core.Constants.States.NewYork OrElse GarvadorApp.State = GARVADOR.Core.Constants.States.SouthDakota) Then
             Dim strSql As String = ""
             Dim objTemp As Object
             Dim oDS As IDataReader
@@ -35,11 +35,11 @@ Partial Public Class frmMain
             ' unchanged.
             Dim tCount As Integer = 0
 
-            If GarvadorApp.State = 5 Then
+            If GarvadorApp.State = GARVADOR.Core.Constants.States.California Then
                 strSql = "Select * from [State Service Codes - California]"
-            ElseIf GarvadorApp.State = 34 Then
+            ElseIf GarvadorApp.State = GARVADOR.Core.Constants.States.NewYork Then
                 strSql = "Select * from [State Service Codes - New York]"
-            ElseIf GarvadorApp.State = 41 Then
+            ElseIf GarvadorApp.State = GARVADOR.Core.Constants.States.SouthDakota Then
                 strSql = "Select * from [State Service Codes - South Dakota]"
             End If
 
@@ -65,7 +65,7 @@ Partial Public Class frmMain
             ' This runs before the disability comparison below. If the working table still holds
             ' another name for ID 17, the comparison flags it and the rebuild copies the corrected
             ' name.
-            If GarvadorApp.State = 34 Then
+            If GarvadorApp.State = GARVADOR.Core.Constants.States.NewYork Then
                 'Here we check to make sure they didn't enter the wrong spelling for "Spinal Cord Injury" as per Ticket # 2025
                 strSql = "SELECT [State Disability Codes - New York].DisabilityName From [State Disability Codes - New York] WHERE ((([State Disability Codes - New York].StateDisabilityID)=17))"
                 objTemp = GarvadorApp.DataClient.ExecuteScalar(strSql)
@@ -77,14 +77,14 @@ Partial Public Class frmMain
                 End If
             End If
 
-            If GarvadorApp.State = 5 Or GarvadorApp.State = 34 Then 'we don't do the disability check for South Dakota
+            If GarvadorApp.State = GARVADOR.Core.Constants.States.California Or GarvadorApp.State = GARVADOR.Core.Constants.States.NewYork Then 'we don't do the disability check for South Dakota
 
                 ' i is reused here as the disability row counter and is compared with the working
                 ' table's row count afterwards.
                 i = 0
-                If GarvadorApp.State = 5 Then
+                If GarvadorApp.State = GARVADOR.Core.Constants.States.California Then
                     strSql = "Select * from [State Disability Codes - California]"
-                ElseIf GarvadorApp.State = 34 Then
+                ElseIf GarvadorApp.State = GARVADOR.Core.Constants.States.NewYork Then
                     strSql = "Select * from [State Disability Codes - New York]"
                 End If
                 oDS = GarvadorApp.DataClient.ExecuteReader(strSql)
@@ -110,10 +110,10 @@ Partial Public Class frmMain
             End If
             ' Runs on every call, not only on rebuild. Any [Disability Codes].StateCode that no
             ' longer exists in the state's source table is cleared.
-            If GarvadorApp.State = 5 Then
+            If GarvadorApp.State = GARVADOR.Core.Constants.States.California Then
                 strSql = "Update [Disability Codes] Set StateCode = Null Where StateCode not in (Select StateDisabilityID from [State Disability Codes - California])"
                 GarvadorApp.DataClient.ExecuteNonQuery(strSql)
-            ElseIf GarvadorApp.State = 34 Then
+            ElseIf GarvadorApp.State = GARVADOR.Core.Constants.States.NewYork Then
                 strSql = "Update [Disability Codes] Set StateCode = Null Where StateCode not in (Select StateDisabilityID from [State Disability Codes - New York])"
                 GarvadorApp.DataClient.ExecuteNonQuery(strSql)
             End If
@@ -123,7 +123,7 @@ Partial Public Class frmMain
             If objTemp = Nothing Then objTemp = 0
             If CInt(objTemp) <> tCount Then bNeedsCorrecting = True
 
-            If GarvadorApp.State = 34 Then 'New York Specific
+            If GarvadorApp.State = GARVADOR.Core.Constants.States.NewYork Then 'New York Specific
                 strSql = "Select EducationLevelID from [State Education Levels - New York] where EducationLevelID = 10"
                 objTemp = GarvadorApp.DataClient.ExecuteScalar(strSql)
                 If objTemp = Nothing Then objTemp = 0
@@ -229,7 +229,7 @@ Partial Public Class frmMain
             ' thread.
             If bNeedsCorrecting Then
                 txtOutput.Text = txtOutput.Text & "Correcting State Specific Data...." & vbCrLf
-                If GarvadorApp.State = 5 Then
+                If GarvadorApp.State = GARVADOR.Core.Constants.States.California Then
                     strSql = "Delete from [State Disability Codes]"
                     GarvadorApp.DataClient.ExecuteNonQuery(strSql)
                     strSql = "Insert into [State Disability Codes] (StateDisabilityID, DisabilityName) Select StateDisabilityID, DisabilityName from [State Disability Codes - California]"
@@ -238,7 +238,7 @@ Partial Public Class frmMain
                     GarvadorApp.DataClient.ExecuteNonQuery(strSql)
                     strSql = "Insert into [State Service Codes] (StateServiceCodeID, Description) Select StateServiceCodeID, Description from [State Service Codes - California]"
                     GarvadorApp.DataClient.ExecuteNonQuery(strSql)
-                ElseIf GarvadorApp.State = 34 Then
+                ElseIf GarvadorApp.State = GARVADOR.Core.Constants.States.NewYork Then
                     strSql = "Delete from [State Disability Codes]"
                     GarvadorApp.DataClient.ExecuteNonQuery(strSql)
                     strSql = "Insert into [State Disability Codes] (StateDisabilityID, DisabilityName) Select StateDisabilityID, DisabilityName from [State Disability Codes - New York]"
@@ -318,9 +318,9 @@ Partial Public Class frmMain
                         GarvadorApp.DataClient.ExecuteNonQuery(strSql)
                     Next
 
-                ElseIf GarvadorApp.State = 22 Then
+                ElseIf GarvadorApp.State = GARVADOR.Core.Constants.States.Michigan Then
 
-                ElseIf GarvadorApp.State = 41 Then
+                ElseIf GarvadorApp.State = GARVADOR.Core.Constants.States.SouthDakota Then
                     strSql = "Delete from [State Service Codes]"
                     GarvadorApp.DataClient.ExecuteNonQuery(strSql)
                     ' The South Dakota copy also carries the Active column, which the other states
@@ -495,7 +495,7 @@ Partial Public Class frmMain
 
         chkAnonResults.Visible = rep = ReportConstants.Reports.ConsumerSummary
 
-        If GarvadorApp.State = 5 Then
+        If GarvadorApp.State = GARVADOR.Core.Constants.States.California Then
             Dim sProfile As New GARVADOR.Core.cSiteProfile(GarvadorApp.DataClient)
             sProfile.Load()
             If sProfile.CenterName.Contains("Zenrolio") Then

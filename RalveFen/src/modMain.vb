@@ -94,7 +94,7 @@ Module modMain
                                     ' here. They do not reach the outer Catch.
                                     Try
                                         Dim bolFinal As Boolean = False
-                                        If My.GarvadorApp.State = 34 Then
+                                        If My.GarvadorApp.State = GARVADOR.Core.Constants.States.NewYork Then
                                             bolFinal = True
                                         End If
                                         Dim rpt As New cConsumerSummaryReport(My.GarvadorApp, ReportArgs(), False, False, False, bolFinal, True)
