@@ -21,7 +21,7 @@ Partial Public Class frmMain
                 ' SetupDataClient returns False on cancel or failure. Settings are saved only on
                 ' success; otherwise Init reconnects with the previous settings so the program
                 ' keeps a usable database.
-                If GarvadorApp.SetupDataClient(Me, 8, False, False) Then
+                If GarvadorApp.SetupDataClient(Me, MINIMUM_USERLEVEL, False, False) Then
                     GarvadorApp.SaveSettings()
                 Else
                     MessageBox.Show(Me, "The reconnect attempt was either cancelled or an error occurred when connecting to the database.  A connection will be attempted with the previous database.", "Connect Attempt Unsuccessful", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
