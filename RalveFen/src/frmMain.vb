@@ -242,60 +242,60 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub BuildReportList()
         acReports.Items.Clear()
-        acReports.Items.Add(New WinFormControls.cComboBoxItem(0, ">>>Select Report"))
+        acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.None, ">>>Select Report"))
 
         If GarvadorApp.IsP2P = False Then
-            acReports.Items.Add(New WinFormControls.cComboBoxItem(3, "704 Report (MS Word)"))
+            acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.RSA704, "704 Report (MS Word)"))
             If GarvadorApp.State = Constants.States.California Then
-                acReports.Items.Add(New WinFormControls.cComboBoxItem(6, "CA BFS Monthly Report (MS Word)"))
-                acReports.Items.Add(New WinFormControls.cComboBoxItem(1, "CA CILR Report (MS Excel)"))
+                acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.BFSMonthlyReport, "CA BFS Monthly Report (MS Word)"))
+                acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.CILR, "CA CILR Report (MS Excel)"))
             End If
         End If
-        acReports.Items.Add(New WinFormControls.cComboBoxItem(2, "Consumer Summary Report (MS Excel)"))
-        If GarvadorApp.IsP2P Then acReports.Items.Add(New WinFormControls.cComboBoxItem(12, "Form IV Report (MS Word)"))
+        acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.ConsumerSummary, "Consumer Summary Report (MS Excel)"))
+        If GarvadorApp.IsP2P Then acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.P2PFormIV, "Form IV Report (MS Word)"))
         If Not GarvadorApp.IsP2P AndAlso GarvadorApp.State = Constants.States.Florida Then
-            acReports.Items.Add(New WinFormControls.cComboBoxItem(16, "FL VR Monthly Report (MS Word)"))
+            acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.FLVRMonthly, "FL VR Monthly Report (MS Word)"))
         End If
-        acReports.Items.Add(New WinFormControls.cComboBoxItem(9, "Geographic Client Profile (MS Excel)"))
+        acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.GeoClientProfile, "Geographic Client Profile (MS Excel)"))
         If GarvadorApp.State = Constants.States.California Then
             Dim sp As New GARVADOR.Core.cSiteProfile(GarvadorApp.DataClient)
             sp.Load()
             If sp.CenterName.Contains("Zenrolio") Then
-                acReports.Items.Add(New WinFormControls.cComboBoxItem(27, "HIV Monthly Status Report (MS Excel)"))
+                acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.SDHIVServiceReport, "HIV Monthly Status Report (MS Excel)"))
             End If
         End If
 
         If Not GarvadorApp.IsP2P Then
             If GarvadorApp.State = Constants.States.NewYork Then
-                acReports.Items.Add(New WinFormControls.cComboBoxItem(7, "NYS ACCES-VR Report Part II (MS Word)"))
-                acReports.Items.Add(New WinFormControls.cComboBoxItem(21, "NYS ACCES-VR Report Part II Detail (MS Excel)"))
+                acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.NYVESIDPartII, "NYS ACCES-VR Report Part II (MS Word)"))
+                acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.NYACCESDetail, "NYS ACCES-VR Report Part II Detail (MS Excel)"))
             End If
             If GarvadorApp.State = Constants.States.Michigan Then
                 ' MI and OH share code 25. The states are exclusive, so only one of them appears.
-                acReports.Items.Add(New WinFormControls.cComboBoxItem(25, "MI Quarterly Report (MS Excel)"))
+                acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.MIQtrReport, "MI Quarterly Report (MS Excel)"))
             End If
             If GarvadorApp.State = Constants.States.Ohio Then
-                acReports.Items.Add(New WinFormControls.cComboBoxItem(25, "OH SPIL Report (MS Excel)"))
+                acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.MIQtrReport, "OH SPIL Report (MS Excel)"))
             End If
         End If
         If GarvadorApp.IsP2P Then
-            acReports.Items.Add(New WinFormControls.cComboBoxItem(14, "P2P Parent Matches Report (MS Excel)"))
-            acReports.Items.Add(New WinFormControls.cComboBoxItem(24, "P2P New Support Parents (MS Excel)"))
-            acReports.Items.Add(New WinFormControls.cComboBoxItem(22, "P2P Spreadsheet Report (MS Excel)"))
-            acReports.Items.Add(New WinFormControls.cComboBoxItem(15, "P2P Summary Report (MS Word)"))
+            acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.ParentMatches, "P2P Parent Matches Report (MS Excel)"))
+            acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.P2PNewSupportParents, "P2P New Support Parents (MS Excel)"))
+            acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.P2PSpreadsheet, "P2P Spreadsheet Report (MS Excel)"))
+            acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.P2PSummary, "P2P Summary Report (MS Word)"))
         End If
-        acReports.Items.Add(New WinFormControls.cComboBoxItem(17, "People Report (MS Excel)"))
-        acReports.Items.Add(New WinFormControls.cComboBoxItem(18, "RSA Title VII Chapter 2 (MS Word)"))
-        acReports.Items.Add(New WinFormControls.cComboBoxItem(19, "RSA Title VII Chapter 2 Detail (MS Excel)"))
+        acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.PeopleReport, "People Report (MS Excel)"))
+        acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.RSATitleVIIChapter2, "RSA Title VII Chapter 2 (MS Word)"))
+        acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.RSATitleVIIChapter2Detail, "RSA Title VII Chapter 2 Detail (MS Excel)"))
         If GarvadorApp.State = Constants.States.SouthDakota Then
-            acReports.Items.Add(New WinFormControls.cComboBoxItem(20, "SD Billing Report (MS Excel)"))
-            acReports.Items.Add(New WinFormControls.cComboBoxItem(23, "SD Specialist Report (MS Excel)"))
+            acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.SDBilling, "SD Billing Report (MS Excel)"))
+            acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.SDSpecialist, "SD Specialist Report (MS Excel)"))
         End If
         If Not GarvadorApp.IsP2P Then
-            acReports.Items.Add(New WinFormControls.cComboBoxItem(4, "Services Report (MS Excel)"))
+            acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.Services, "Services Report (MS Excel)"))
         End If
-        acReports.Items.Add(New WinFormControls.cComboBoxItem(13, "Unduplicated People Served (MS Excel)"))
-        acReports.Items.Add(New WinFormControls.cComboBoxItem(10, "Work Log Report (MS Excel)"))
+        acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.UnduplicatedPeopleServed, "Unduplicated People Served (MS Excel)"))
+        acReports.Items.Add(New WinFormControls.cComboBoxItem(ReportConstants.Reports.WorkLogReport, "Work Log Report (MS Excel)"))
         If GarvadorApp.IsP2P Then
             QCReportToolStripMenuItem.Visible = False
         End If
