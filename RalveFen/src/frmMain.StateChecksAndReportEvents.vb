@@ -66,7 +66,7 @@ Partial Public Class frmMain
             ' another name for ID 17, the comparison flags it and the rebuild copies the corrected
             ' name.
             If GarvadorApp.State = GARVADOR.Core.Constants.States.NewYork Then
-                'Here we check to make sure they didn't enter the wrong spelling for "Spinal Cord Injury" as per Ticket # 2025
+                'Here we check to make sure they didn't enter the wrong spelling for "Spinal Cord Injury"
                 strSql = "SELECT [State Disability Codes - New York].DisabilityName From [State Disability Codes - New York] WHERE ((([State Disability Codes - New York].StateDisabilityID)=17))"
                 objTemp = GarvadorApp.DataClient.ExecuteScalar(strSql)
                 If objTemp <> Nothing Then
