@@ -14,9 +14,9 @@ Partial Public Class frmMain
 #Region "Menu Handers"
     Private Sub ConnectToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ConnectToolStripMenuItem.Click
         'Connect button.
-        Dim frmLogin As New frmConnect(GarvadorApp, GarvadorApp.MinFileServerVersion)
+        Dim frm As New frmConnect(GarvadorApp, GarvadorApp.MinFileServerVersion)
 
-        If frmLogin.ShowDialog() = DialogResult.OK Then
+        If frm.ShowDialog() = DialogResult.OK Then
             Try
                 ' SetupDataClient returns False on cancel or failure. Settings are saved only on
                 ' success; otherwise Init reconnects with the previous settings so the program
@@ -31,7 +31,7 @@ Partial Public Class frmMain
                 DoException(ex)
             End Try
         End If
-        frmLogin.Dispose()
+        frm.Dispose()
     End Sub
 
     Private Sub ExitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
