@@ -84,8 +84,8 @@ Module modMain
                     runMain = False
                 End If
                 If alArgs.Contains("/reports") Then
-                    Dim exBackup As Exception = Nothing
-                    Dim blnBackupSuccess As Boolean = False
+                    Dim exReport As Exception = Nothing
+                    Dim blnReportSuccess As Boolean = False
                     Try
                         If My.GarvadorApp.GetSettings AndAlso My.GarvadorApp.SetupDataClient(Nothing, 0, False, True) Then
                             If My.GarvadorApp.ServerType = DatabaseType.Access Then
@@ -112,11 +112,11 @@ Module modMain
                             LogEventViewer("Scheduled Report:  ZenviNix settings could not be retrieved.  Please review your settings in ZenviNix Manager to resolve the issue.  The report was NOT generated.", EventLogEntryType.Error)
                         End If
                     Catch ex As Exception
-                        exBackup = ex
+                        exReport = ex
                     End Try
-                    If Not exBackup Is Nothing Then
-                        LogEventViewer("An exception was caught when attempting a scheduled report of the ZenviNix database '" & My.GarvadorApp.AccessPath & "'.", EventLogEntryType.Error, exBackup)
-                    ElseIf blnBackupSuccess Then
+                    If Not exReport Is Nothing Then
+                        LogEventViewer("An exception was caught when attempting a scheduled report of the ZenviNix database '" & My.GarvadorApp.AccessPath & "'.", EventLogEntryType.Error, exReport)
+                    ElseIf blnReportSuccess Then
                         LogEventViewer("Scheduled report generated sucessfully from the database '" & My.GarvadorApp.AccessPath & "' succeeded.", EventLogEntryType.Information)
                     End If
 
