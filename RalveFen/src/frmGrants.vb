@@ -233,11 +233,11 @@ Public Class frmGrants
         Dim ErrMsg As String = String.Empty
 
         '  Cast Current Object
-        Dim GB2 As cGrantCode = CType(e.DbObject, cGrantCode)
+        Dim oGrant As cGrantCode = CType(e.DbObject, cGrantCode)
 
         ' Comparing a String to Nothing in VB is also true for an empty string, and the Trim check
         ' catches names that are only spaces.
-        If GB2.GrantName = Nothing OrElse GB2.GrantName.Trim.Length = 0 Then
+        If oGrant.GrantName = Nothing OrElse oGrant.GrantName.Trim.Length = 0 Then
             ErrMsg = "You must specify a Grant Name."
             dgvData.Focus()
             dgvData.Rows(e.RowIndex).Selected = True
@@ -247,12 +247,12 @@ Public Class frmGrants
 
         Else
             'ID column must have value
-            If GB2.GrantID = 0 Then
+            If oGrant.GrantID = 0 Then
                 ErrMsg = "You must specify a Grant ID number."
                 'Also need to make sure that a new definition is unique
                 'and not an existing code
-            ElseIf (GB2.IsNew AndAlso cGrantCode.GrantIDExists(GarvadorApp.DataClient, GB2.GrantID)) _
-                OrElse (Not GB2.IsNew AndAlso GB2.UniqueIdentifier <> GB2.GrantID AndAlso cGrantCode.GrantIDExists(GarvadorApp.DataClient, GB2.GrantID)) Then
+            ElseIf (oGrant.IsNew AndAlso cGrantCode.GrantIDExists(GarvadorApp.DataClient, oGrant.GrantID)) _
+                OrElse (Not oGrant.IsNew AndAlso oGrant.UniqueIdentifier <> oGrant.GrantID AndAlso cGrantCode.GrantIDExists(GarvadorApp.DataClient, oGrant.GrantID)) Then
                 ErrMsg = "The Grant ID you specified already exists, you must enter a different one."
             End If
 
