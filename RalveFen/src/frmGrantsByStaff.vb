@@ -93,7 +93,7 @@ Public Class frmGrantsByStaff
 
     End Sub
 
-    Private Sub frmHoursAllocation_FirstActivated() Handles MyBase.OnFirstActivated
+    Private Sub frmGrantsByStaff_FirstActivated() Handles MyBase.OnFirstActivated
         If dgvData.DataSource IsNot Nothing AndAlso dgvData.Rows.Count > 0 Then
             dgvData.Focus()
             ' With adding rows allowed, the last row is the blank new row, so focus lands ready to
@@ -102,7 +102,7 @@ Public Class frmGrantsByStaff
         End If
     End Sub
 
-    Private Sub frmHoursAllocation_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub frmGrantsByStaff_Load(sender As Object, e As EventArgs) Handles Me.Load
         FillStaff()
         ' Columns are built before binding so the GrantID field binds to the combo column.
         BuildGrid()

@@ -37,7 +37,7 @@ Public Class frmReceiveData
         End If
     End Sub
 
-    Private Sub frmBackup_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frmReceiveData_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         handleFormClose()
     End Sub
 
@@ -62,7 +62,7 @@ Public Class frmReceiveData
         End If
     End Sub
 
-    Private Sub frmBackup_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub frmReceiveData_Load(sender As Object, e As EventArgs) Handles Me.Load
         Dim dbFile As IO.FileInfo = Nothing
 
         If GarvadorApp.ServerType = GARVADOR.Core.DatabaseType.SQL Then
