@@ -811,7 +811,7 @@ Partial Public Class frmIRDetail
     ''' </summary>
     ''' <remarks>
     ''' </remarks>
-    Private Sub frmIRDetail_Activated() Handles MyBase.OnFirstActivated
+    Private Sub frmIRDetail_FirstActivated() Handles MyBase.OnFirstActivated
 
         ' For a known person, entry starts in the referral section. A new person starts at the
         ' first name.

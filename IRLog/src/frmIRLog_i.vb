@@ -303,7 +303,7 @@ GarvadorApp.DataClient.IsNullCheck("[HomePhone]", Chr(34) & Chr(34)) & ")) AS Se
     ''' Sets the checkbox from the current ResizeControls value. This raises CheckedChanged, which
     ''' writes the same value back.
     ''' </summary>
-    Private Sub frmIRLog_i_Activated() Handles Me.OnFirstActivated
+    Private Sub frmIRLog_i_FirstActivated() Handles Me.OnFirstActivated
         Me.chkDoNotResize.Checked = Not Me.ResizeControls
     End Sub
     Private Sub frmIRLog_i_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
