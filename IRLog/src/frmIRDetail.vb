@@ -433,7 +433,7 @@ Partial Public Class frmIRDetail
 
     End Sub
 
-    Private Sub mtxtZip_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtZip.Leave
+    Private Sub txtZip_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtZip.Leave
         Dim strSql As String
 
         ' Leave runs before validation writes the binding, so the zip is pushed to the person
