@@ -27,8 +27,6 @@ Partial Public Class frmMain
             ' enableForm(True, False) first or the form stays locked.
             enableForm(False, False)
 
-            Dim counties As String = getSelectedCounties()
-
             ' Index 0 of the letter list never counts as a chosen letter. This matches ReportArgs,
             ' which sends LetterID only for an index above 0.
             If chkLettersQue.Visible AndAlso chkLettersQue.Checked _

@@ -318,7 +318,6 @@ Partial Public Class frmMain
         sSql = "SELECT distinct People.CountyID,  Counties.County + ' (' + States.StateCode + ')' as CountyState FROM (People INNER JOIN Counties ON People.CountyID = Counties.CountyID) INNER JOIN States ON Counties.StateID = States.StateID Order by Counties.County + ' (' + States.StateCode + ')';"
 
         Dim dt As New DataTable
-        Dim dt2 As New DataTable
         Dim ds As New DataSet
         GarvadorApp.DataClient.DataAdapter(sSql).Fill(ds)
         dt = ds.Tables(0)
@@ -334,7 +333,6 @@ Partial Public Class frmMain
         Dim sSql As String = ""
         sSql = "Select GrantId, GrantName from [Grant Codes] where GrantName is not Null and GrantId is not null Order by GrantName"
         Dim dt As New DataTable
-        Dim dt2 As New DataTable
         Dim ds As New DataSet
         GarvadorApp.DataClient.DataAdapter(sSql).Fill(ds)
         dt = ds.Tables(0)
