@@ -26,7 +26,7 @@ Public Class frmOrgAdd
             Dim newOrg = New cOrganization(GarvadorApp.DataClient, False)
 
             If txtOrgname.Text.Length > 0 Then
-                newOrg.OrgName = txtOrgname.Text.ToString
+                newOrg.OrgName = txtOrgname.Text
                 newOrg.Notes = "This organization was added via the IRLog"
             Else
                 MessageBox.Show(Me, "You must enter an Organization Name to add an Organization.", "Organization Name Required", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -38,11 +38,11 @@ Public Class frmOrgAdd
 
             ' Empty optional fields are never assigned to the record.
             If txtContact.Text.Length > 0 Then
-                newOrg.POC = txtContact.Text.ToString()
+                newOrg.POC = txtContact.Text
             End If
 
             If txtPhone.Text.Length > 0 Then
-                newOrg.Phone = txtPhone.Text.ToString()
+                newOrg.Phone = txtPhone.Text
             End If
 
             newOrg.Add()
