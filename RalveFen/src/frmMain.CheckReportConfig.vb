@@ -513,7 +513,7 @@ Partial Public Class frmMain
             ' both.
             If IsNothing(Result) OrElse IsDBNull(Result) Then Result = ""
             If Result.ToString.Length > 0 Then
-                If Result.ToString <> CSRICode.ToString Then
+                If Result.ToString <> CSRICode Then
                     SQL = "Update [History Codes] Set Description = '" & CSRICode & "', Type = 'ILP Checklist' Where HistoryCodeID =" & Value
                     GarvadorApp.DataClient.ExecuteNonQuery(SQL)
                 End If
