@@ -58,7 +58,7 @@ Partial Public Class frmMain
 		' This name must match the one passed to CreateTask, or a second run would create a
 		' duplicate task instead of finding this one.
 		Dim task As fenvibex.TaskScheduler.Task = st.OpenTask("ZenviNix Manager Report Generation")
-		Dim bDoIt As DialogResultEx = DialogResultEx.Yes
+		Dim messageBoxResult As DialogResultEx = DialogResultEx.Yes
 
 		If (task Is Nothing) Then
 			task = st.CreateTask("ZenviNix Manager Report Generation")
@@ -67,14 +67,14 @@ Partial Public Class frmMain
 			UpdatingTask = True
 			' Yes edits the existing task, No deletes it, and Cancel leaves it untouched and only
 			' releases the objects below.
-			bDoIt = MessageBoxEx.Show(Me, "The scheduled task already exists, would you like to" & Environment.NewLine & "edit the settings or delete the scheduled task?", _
+			messageBoxResult = MessageBoxEx.Show(Me, "The scheduled task already exists, would you like to" & Environment.NewLine & "edit the settings or delete the scheduled task?", _
 																"Already Exists", MessageBoxButtonsEx.YesNoCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
 		End If
 
-		If (bDoIt = DialogResultEx.Yes) Then
-			Dim bSaveOK As DialogResult = DialogResult.OK
+		If (messageBoxResult = DialogResultEx.Yes) Then
+			Dim result As DialogResult = DialogResult.OK
 
-			' An existing task keeps its stored account, so no password is asked for and bSaveOK
+			' An existing task keeps its stored account, so no password is asked for and result
 			' stays OK, going straight to the schedule page.
 			If (UpdatingTask = False) Then
 				task.ApplicationName = Application.ExecutablePath
@@ -90,7 +90,7 @@ Partial Public Class frmMain
 
 				Dim sWinPass As String = String.Empty
 
-				bSaveOK = WinFormControls.InputBox.ShowDialog(sWinPass, Me, WinFormControls.InputBox.InputType.Password, _
+				result = WinFormControls.InputBox.ShowDialog(sWinPass, Me, WinFormControls.InputBox.InputType.Password, _
 																			"In order to create a Scheduled Task to generate reports at a given time, you must enter your Windows logon password to ensure that the process has sufficient permissions. " & Environment.NewLine & Environment.NewLine & _
 																			"NOTE that this is your Windows logon password, NOT the password you may use to access any ZenviNix applications." & Environment.NewLine & Environment.NewLine & _
 																			"BLANK PASSWORDS ARE NOT ALLOWED." & Environment.NewLine & Environment.NewLine & _
@@ -100,7 +100,7 @@ Partial Public Class frmMain
 
 				' Any result other than Cancel is taken as accepting the entered password, even a
 				' blank one.
-				If (bSaveOK <> DialogResult.Cancel) Then
+				If (result <> DialogResult.Cancel) Then
 					task.SetAccountInformation(Environment.UserName, sWinPass)
 
 					' Set to 3 hours
@@ -114,7 +114,7 @@ Partial Public Class frmMain
 
 			' If the password prompt was cancelled, the schedule page and Save are skipped
 			' entirely.
-			If (bSaveOK = DialogResult.OK) Then
+			If (result = DialogResult.OK) Then
 				If (task.DisplayPropertySheet(fenvibex.TaskScheduler.Task.PropPages.Schedule)) Then
 					' Check the next persistent time to ensure that everything went okay!
 					Dim bOK As Boolean = True
@@ -176,7 +176,7 @@ Partial Public Class frmMain
 
 			End If
 
-		ElseIf (bDoIt = DialogResultEx.No) Then
+		ElseIf (messageBoxResult = DialogResultEx.No) Then
 			Dim bDeleted As Boolean = False
 			Dim oEx As Exception = Nothing
 
