@@ -310,6 +310,8 @@ namespace fenvibex.DEncrypt.Core
 							}
 						}
 
+						// The file to copy is a zip: the single zip of the folder, or this file's own zip.
+						bool zipMade = Settings.CompressFiles && ( Settings.CompressSingleZip || sourceFile != originalFile );
 						bool encryptInTempFolder = false;
 						if ( Settings.EncryptFiles )
 						{
@@ -336,7 +338,7 @@ namespace fenvibex.DEncrypt.Core
 								m_Sec.EncryptFile( sourceFile, destFile, CryptKey, true );
 							}
 						}
-						else if ( Settings.CompressFiles && ( Settings.CompressSingleZip || sourceFile != originalFile ) )
+						else if ( zipMade )
 						{
 							destFile = sourceFile;
 						}
@@ -344,7 +346,7 @@ namespace fenvibex.DEncrypt.Core
 
 						if ( File.Exists( destFile ) )
 						{
-							if ( Settings.CompressFiles && ( Settings.CompressSingleZip || sourceFile != originalFile ) && sourceFile != destFile )
+							if ( zipMade && sourceFile != destFile )
 							{
 								try
 								{
