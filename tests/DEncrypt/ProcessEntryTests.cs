@@ -70,7 +70,7 @@ namespace DEncrypt.Tests
                 byte[] b = write(Path.Combine(src, "sub", "b.dat"));
 
                 Assert.Empty(run(ProcessType.Encrypt, src, enc, "secret", compress));
-                string[] encrypted = Directory.GetFiles(enc, "*", SearchOption.AllDirectories).Select(f => f.Substring(enc.Length)).OrderBy(f => f).ToArray();
+                string[] encrypted = filesIn(enc);
                 Assert.Equal(compress ? new[] { "/a_txt.zip.enc", "/sub/b_dat.zip.enc" } : new[] { "/a.txt.enc", "/sub/b.dat.enc" }, encrypted);
                 Assert.True(File.Exists(Path.Combine(src, "a.txt")));
 
