@@ -397,7 +397,7 @@ Public Class CommunityIssueCode
     Private Function GetNewID() As Integer
         Dim oResult As Object = m_oDataClient.ExecuteScalar("select Max(IssueID) from [Community Issue Codes]")
         If (IsDBNull(oResult)) Then
-            oResult = 1
+            oResult = 0
         End If
         ' The next key is one past the current maximum. For example, a highest IssueID of 41 gives
         ' 42.
