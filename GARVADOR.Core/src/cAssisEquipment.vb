@@ -524,9 +524,9 @@ Public Class cAssisEquipment
                 oEnum = m_UpdateHash.GetEnumerator
                 sCommand = "UPDATE [People-Assistance Junction] SET "
                 While oEnum.MoveNext
-                    If IsNumeric(oEnum.Value) Then
+                    If IsNumeric(oEnum.Value) AndAlso Not TypeOf oEnum.Value Is String Then
                         sCommand &= oEnum.Key & " = " & oEnum.Value & ", "
-                    ElseIf IsDate(oEnum.Value) Then
+                    ElseIf TypeOf oEnum.Value Is Date Then
                         ' An unset Date equals #12:00:00 AM# (1/1/0001 midnight). Both tests cover
                         ' that value, and a cleared date is stored as null.
                         If oEnum.Value = Nothing OrElse oEnum.Value = #12:00:00 AM# Then
