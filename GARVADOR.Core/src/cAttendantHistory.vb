@@ -615,9 +615,9 @@ Public Class cAttendantHistory
                     ' Attendant History UPDATE.
                     If enumerator.Key <> "AttendantHoursNeeded" And enumerator.Key <> "AttendantHoursUsed" Then
                         bUpdateAttendantHist = True
-                        If IsNumeric(enumerator.Value) Then
+                        If IsNumeric(enumerator.Value) AndAlso Not TypeOf enumerator.Value Is String Then
                             sSQL &= enumerator.Key & " = " & enumerator.Value & ", "
-                        ElseIf IsDate(enumerator.Value) Then
+                        ElseIf IsDate(enumerator.Value) AndAlso Not TypeOf enumerator.Value Is String Then
                             'fix for null dates
                             If enumerator.Value = Nothing OrElse enumerator.Value = CDate(Nothing) Then
                                 sSQL &= enumerator.Key & " = null, "
@@ -654,6 +654,7 @@ Public Class cAttendantHistory
                 ' The next Update compares against the state just written, not the one first
                 ' loaded.
                 m_UpdateHash.Clear()
+                m_sProviderPhone = fenvibex.DataTools.StringFormatting.MakeNumeric(m_sProviderPhone)
                 m_OriginalHashCode = Me.ToString().GetHashCode()
                 m_bIsNew = False
                 bIsSuccessful = True
@@ -747,6 +748,7 @@ Public Class cAttendantHistory
             ' The rNew flag set above was tracked by its setter. It is discarded here along with
             ' all other pending changes.
             m_UpdateHash.Clear()
+            m_sProviderPhone = fenvibex.DataTools.StringFormatting.MakeNumeric(m_sProviderPhone)
             m_OriginalHashCode = Me.ToString().GetHashCode()
             bIsSuccessful = True
         Catch ex As Exception
