@@ -14,6 +14,9 @@ Public Class cBatch
         Dim o As New cSentDocument(m_oDataClient)
         o.ServiceID = ServiceID
         Dim b As Boolean = o.Save()
+        If Not b Then
+            Return Nothing
+        End If
         o.ServiceID = ServiceID
 
         Return o
