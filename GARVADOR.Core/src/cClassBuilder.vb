@@ -40,6 +40,7 @@ Public Class cClassBuilder
         If CInt(m_oDataClient.ExecuteScalar(SQL)) > 0 Then bIsReplicable = True
 
         Dim tw As TextWriter = New StreamWriter(m_sPath)
+        Try
 
         'Generate header info (class definition)...
         tw.WriteLine("Imports fenvibex.DataTools")
@@ -91,6 +92,7 @@ Public Class cClassBuilder
                 tw.WriteLine("" & vbTab & "Private " & privateName & " As " & dataType & " = Nothing")
             End If
         Loop
+        oDr.Close()
         oDr = Nothing
         tw.WriteLine("")
         If bIsReplicable Then
@@ -105,6 +107,7 @@ Public Class cClassBuilder
                 tw.WriteLine("" & vbTab & "Public Event " & oDr("COLUMN_NAME") & "Changed As EventHandler")
             End If
         Loop
+        oDr.Close()
         oDr = Nothing
         tw.WriteLine("")
 
@@ -146,6 +149,7 @@ Public Class cClassBuilder
                 tw.WriteLine("" & vbTab + "End Property")
             End If
         Loop
+        oDr.Close()
         oDr = Nothing
 
         'Generate HasChanges and IsNew properties
@@ -203,6 +207,7 @@ Public Class cClassBuilder
                 tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + "If Not IsDBNull(oDr(" & Chr(34) & oDr("COLUMN_NAME") & Chr(34) & ")) Then Me." & oDr("COLUMN_NAME") & " = oDr(" & Chr(34) & oDr("COLUMN_NAME") & Chr(34) & ")")
             End If
         Loop
+        oDr.Close()
         oDr = Nothing
 
         tw.WriteLine("")
@@ -229,6 +234,7 @@ Public Class cClassBuilder
             GetColSchema(oDr("COLUMN_NAME"), oDr("DATA_TYPE"))
             tw.WriteLine("" & vbTab + vbTab + "sb.Append(" & Chr(34) & oDr("COLUMN_NAME") & ": " & Chr(34) & " & Me." & oDr("COLUMN_NAME") & " & Environment.NewLine)")
         Loop
+        oDr.Close()
         oDr = Nothing
         tw.WriteLine("")
         tw.WriteLine("" & vbTab + vbTab + "Return sb.ToString()")
@@ -249,6 +255,7 @@ Public Class cClassBuilder
                 tw.WriteLine("" & vbTab + vbTab + "" & privateName & " = Nothing")
             End If
         Loop
+        oDr.Close()
         oDr = Nothing
         tw.WriteLine("")
         tw.WriteLine("" & vbTab + vbTab + "m_bIsNew = True")
@@ -283,7 +290,9 @@ Public Class cClassBuilder
         tw.WriteLine("")
         tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + "SQL = " & Chr(34) & "UPDATE [" & _sTableName & "] SET " & Chr(34))
         tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + "While myEnumerator.MoveNext()")
-        tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + vbTab + "If IsNumeric(myEnumerator.Value) Then")
+        tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + vbTab + "If TypeOf myEnumerator.Value Is Boolean Then")
+        tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + vbTab + vbTab + "SQL = SQL & myEnumerator.Key & " & Chr(34) & " = " & Chr(34) & " & IIf(CBool(myEnumerator.Value), " & Chr(34) & "1" & Chr(34) & ", " & Chr(34) & "0" & Chr(34) & ") & " & Chr(34) & ", " & Chr(34))
+        tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + vbTab + "ElseIf IsNumeric(myEnumerator.Value) AndAlso Not TypeOf myEnumerator.Value Is String Then")
         tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + vbTab + vbTab + "SQL = SQL & myEnumerator.Key & " & Chr(34) & " = " & Chr(34) & " & myEnumerator.Value & " & Chr(34) & ", " & Chr(34))
         tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + vbTab + "ElseIf IsDate(myEnumerator.Value) Then")
         tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + vbTab + vbTab + "If myEnumerator.Value = Nothing OrElse myEnumerator.Value = Date.MinValue Then")
@@ -356,6 +365,7 @@ Public Class cClassBuilder
                 tw.Write("" & sColName & ", ")
             End If
         Loop
+        oDr.Close()
         oDr = Nothing
         tw.Write(Chr(34) & Environment.NewLine)
         tw.WriteLine("" & vbTab + vbTab + vbTab + "SQL = SQL.Remove(SQL.Length - 2, 2)")
@@ -369,20 +379,19 @@ Public Class cClassBuilder
                 ElseIf dataType = "Date" Then
                     tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + "IIf(" & privateName & " <> Nothing, m_oDataClient.FormatDate(" & privateName & ")," & Chr(34) & "Null" & Chr(34) & ") & " & Chr(34) & ", " & Chr(34) & " & _")
                 ElseIf dataType = "Boolean" Then
-                    tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + "IIf(" & privateName & " <> Nothing, " & privateName & ", " & Chr(34) & "0" & Chr(34) & ") & " & Chr(34) & ", " & Chr(34) & " & _")
+                    tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + "IIf(" & privateName & ", " & Chr(34) & "1" & Chr(34) & ", " & Chr(34) & "0" & Chr(34) & ") & " & Chr(34) & ", " & Chr(34) & " & _")
                 Else
                     tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + "IIf(" & privateName & " <> Nothing, " & privateName & ", " & Chr(34) & "Null" & Chr(34) & ") & " & Chr(34) & ", " & Chr(34) & " & _")
                 End If
             End If
         Loop
+        oDr.Close()
         oDr = Nothing
         tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + Chr(34) & Chr(34))
         tw.WriteLine("" & vbTab + vbTab + vbTab + "SQL = SQL.Remove(SQL.Length - 2, 2)")
         tw.WriteLine("" & vbTab + vbTab + vbTab + "SQL = SQL & " & Chr(34) & ")" & Chr(34))
         tw.WriteLine("")
-        tw.WriteLine("" & vbTab + vbTab + vbTab + "m_oDataClient.ExecuteNonQuery(SQL)")
-        tw.WriteLine("")
-        tw.WriteLine("" & vbTab + vbTab + vbTab + "SQL = " & Chr(34) & "SELECT MAX(" & sPKColName & ") FROM [" & _sTableName & "]" & Chr(34))
+        tw.WriteLine("" & vbTab + vbTab + vbTab + "SQL = SQL & " & Chr(34) & "; SELECT SCOPE_IDENTITY()" & Chr(34))
         tw.WriteLine("" & vbTab + vbTab + vbTab + "m_i" & sPKColName & " = m_oDataClient.ExecuteScalar(SQL)")
         tw.WriteLine("")
         tw.WriteLine("" & vbTab + vbTab + vbTab + "m_bIsNew = False")
@@ -470,7 +479,9 @@ Public Class cClassBuilder
             tw.WriteLine("End Class")
         End If
 
-        tw.Close()
+        Finally
+            tw.Close()
+        End Try
 
     End Sub
     Private Sub GetColSchema(ByVal _sColName As String, ByVal _sDataType As String)
