@@ -44,7 +44,7 @@ Public Class cColResults
     ''' The enum is converted to the integer key that the base collection looks up.
     ''' </summary>
     Public Function Exists(ByVal ResultTypeID As enumResultType) As Boolean
-        Return Exists(CInt(ResultTypeID))
+        Return MyBase.Exists(CInt(ResultTypeID))
     End Function
 
     Public Function Results(ByVal resultTypeID As enumResultType) As cResult
