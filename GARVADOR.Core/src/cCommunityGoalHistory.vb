@@ -437,6 +437,9 @@ Implements fenvibex.DataTools.IDatabaseObject
         Dim oDR As IDataReader = Nothing
         Try
             Clear()
+            ' Link tables read for another record (or before the first Load) are dropped.
+            If m_dsProjects IsNot Nothing AndAlso Not m_dsProjects.Tables.Contains("Projects" & _HID) Then m_dsProjects = Nothing
+            If m_dsEvents IsNot Nothing AndAlso Not m_dsEvents.Tables.Contains("Events" & _HID) Then m_dsEvents = Nothing
             strSQL = "SELECT * FROM [Community Goal History] WHERE HID = " & CStr(_HID)
             oDR = m_oDataClient.ExecuteReader(strSQL)
             If oDR.Read() Then
@@ -597,9 +600,9 @@ Implements fenvibex.DataTools.IDatabaseObject
                 Do While ItemsEnum.MoveNext()
                     sKey = CStr(ItemsEnum.Key)
                     FieldValue = ItemsEnum.Value
-                    If IsNumeric(FieldValue) Then
+                    If Not TypeOf FieldValue Is String AndAlso IsNumeric(FieldValue) Then
                         sSQL &= sKey & " = " & CStr(FieldValue) & ", "
-                    ElseIf IsDate(FieldValue) Then
+                    ElseIf TypeOf FieldValue Is Date Then
                         ' Date.MinValue is the "not set" marker for dates, matching Clear and Add,
                         ' and is written as null.
                         If FieldValue = Nothing OrElse FieldValue = Date.MinValue Then
