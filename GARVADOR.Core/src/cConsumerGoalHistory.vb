@@ -706,9 +706,9 @@ Public Class cConsumerGoalHistory
 				"SET "
 
 			While ide.MoveNext
-				If IsNumeric(ide.Value) Then
+				If Not TypeOf ide.Value Is String AndAlso IsNumeric(ide.Value) Then
 					sSQL &= ide.Key & " = " & ide.Value & ", "
-				ElseIf IsDate(ide.Value) Then
+				ElseIf TypeOf ide.Value Is Date Then
 					' An unset Date equals Date.MinValue, so a cleared date is written as NULL
 					' rather than as that minimum date.
 					If ide.Value = Nothing OrElse ide.Value = Date.MinValue Then
