@@ -268,9 +268,9 @@ Public Class cConsumerGoalStandards
 				While oEnumer.MoveNext
 					' GoalCode, AccessCode and Active are Integers in the hash, so they go in
 					' unquoted. Active is written as -1 or 0.
-					If IsNumeric(oEnumer.Value) Then
+					If TypeOf oEnumer.Value Is Integer Then
 						SQL &= (oEnumer.Key & " = " & oEnumer.Value & ", ")
-					ElseIf IsDate(oEnumer.Value) Then
+					ElseIf TypeOf oEnumer.Value Is DateTime Then
 						If oEnumer.Value = Nothing Or oEnumer.Value = DateTime.MinValue Then
 							SQL &= (oEnumer.Key & " = null, ")
 						Else
@@ -336,7 +336,7 @@ Public Class cConsumerGoalStandards
 			SQL = SQL.Remove(SQL.Length - 2, 2)
 			' A GoalType or Description of "" and an AccessCode of 0 are inserted as Null.
 			' GoalCode is always quoted, so 0 goes in as '0'.
-			SQL = SQL & ") VALUES (" & IIf(m_sGoalType <> Nothing, CDataClientBase.Quote(m_sGoalType), "Null") & ", " & CDataClientBase.Quote(m_iGoalCode.ToString) & ", " & IIf(m_iAccessCode <> Nothing, CDataClientBase.Quote(m_iAccessCode.ToString), "Null") & ", " & IIf(m_sDescription <> Nothing, CDataClientBase.Quote(m_sDescription), "Null") & ", " & IIf(m_bActive <> Nothing, m_bActive, 1) & ", " & ""
+			SQL = SQL & ") VALUES (" & IIf(m_sGoalType <> Nothing, CDataClientBase.Quote(m_sGoalType), "Null") & ", " & CDataClientBase.Quote(m_iGoalCode.ToString) & ", " & IIf(m_iAccessCode <> Nothing, CDataClientBase.Quote(m_iAccessCode.ToString), "Null") & ", " & IIf(m_sDescription <> Nothing, CDataClientBase.Quote(m_sDescription), "Null") & ", " & m_bActive & ", " & ""
 
 			' Remove the Trailing Comma from the SQL, then close it
 			SQL = SQL.Remove(SQL.Length - 2, 2)
@@ -351,8 +351,6 @@ Public Class cConsumerGoalStandards
 			' The new ID is taken as the largest StandardGoalID in the table after the insert.
 			m_iStandardGoalID = m_oDataClient.ExecuteScalar(SQL)
 			m_bIsNew = False
-			' The object takes the Active the insert stored, so the baseline below matches the row.
-			If Not Active Then Active = True
 			'Reset the Hash Table and get the new Hash Code
 			m_UpdateHash.Clear()
 			m_OriginalHashCode = Me.ToString.GetHashCode()
