@@ -648,11 +648,11 @@ Public Class cConsumerHistory
                 While oEnumerator.MoveNext
                     oChangeValue = oEnumerator.Value
 
-                    ' Numbers are written unquoted. Dates equal to DateTime.MinValue and empty
-                    ' strings become null, and other values are quoted.
-                    If IsNumeric(oChangeValue) Then
+                    ' Numbers are written unquoted, except in Notes. Dates equal to DateTime.MinValue
+                    ' and empty strings become null, and other values are quoted.
+                    If oEnumerator.Key <> "Notes" AndAlso IsNumeric(oChangeValue) Then
                         sSQL &= oEnumerator.Key & " = " & oChangeValue & ", "
-                    ElseIf IsDate(oChangeValue) Then
+                    ElseIf oEnumerator.Key <> "Notes" AndAlso IsDate(oChangeValue) Then
                         If oChangeValue = Nothing OrElse oChangeValue = Date.MinValue Then
                             sSQL &= oEnumerator.Key & " = null, "
                         Else
