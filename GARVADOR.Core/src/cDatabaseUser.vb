@@ -32,6 +32,7 @@ Public Class cDatabaseUser
 	''' Backs a Boolean property, so True is stored as -1 and any nonzero value reads back as True.
 	''' </summary>
 	Private m_bActive As Int32 = 0
+	Private m_bActiveSet As Boolean = False
 	Private m_sSSAID As String = ""
 	Private m_bHighContrast As Int32 = 0
 
@@ -292,6 +293,7 @@ Public Class cDatabaseUser
 			Return m_bActive
 		End Get
 		Set(ByVal _Active As Boolean)
+			m_bActiveSet = True
 			If m_bActive <> _Active Then
 				m_bActive = _Active
 
@@ -749,6 +751,7 @@ Public Class cDatabaseUser
 		m_dtDateEntered = Nothing
 		m_iFlags = Nothing
 		m_bActive = Nothing
+		m_bActiveSet = False
 		m_sSSAID = Nothing
 		m_bHighContrast = Nothing
 
@@ -796,11 +799,11 @@ Public Class cDatabaseUser
 				sSQL = "UPDATE [Database Users] SET "
 
 				While objIterate.MoveNext
-					' Tested in this order: numbers, then dates, then strings. A string that looks
-					' numeric, such as an all-digit EmployeeID, is written unquoted.
-					If IsNumeric(objIterate.Value) Then
+					' Tested in this order: numbers, then dates, then strings. String values are
+					' always written quoted, even when they look numeric or like dates.
+					If Not TypeOf objIterate.Value Is String AndAlso IsNumeric(objIterate.Value) Then
 						sSQL = sSQL & objIterate.Key & "=" & objIterate.Value & ", "
-					ElseIf IsDate(objIterate.Value) Then
+					ElseIf Not TypeOf objIterate.Value Is String AndAlso IsDate(objIterate.Value) Then
 						' DateEntered left at its default (DateTime.MinValue) is written as NULL.
 						If objIterate.Value = Nothing OrElse objIterate.Value = DateTime.MinValue Then
 							sSQL = sSQL & objIterate.Key & " = null, "
@@ -863,10 +866,9 @@ Public Class cDatabaseUser
 		Dim sSQL As String
 
 		Try
-			' Writes every field, not just those in m_UpdateHash. ScreenReaderUser is not among
-			' the inserted columns.
+			' Writes every field, not just those in m_UpdateHash.
 			sSQL = "INSERT INTO [Database Users] " & _
-				"(EmployeeID, Initials, FirstName, LastName, UserName, UserLevel, DefaultFormID, DateEntered, Flags, Active, SSAID, HighContrast, Title, Dept, Office, Designation, Email, OfficePhone, GrantID) " & _
+				"(EmployeeID, Initials, FirstName, LastName, UserName, UserLevel, DefaultFormID, DateEntered, Flags, Active, SSAID, HighContrast, Title, Dept, Office, Designation, Email, OfficePhone, GrantID, ScreenReaderUser) " & _
 				"VALUES (" & _
 												IIf(m_sEmployeeID <> Nothing, CDataClientBase.Quote(m_sEmployeeID), "Null") & ", " & _
 												IIf(m_sInitials <> Nothing, CDataClientBase.Quote(m_sInitials), "Null") & ", " & _
@@ -877,7 +879,7 @@ Public Class cDatabaseUser
 												IIf(m_iDefaultFormID <> Nothing, m_iDefaultFormID, "Null") & ", " & _
 												IIf(m_dtDateEntered <> Nothing, m_oDataClient.FormatDate(m_dtDateEntered), "Null") & ", " & _
 												IIf(m_iFlags <> Nothing, m_iFlags, "Null") & ", " & _
-												IIf(m_bActive <> Nothing, m_bActive, 1) & ", " & _
+												IIf(m_bActive <> Nothing OrElse m_bActiveSet, m_bActive, 1) & ", " & _
 												IIf(m_sSSAID <> Nothing, CDataClientBase.Quote(m_sSSAID), "Null") & ", " & _
 												IIf(m_bHighContrast <> Nothing, m_bHighContrast, 0) & ", " & _
 												IIf(m_sTitle <> Nothing, CDataClientBase.Quote(m_sTitle), "Null") & ", " & _
@@ -886,19 +888,19 @@ Public Class cDatabaseUser
 												IIf(m_sDesignation <> Nothing, CDataClientBase.Quote(m_sDesignation), "Null") & ", " & _
 												IIf(m_sEmail <> Nothing, CDataClientBase.Quote(m_sEmail), "Null") & ", " & _
 												IIf(m_sOfficePhone <> Nothing, CDataClientBase.Quote(m_sOfficePhone), "Null") & ", " & _
-												IIf(m_iGrantID <> Nothing, m_iGrantID, "Null") & ")"
+												IIf(m_iGrantID <> Nothing, m_iGrantID, "Null") & ", " & _
+												m_bScreenReaderUser & ")"
 			m_oDataClient.ExecuteNonQuery(sSQL)
 
 			' The new row's ID is taken as the table's highest UserID.
 			sSQL = "SELECT MAX(UserID) FROM [Database Users]"
 			m_iUserID = m_oDataClient.ExecuteScalar(sSQL)
 
-			' The object takes what the insert stored (Active 1 for 0, the names formatted, no screen
-			' reader flag), so the baseline below matches the row.
-			If Not Active Then Active = True
+			' The object takes what the insert stored (Active 1 when never set, the names formatted),
+			' so the baseline below matches the row.
+			If Not m_bActiveSet Then Active = True
 			FirstName = StringFormatting.FormatString(FirstName)
 			LastName = StringFormatting.FormatString(LastName)
-			ScreenReaderUser = False
 			m_UpdateHash.Clear()
 			m_OriginalHashCode = Me.ToString.GetHashCode
 			m_bIsNew = False

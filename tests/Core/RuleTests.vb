@@ -59,7 +59,7 @@ Public Class RuleTests
     <SqlFact>
     Public Sub NewCodesAreSavedAgainAfterTheirAdd()
         ' As the Manager's Config grids: a new row is added, its Add storing what the object does not
-        ' hold (Active for an inactive row; a user's names formatted and no screen-reader flag), then
+        ' hold (Active for a row whose Active was never set; a user's names formatted), then
         ' renamed and saved again on the same object, which then matches its row.
         Dim user As New cDatabaseUser(m_oDc) With {.FirstName = "ada", .LastName = "lovelace", .ScreenReaderUser = True}
         Dim disability As New cDisabilityCode(m_oDc), service As New cService(m_oDc)
