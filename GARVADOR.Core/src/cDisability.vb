@@ -308,7 +308,7 @@ Public Class cDisability
         Dim sSQL As String = "Select Max(DisOrder) from Disabilities where PersonID =" & m_iPersonID
         Dim iDisOrder As Object = m_oDataClient.ExecuteScalar(sSQL)
         If IsDBNull(iDisOrder) Then
-            iDisOrder = 1
+            iDisOrder = 0
         End If
         ' Places the entry after the person's highest existing DisOrder. For example, a maximum of
         ' 3 gives 4.
@@ -468,10 +468,10 @@ Public Class cDisability
                 While dicEnum.MoveNext
                     ' IsNumeric is True for Booleans, which are then concatenated as their text
                     ' form.
-                    If IsNumeric(dicEnum.Value) Then
+                    If Not TypeOf dicEnum.Value Is String AndAlso IsNumeric(dicEnum.Value) Then
                         ' No special treatment - numerals or booleans
                         sSQL &= dicEnum.Key & " = " & dicEnum.Value & ", "
-                    ElseIf IsDate(dicEnum.Value) Then
+                    ElseIf Not TypeOf dicEnum.Value Is String AndAlso IsDate(dicEnum.Value) Then
                         ' Date special treatment
                         If dicEnum.Value = Nothing OrElse dicEnum.Value = Date.MinValue Then
                             sSQL &= dicEnum.Key & " = null, "
