@@ -470,12 +470,12 @@ Public Class cDisabilityCode : Implements IDatabaseObject
                 While _IDCT.MoveNext()
 
 
-                    ' Order matters. Any value that IsNumeric accepts is written unquoted,
-                    ' including a numeric string such as NCDSCode "12". Dates come next. Other
-                    ' values are quoted with Quote.
-                    If (IsNumeric(_IDCT.Value)) Then
+                    ' Order matters. A non-string value that IsNumeric accepts is written
+                    ' unquoted; a numeric string such as NCDSCode "12" is not. Non-string dates
+                    ' come next. Other values are quoted with Quote.
+                    If (Not TypeOf _IDCT.Value Is String AndAlso IsNumeric(_IDCT.Value)) Then
                         _SQL = _SQL & _IDCT.Key & " = " & _IDCT.Value & ", "
-                    ElseIf (IsDate(_IDCT.Value)) Then
+                    ElseIf (Not TypeOf _IDCT.Value Is String AndAlso IsDate(_IDCT.Value)) Then
                         If (_IDCT.Value = Nothing OrElse _IDCT.Value = Date.MinValue) Then
                             _SQL = _SQL & _IDCT.Key & " = null, "
                         Else
@@ -500,13 +500,13 @@ Public Class cDisabilityCode : Implements IDatabaseObject
                 If m_oDataClient.ExecuteNonQuery(_SQL) = 1 Then
                     ' The stored key moves to the new ID only when exactly one row was updated.
                     m_iDisabilityIDOriginal = m_iDisabilityID
-                End If
 
-                ' The change list is cleared and the hash retaken even when no row matched.
-                m_UpdateHash.Clear()
-                m_OriginalHashCode = Me.ToString().GetHashCode()
-                m_bIsNew = False
-                _bTmp = True
+                    ' The change list is cleared and the hash retaken only when a row matched.
+                    m_UpdateHash.Clear()
+                    m_OriginalHashCode = Me.ToString().GetHashCode()
+                    m_bIsNew = False
+                    _bTmp = True
+                End If
 
             Catch ex As Exception
                 Throw ex
