@@ -425,9 +425,9 @@ Public Class cDomesticStatus
                        ' Check for numeric first.  Since IsDate returns true for 
                        ' integers between 1 and 2958465.  Otherwise 101590 might be
                        ' misinterpretted as a date.
-                       If IsNumeric(pairs.Value) Then
+                       If pairs.Key <> "Notes" AndAlso IsNumeric(pairs.Value) Then
                            sSQL &= pairs.Key & " = " & pairs.Value & ", "
-                       ElseIf IsDate(pairs.Value) Then
+                       ElseIf pairs.Key <> "Notes" AndAlso IsDate(pairs.Value) Then
 
                            ' Clear leaves the date as Nothing and a new instance starts at
                            ' MinValue; both are stored as null.
