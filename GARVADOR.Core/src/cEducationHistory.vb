@@ -338,9 +338,9 @@ Public Class cEducationHistory
                 Dim oDE As IDictionaryEnumerator = m_UpdateHash.GetEnumerator()
                 sSQL = "UPDATE [Education History] SET "
                 Do While oDE.MoveNext()
-                    If IsNumeric(oDE.Value)
+                    If oDE.Key <> "Notes" AndAlso IsNumeric(oDE.Value)
                         sSQL = sSQL & oDE.Key & " = " & oDE.Value & ", "
-                    ElseIf IsDate(oDE.Value) = True Then
+                    ElseIf oDE.Key <> "Notes" AndAlso IsDate(oDE.Value) = True Then
                         ' A MinValue date is stored as null, which is also what Load leaves in
                         ' place when the column is null.
                         If oDE.Value = Nothing Or oDE.Value = Date.MinValue Then
