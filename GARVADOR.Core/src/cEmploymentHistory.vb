@@ -966,7 +966,7 @@ Public Class cEmploymentHistory
                             sSQL = sSQL & enumerator.Key & " = " & CDataClientBase.Quote(CStr(enumerator.Value)) & ", "
                         End If
                     ElseIf IsNumeric(enumerator.Value) Then
-                        sSQL = sSQL & enumerator.Key & " = " & enumerator.Value & ", "
+                        sSQL = sSQL & enumerator.Key & " = " & Convert.ToString(enumerator.Value, System.Globalization.CultureInfo.InvariantCulture) & ", "
                     ElseIf IsDate(enumerator.Value) Then
                         ' An unset Date equals Date.MinValue (Nothing), and that is written as
                         ' null rather than as a real date.
@@ -987,10 +987,13 @@ Public Class cEmploymentHistory
                 sSQL = sSQL & " WHERE HID=" & m_iHID
                 m_oDataClient.ExecuteNonQuery(sSQL)
 
-                ' Once written, the pending changes are dropped and the snapshot is retaken. A
-                ' later Update then compares the row against the values just saved.
+                ' Once written, the pending changes are dropped and the snapshot is retaken from
+                ' the stored row as Load presents it. A later Update then compares the row against
+                ' the values just saved. If no row exists, the changes are kept and False is returned.
+                Dim oSaved As New cEmploymentHistory(m_oDataClient, m_bIsReplica)
+                If Not oSaved.Load(m_iHID) Then Exit Function
                 m_UpdateHash.Clear()
-                m_OriginalHashCode = Me.ToString.GetHashCode
+                m_OriginalHashCode = oSaved.GetHashCode
 
                 ' A successful update means the row exists, so the object is no longer new even if
                 ' it had been cleared or deleted earlier.
