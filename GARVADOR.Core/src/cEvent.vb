@@ -404,6 +404,11 @@ Public Class cEvent
 		m_iGrantID = 0
 
 
+        If (m_dsGoals IsNot Nothing) Then m_dsGoals.Dispose()
+        m_dsGoals = Nothing
+        If (m_dsProjects IsNot Nothing) Then m_dsProjects.Dispose()
+        m_dsProjects = Nothing
+
         m_bIsNew = True
     End Sub
 
@@ -411,7 +416,7 @@ Public Class cEvent
     Public Function Update(Optional CheckForDifferences As Boolean = True) As Boolean Implements IDatabaseObject.Update
 
         Dim blnReturn As Boolean = False
-        If (Me.HasChanges) Then
+        If (Me.HasChanges OrElse (m_dsGoals IsNot Nothing AndAlso m_dsGoals.HasChanges()) OrElse (m_dsProjects IsNot Nothing AndAlso m_dsProjects.HasChanges())) Then
             If CheckForDifferences Then
                 Dim TempData As New cEvent(m_oDataClient)
                 TempData.Load(EventID)
@@ -427,9 +432,9 @@ Public Class cEvent
                 Dim oReader As IDictionaryEnumerator = m_UpdateHash.GetEnumerator
                 strSQL = "UPDATE [Events] SET "
                 While (oReader.MoveNext)
-                    If (IsNumeric(oReader.Value)) Then
+                    If (TypeOf oReader.Value Is Integer) Then
                         strSQL = strSQL & oReader.Key & " = " & oReader.Value & ", "
-                    ElseIf (IsDate(oReader.Value)) Then
+                    ElseIf (TypeOf oReader.Value Is Date) Then
                         ' An unset Date is #12:00:00 AM# on 1/1/0001, which is also Nothing for
                         ' Date, so a cleared EventDate is stored as null rather than as that date.
                         If (oReader.Value = Nothing OrElse oReader.Value = #12:00:00 AM#) Then
@@ -448,20 +453,20 @@ Public Class cEvent
                         End If
                     End If
                 End While
-                ' HasChanges guarantees at least one entry, so there is always a trailing ", " to
-                ' drop here.
+                ' A changed column leaves a trailing ", " to drop here. With no changed column the
+                ' statement is not run.
                 strSQL = strSQL.Remove(strSQL.Length - 2, 2)
 
                 strSQL = strSQL & " WHERE EventID=" & m_iEventID
 
-                m_oDataClient.ExecuteNonQuery(strSQL)
+                If (m_UpdateHash.Count > 0) Then m_oDataClient.ExecuteNonQuery(strSQL)
 
                 m_UpdateHash.Clear()
                 m_OriginalHashCode = ToString.GetHashCode
                 m_bIsNew = False
 
                 ' Goal and project links are saved only from here, so they are written only when
-                ' at least one field has changed.
+                ' a field or a link table has changed.
                 UpdateGoals()
                 UpdateProjects()
                 blnReturn = True
