@@ -607,7 +607,7 @@ Public Class cGrantCode
         ' Provisional id, Max(GrantID) + 1 at the time of construction. Add checks it again
         ' because another record may take it before this one is saved.
         m_iGrantID = GetNewID()
-        m_iGrantIDOriginal = m_iGrantID
+        m_iGrantIDOriginal = 0
     End Sub
 
 #End Region
@@ -789,7 +789,7 @@ Public Class cGrantCode
 
                     ' Numbers go in unquoted, Nothing or Date.MinValue dates and empty strings
                     ' become null, and other values are quoted by Quote.
-                    If IsNumeric(iterator.Value) Then
+                    If IsNumeric(iterator.Value) AndAlso Not TypeOf iterator.Value Is String Then
                         s_DBQuery &= iterator.Key & " = " & iterator.Value & ", "
                     ElseIf IsDate(iterator.Value) Then
                         If iterator.Value = Nothing OrElse iterator.Value = Date.MinValue Then
