@@ -479,10 +479,10 @@ Public Class cIncomeHistory
 
 				'Iterate through the hash adding them to the SQL
 				While oUpdateEnum.MoveNext
-					If IsNumeric(oUpdateEnum.Value) Then
+					If oUpdateEnum.Key <> "Notes" AndAlso IsNumeric(oUpdateEnum.Value) Then
 						'Numbers
 						sSQL = sSQL & oUpdateEnum.Key & " = " & oUpdateEnum.Value & ", "
-					ElseIf IsDate(oUpdateEnum.Value) Then
+					ElseIf oUpdateEnum.Key <> "Notes" AndAlso IsDate(oUpdateEnum.Value) Then
 						'Dates
 						If oUpdateEnum.Value = Nothing OrElse oUpdateEnum.Value = Date.MinValue Then
 							' An unset date (Nothing, which equals Date.MinValue) is stored as
@@ -591,7 +591,9 @@ Public Class cIncomeHistory
 
 			m_bIsNew = False
 			Me.m_UpdateHash.Clear()
-			m_OriginalHashCode = Me.ToString.GetHashCode
+			Dim oStored As New cIncomeHistory(m_oDataClient, m_bIsReplica)
+			oStored.Load(m_iHID)
+			m_OriginalHashCode = oStored.GetHashCode
 			bRetVal = True
 
 		Catch ex As Exception
