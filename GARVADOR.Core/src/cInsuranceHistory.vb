@@ -625,11 +625,11 @@ Public Class cInsuranceHistory
 
                 ' Numeric values don't need any special formatting;
                 ' so we'll just put the original value in
-                If IsNumeric(myenumerator.Value) = True Then
+                If IsNumeric(myenumerator.Value) = True AndAlso Not TypeOf myenumerator.Value Is String Then
 
                     sSQL &= myenumerator.Key & " = " & myenumerator.Value & ", "
 
-                ElseIf IsDate(myenumerator.Value) = True Then
+                ElseIf TypeOf myenumerator.Value Is Date Then
 
                     ' An unset Date holds Date.MinValue, the same value as Nothing, and is
                     ' stored as NULL.
