@@ -390,9 +390,9 @@ Public Class cIntakeHistory
                 sWriteString = "UPDATE [Intake History] SET "
                 While enumer.MoveNext
 
-                    If IsNumeric(enumer.Value) = True Then
+                    If IsNumeric(enumer.Value) = True AndAlso Not TypeOf enumer.Value Is String Then
                         sWriteString = sWriteString & enumer.Key & " = " & enumer.Value & ", "
-                    ElseIf IsDate(enumer.Value) = True Then
+                    ElseIf IsDate(enumer.Value) = True AndAlso Not TypeOf enumer.Value Is String Then
                         ' An unset Date and midnight on 1/1/0001 are the same value, and both
                         ' are written as null.
                         If enumer.Value = Nothing OrElse enumer.Value = #12:00:00 AM# Then
