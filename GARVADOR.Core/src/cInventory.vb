@@ -398,7 +398,7 @@ Public Class cInventory
         While oEnum.MoveNext
           ' Numeric values are written unquoted. The Value column is written bracketed in the
           ' next branch.
-          If IsNumeric(oEnum.Value) AndAlso oEnum.Key <> "Value" Then
+          If IsNumeric(oEnum.Value) AndAlso Not TypeOf oEnum.Value Is String AndAlso oEnum.Key <> "Value" Then
             sSQL &= oEnum.Key & " = " & oEnum.Value & ", "
 
           ElseIf IsNumeric(oEnum.Value) AndAlso oEnum.Key = "Value" Then
@@ -425,8 +425,10 @@ Public Class cInventory
         sSQL &= " WHERE InventoryNumber=" & m_iInventoryNumber
         m_oDataClient.ExecuteNonQuery(sSQL)
         m_UpdateHash.Clear()
-        ' Taken again so the next Update checks against the state just written.
-        m_OriginalHashCode = Me.ToString.GetHashCode
+        ' Taken again from a fresh read so the next Update checks against the state as stored.
+        oCurrent = New cInventory(m_oDataClient)
+        oCurrent.Load(m_iInventoryNumber)
+        m_OriginalHashCode = oCurrent.GetHashCode
         m_bIsNew = False
 
         bOK = True
@@ -467,6 +469,7 @@ Public Class cInventory
     Dim sSQL As String
     Dim bOK As Boolean = False
     Dim oInventoryNumber As Object
+    Dim oCurrent As cInventory
 
     Try
 
@@ -504,7 +507,9 @@ Public Class cInventory
       m_bIsNew = False
       m_UpdateHash.Clear()
 
-      m_OriginalHashCode = Me.ToString.GetHashCode
+      oCurrent = New cInventory(m_oDataClient)
+      oCurrent.Load(m_iInventoryNumber)
+      m_OriginalHashCode = oCurrent.GetHashCode
 
       bOK = True
 
