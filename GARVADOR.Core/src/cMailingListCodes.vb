@@ -377,12 +377,10 @@ Public Class cMailingListCodes
                 m_iMailingListID.ToString & ", " & _
                 IIf(m_sMailingListName <> Nothing, CDataClientBase.Quote(m_sMailingListName), "Null") & ", " & _
                 IIf(m_sMailingListDescription <> Nothing, CDataClientBase.Quote(m_sMailingListDescription), "Null") & ", " & _
-                IIf(m_bActive <> Nothing, Me.m_bActive, 1) & ")"
+                Me.m_bActive.ToString & ")"
 
             If Me.m_oDataClient.ExecuteNonQuery(sSQL) = 1 Then
                 Me.m_bIsNew = False
-                ' The object takes the Active the insert stored, so the baseline below matches the row.
-                If Not Me.Active Then Me.Active = True
                 Me.m_UpdateHash.Clear()
                 Me.m_OriginalHashCode = Me.ToString.GetHashCode
                 bResult = True
