@@ -829,7 +829,7 @@ Public Class cOrganization
                     ' string becomes null (OrgName "" gives "OrgName = null").
                     If IsNumeric(de.Value) AndAlso Not TypeOf de.Value Is String Then
                         sUpdate &= de.Key & " = " & de.Value & ", "
-                    ElseIf IsDate(de.Value) Then
+                    ElseIf IsDate(de.Value) AndAlso Not TypeOf de.Value Is String Then
                         ' A date equal to Date.MinValue or Nothing is written as null, not as
                         ' that date.
                         If de.Value = Nothing OrElse de.Value = Date.MinValue Then
@@ -1120,6 +1120,8 @@ Public Class cOrganization
             sSQL = "DELETE FROM [People-Organization-Position Junction] WHERE OrganizationID = " & Me.OrganizationID.ToString
             m_oDataClient.ExecuteNonQuery(sSQL)
             sSQL = "DELETE FROM [People-Referrals-Orgs Junction] WHERE OrganizationID = " & Me.OrganizationID.ToString
+            m_oDataClient.ExecuteNonQuery(sSQL)
+            sSQL = "DELETE FROM [Organization-Mailing Junction] WHERE OrganizationID = " & Me.OrganizationID.ToString
             m_oDataClient.ExecuteNonQuery(sSQL)
             sSQL = "DELETE FROM [Organizations] WHERE OrganizationID = " & Me.OrganizationID.ToString
             m_oDataClient.ExecuteNonQuery(sSQL)
