@@ -160,6 +160,17 @@ Public Class cOutreach
         Return ToString.GetHashCode
     End Function
 
+    ''' <summary>
+    ''' The hash as a reload would see it. When the time was just written, the held time drops
+    ''' its seconds too, because OutreachTime is stored without them.
+    ''' </summary>
+    Private Function StoredHashCode(ByVal bTimeWritten As Boolean) As Integer
+        If bTimeWritten Then
+            Me.m_dOutreachDateTime = Me.m_dOutreachDateTime.AddTicks(-(Me.m_dOutreachDateTime.Ticks Mod TimeSpan.TicksPerMinute))
+        End If
+        Return Me.ToString.GetHashCode
+    End Function
+
     Private m_oDataClient As CDataClientBase
     ''' <summary>
     ''' Maps column name to the pending value for each property changed since the last Load, Add
@@ -1463,7 +1474,7 @@ Public Class cOutreach
                 Dim IDE As IDictionaryEnumerator = m_UpdateHash.GetEnumerator
                 Dim strSQL As String = "UPDATE [Outreach] SET "
                 While IDE.MoveNext
-                    If IsNumeric(IDE.Value) Then
+                    If IsNumeric(IDE.Value) AndAlso Not TypeOf IDE.Value Is String Then
                         ' The tracking key is the property name, but the column name contains
                         ' a space. Load reads it as "Systems Advocacy". The key is translated
                         ' here; every other key is written as the column name unchanged.
@@ -1472,7 +1483,7 @@ Public Class cOutreach
                         Else
                             strSQL &= IDE.Key & " = " & IDE.Value & ", "
                         End If
-                    ElseIf IsDate(IDE.Value) Then
+                    ElseIf TypeOf IDE.Value Is DateTime Then
                         ' The default DateTime stands for "no date". Both columns are cleared
                         ' together so a lone time is never left behind.
                         If IDE.Value = Nothing OrElse IDE.Value = CType(Nothing, DateTime) Then
@@ -1482,8 +1493,7 @@ Public Class cOutreach
                             strSQL &= "OutreachDate= " & m_oDataClient.FormatDate(datestring) & ", "
                             ' Seconds are dropped here, but Load adds them back from
                             ' OutreachTime. For example, 14:05:30 is saved as "02:05 PM" and
-                            ' reloads as 14:05:00, so the reloaded hash can differ from the
-                            ' one held in memory.
+                            ' reloads as 14:05:00, so the held time drops them as well below.
                             datestring = CType(IDE.Value, DateTime).ToString("hh:mm tt")
                             strSQL &= "OutreachTime= " & m_oDataClient.FormatDate(datestring) & ", "
                         End If
@@ -1504,8 +1514,8 @@ Public Class cOutreach
                 ' The baseline is reset only after the row is written. If the statement
                 ' throws, the pending changes stay tracked, and the old hash stays in place
                 ' for the next attempt.
+                Me.m_OriginalHashCode = StoredHashCode(m_UpdateHash.ContainsKey("OutreachDateTime"))
                 m_UpdateHash.Clear()
-                Me.m_OriginalHashCode = Me.ToString.GetHashCode
                 Me.m_bIsNew = False
             End If
 
@@ -1676,10 +1686,10 @@ Public Class cOutreach
             ' written.
             m_bIsNew = False
 
-            ' The INSERT wrote every field, so nothing is pending. The current state becomes
-            ' the baseline for the concurrency check in Update.
+            ' The INSERT wrote every field, so nothing is pending. The current state, with
+            ' the seconds dropped as stored, becomes the baseline for the concurrency check in Update.
             m_UpdateHash.Clear()
-            Me.m_OriginalHashCode = Me.ToString.GetHashCode
+            Me.m_OriginalHashCode = StoredHashCode(True)
             'Change was successful, now update staff and organizations.
             UpdateStaff()
             UpdateOrganizations()
