@@ -271,6 +271,7 @@ Partial Public Class cPerson
                 Else
                     m_UpdateHash.Add("ADP", m_bADP)
                 End If
+                RaiseEvent ADPChanged(Me, New EventArgs)
             End If
         End Set
     End Property

@@ -22,6 +22,7 @@ Partial Public Class cPerson
     Public Event Zip9Changed As EventHandler
     Public Event CountyIDChanged As EventHandler
     Public Event EZFlagChanged As EventHandler
+    Public Event ADPChanged As EventHandler
     Public Event WorkPhoneChanged As EventHandler
     Public Event ExtensionChanged As EventHandler
     Public Event TTYChanged As EventHandler
