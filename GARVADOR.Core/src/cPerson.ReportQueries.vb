@@ -227,6 +227,7 @@ Partial Public Class cPerson
                 If nATCount = 0 Then bHasNonIRATService = True
             End If
             sSQL = "SELECT COUNT([Consumer History].PersonID) FROM [Consumer History] LEFT JOIN [Services] ON [Consumer History].ServiceID = Services.ServiceID WHERE [Consumer History].Date>=" & m_oDataClient.FormatDate(_dBegDate, False) & " AND [Consumer History].Date<" & m_oDataClient.FormatDate(_dEndDate, False) & " AND [Services].StateServiceCode=1 AND [Services].ISServiceCode = 8 AND [Consumer History].PersonID=" & m_iPersonID
+            nATIRIRCount = 0
             oResults = m_oDataClient.ExecuteScalar(sSQL)
             If IsNumeric(oResults) AndAlso CType(oResults, Integer) > 0 Then
                 nATIRIRCount = CType(oResults, Integer)
