@@ -611,11 +611,11 @@ Public Class cReferral
 				sSQL = "UPDATE [People-Services-Referrals Junction] SET "
 
 				While oUpdateEnum.MoveNext()
-					' The number test comes first, so a value that looks numeric is written
-					' unquoted.
-					If IsNumeric(oUpdateEnum.Value) Then
+					' Text is never treated as a number or a date, so a String value is
+					' always written quoted.
+					If IsNumeric(oUpdateEnum.Value) AndAlso Not TypeOf oUpdateEnum.Value Is String Then
 						sSQL &= oUpdateEnum.Key & " = " & oUpdateEnum.Value & ", "
-					ElseIf IsDate(oUpdateEnum.Value) Then
+					ElseIf IsDate(oUpdateEnum.Value) AndAlso Not TypeOf oUpdateEnum.Value Is String Then
 						' A Date never set, or left blank by Load because the column was
 						' DBNull, holds the default 1/1/0001 midnight. It is written back as
 						' NULL, so a null date stays null across a load and save.
