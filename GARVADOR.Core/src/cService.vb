@@ -457,10 +457,10 @@ Public Class cService
 
                     ' Integer fields, Active included, go in unquoted. For example, PriorityAreaID
                     ' 7 becomes "PriorityAreaID = 7".
-                    If IsNumeric(myEnumerator.Value) Then
+                    If IsNumeric(myEnumerator.Value) AndAlso Not TypeOf myEnumerator.Value Is String Then
                         sSQL &= CStr(myEnumerator.Key & " = " & myEnumerator.Value & FIELDS_APPEND)
 
-                    ElseIf IsDate(myEnumerator.Value) Then
+                    ElseIf IsDate(myEnumerator.Value) AndAlso Not TypeOf myEnumerator.Value Is String Then
                         If myEnumerator.Value = Nothing OrElse myEnumerator.Value = Date.MinValue Then
                             sSQL &= CStr(myEnumerator.Key & " = null" & FIELDS_APPEND)
                         Else
@@ -482,16 +482,16 @@ Public Class cService
                 sSQL += " WHERE ServiceID = " & m_iServiceIDOriginal
 
                 ' The original ID moves to the new key only when exactly one row changed. When no
-                ' row matched, the changes are still cleared below and True is returned.
+                ' row matched, the changes are kept and False is returned.
                 If m_oDataClient.ExecuteNonQuery(sSQL) = 1 Then
                     m_iServiceIDOriginal = m_iServiceID
+
+                    m_UpdateHash.Clear()
+                    m_OriginalHashCode = ToString.GetHashCode
+                    m_bIsNew = False
+
+                    Update = True
                 End If
-
-                m_UpdateHash.Clear()
-                m_OriginalHashCode = ToString.GetHashCode
-                m_bIsNew = False
-
-                Update = True
 
             Catch ex As Exception
                 Throw ex
