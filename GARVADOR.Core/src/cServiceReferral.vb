@@ -1001,9 +1001,9 @@ Public Class cServiceReferral
                         DE = CType(oEnum.Entry, DictionaryEntry)
                         ' Integers, Decimal Hours, and the Boolean flags stored as -1 or 0 are
                         ' written unquoted.
-                        If IsNumeric(DE.Value) Then
-                            sql = sql & DE.Key & "=" & DE.Value & ", "
-                        ElseIf IsDate(DE.Value) Then
+                        If Not (TypeOf DE.Value Is String) AndAlso IsNumeric(DE.Value) Then
+                            sql = sql & DE.Key & "=" & Convert.ToString(DE.Value, System.Globalization.CultureInfo.InvariantCulture) & ", "
+                        ElseIf Not (TypeOf DE.Value Is String) AndAlso IsDate(DE.Value) Then
                             ' DateTime.MinValue is the unset marker and is written as null.
                             If (DE.Value = Nothing OrElse DE.Value = DateTime.MinValue) Then
                                 sql = sql & DE.Key & " = null, "
@@ -1122,7 +1122,7 @@ Public Class cServiceReferral
             ", " & IIf(m_brNew <> 0, m_brNew, 0) & _
             ", " & IIf(m_brChange <> 0, m_brChange, 0) & _
             ", " & IIf(m_iAccessCode <> 0, m_iAccessCode, "Null") & _
-            ", " & IIf(m_dHours <> 0, m_dHours, "Null") & _
+            ", " & IIf(m_dHours <> 0, m_dHours.ToString(System.Globalization.CultureInfo.InvariantCulture), "Null") & _
             ")"
             m_oDataClient.ExecuteNonQuery(sql)
             ' The new record's HID is taken as the largest HID in the table after the insert. The
