@@ -1880,7 +1880,7 @@ Public Class cSiteProfile
                 m_UpdateHash.Clear()
                 ' The baseline is rebuilt from the values just written, so a second Update in the
                 ' same session compares against them.
-                m_OriginalHashCode = Me.ToString.GetHashCode
+                m_OriginalHashCode = GetLoadedFormHashCode()
                 m_bIsNew = False
 
                 bRet = True
@@ -2096,12 +2096,29 @@ Public Class cSiteProfile
             ' The hash is rebuilt after ID is set, because ToString includes ID. A later Update
             ' then compares the database against what was just inserted. Clearing the change list
             ' means the inserted values are not sent again by Update.
-            m_OriginalHashCode = Me.ToString.GetHashCode
+            m_OriginalHashCode = GetLoadedFormHashCode()
             bRet = True
         Catch e As Exception
             Throw (e)
         End Try
 
         Return (bRet)
+    End Function
+
+    ''' <summary>
+    ''' Hashes ToString with Phone and DirectorPhone in the digits-only form that Load produces,
+    ''' leaving the held values untouched.
+    ''' </summary>
+    Private Function GetLoadedFormHashCode() As Integer
+        Dim sPhone As String = m_sPhone
+        Dim sDirectorPhone As String = m_sDirectorPhone
+        Try
+            If m_sPhone <> "" Then m_sPhone = StringFormatting.MakeNumeric(m_sPhone)
+            If m_sDirectorPhone <> "" Then m_sDirectorPhone = StringFormatting.MakeNumeric(m_sDirectorPhone)
+            Return Me.ToString.GetHashCode
+        Finally
+            m_sPhone = sPhone
+            m_sDirectorPhone = sDirectorPhone
+        End Try
     End Function
 End Class
