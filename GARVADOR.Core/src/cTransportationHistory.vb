@@ -442,9 +442,9 @@ Private m_oDataClient As fenvibex.DataTools.CDataClientBase
                 oEnum = m_UpdateHash.GetEnumerator
                 strSql = "UPDATE [Transportation History] SET "
                 While oEnum.MoveNext
-                    If IsNumeric(oEnum.Value) Then
+                    If IsNumeric(oEnum.Value) AndAlso Not TypeOf oEnum.Value Is String Then
                         strSql &= oEnum.Key & " = " & oEnum.Value & ", "
-                    ElseIf IsDate(oEnum.Value) Then
+                    ElseIf TypeOf oEnum.Value Is DateTime Then
                         ' Nothing for a DateTime equals DateTime.MinValue, so an unset date is
                         ' stored as null.
                         If oEnum.Value = Nothing OrElse oEnum.Value = DateTime.MinValue Then
@@ -529,6 +529,7 @@ Private m_oDataClient As fenvibex.DataTools.CDataClientBase
             ' snapshot here lets a later Update save only further edits and pass the concurrency
             ' check.
             m_UpdateHash.Clear()
+            m_sTransportProviderPhone = StringFormatting.MakeNumeric(m_sTransportProviderPhone)
             m_OriginalHashCode = ToString().GetHashCode
             Add = True
         Catch ex As Exception
