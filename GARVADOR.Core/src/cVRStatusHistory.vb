@@ -449,11 +449,11 @@ Public Class cVRStatusHistory
                    SQL = "UPDATE [VR Status History] SET "
 
                    While iter.MoveNext
-                       ' This test comes before the date and string tests. A string that parses
-                       ' as a number, such as an all-digit phone, is written here without quotes.
-                       If IsNumeric(iter.Value) Then
+                       ' This test comes before the date and string tests. A string is never
+                       ' written here, even one that parses as a number, such as an all-digit phone.
+                       If Not TypeOf iter.Value Is String AndAlso IsNumeric(iter.Value) Then
                            SQL &= iter.Key & " = " & iter.Value & ", "
-                       ElseIf IsDate(iter.Value) Then
+                       ElseIf Not TypeOf iter.Value Is String AndAlso IsDate(iter.Value) Then
                            ' A Date left at Nothing or MinValue is stored as null, not as that
                            ' value.
                            If iter.Value = Nothing OrElse iter.Value = Date.MinValue Then
@@ -476,10 +476,12 @@ Public Class cVRStatusHistory
 
                    m_oDataClient.ExecuteNonQuery(SQL)
 
-                   ' The new baseline comes from this object's own values, not from a reread of
-                   ' the row.
+                   ' The new baseline comes from a reread of the row, so it matches what Load
+                   ' produces.
                    m_UpdateHash.Clear()
-                   m_OriginalHashCode = Me.ToString.GetHashCode
+                   Dim reread As New cVRStatusHistory(m_oDataClient, m_bIsReplica)
+                   reread.Load(m_iHID)
+                   m_OriginalHashCode = reread.GetHashCode
 
                    m_bIsNew = False
 
@@ -553,7 +555,9 @@ Public Class cVRStatusHistory
                m_UpdateHash.Clear()
                ' Setting the baseline here lets an Update straight after Add pass the concurrency
                ' check.
-               m_OriginalHashCode = Me.ToString.GetHashCode
+               Dim reread As New cVRStatusHistory(m_oDataClient, m_bIsReplica)
+               reread.Load(m_iHID)
+               m_OriginalHashCode = reread.GetHashCode
                Return True
 
            Catch ex As Exception
