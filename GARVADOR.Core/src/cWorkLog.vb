@@ -1206,9 +1206,9 @@ Public Class cWorkLog
 
             ' Hashtable enumeration order is unspecified, so the SET columns appear in any order.
             Do While de.MoveNext
-                If IsNumeric(de.Value) Then
+                If Not TypeOf de.Value Is String AndAlso IsNumeric(de.Value) Then
                     sSQL &= de.Key & " = " & de.Value & ", "
-                ElseIf IsDate(de.Value) Then
+                ElseIf Not TypeOf de.Value Is String AndAlso IsDate(de.Value) Then
                     ' A Date field set to Nothing holds Date.MinValue, so a cleared date is
                     ' written as null rather than as the minimum date.
                     If de.Value = Nothing OrElse de.Value = Date.MinValue Then
