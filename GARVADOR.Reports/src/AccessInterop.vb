@@ -23,7 +23,9 @@ Public Class AccessInterop
             Return Nothing
         Else
             ' Reads the key's default value; if that value is absent the result is Nothing.
-            Return CType(regkeyAccessAppDefault.GetValue(""), String)
+            Using regkeyAccessAppDefault
+                Return CType(regkeyAccessAppDefault.GetValue(""), String)
+            End Using
         End If
     End Function
 
