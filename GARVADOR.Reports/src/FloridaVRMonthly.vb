@@ -333,12 +333,12 @@ Partial Public Class FloridaVRMonthly
                                     "LEFT JOIN [Florida Hours Allocation] ON [Database Users].UserID = [Florida Hours Allocation].UserID) ON People.PersonID = " & _
                                     "[People-Services-Referrals Junction].PersonID"
                 End If
-                ' UNION rather than UNION ALL drops rows that match exactly across both halves. A
-                ' staff member with the same summed hours and the same shares in history and in
-                ' referrals is therefore counted once. Referrals are kept when they overlap the
+                ' UNION ALL keeps rows that match exactly across both halves. A staff member
+                ' with the same summed hours and the same shares in history and in referrals is
+                ' therefore counted in both. Referrals are kept when they overlap the
                 ' month (end on or after start, requested before stop); a null EndDate fails the
                 ' comparison, so those referrals never match.
-                sWhat &= " UNION " & String.Format("SELECT Sum({7}) AS SumHours, [Database Users].UserID, [Florida Hours Allocation].SSA, " & _
+                sWhat &= " UNION ALL " & String.Format("SELECT Sum({7}) AS SumHours, [Database Users].UserID, [Florida Hours Allocation].SSA, " & _
                         "[Florida Hours Allocation].PartB, [Florida Hours Allocation].GenRev, [Florida Hours Allocation].Other {6} " & _
                         "WHERE ({3}{4}{5}Services.ISServiceCode = {0:#0} AND [People-Services-Referrals Junction].EndDate >= {1} AND [People-Services-Referrals Junction].RequestDate < {2}) " & _
                         "GROUP BY [Database Users].UserID, [Florida Hours Allocation].SSA, [Florida Hours Allocation].PartB, " & _
