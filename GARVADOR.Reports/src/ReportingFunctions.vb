@@ -119,7 +119,7 @@ Public Class ReportingFunctions
             If (options = GetPeopleByServiceOptions.ServicesRequested) Then
                 anonCountSQL = "SELECT COUNT(HID) FROM [People-Services-Referrals Junction] LEFT JOIN [Services] ON [People-Services-Referrals Junction].ServiceID = [Services].ServiceID WHERE "
                 If nServiceID > -1 Then
-                    anonCountSQL += "PersonID=" + CStr(anonymousPersonID) + " AND ServiceID=" + CStr(nServiceID) + " AND "
+                    anonCountSQL += "PersonID=" + CStr(anonymousPersonID) + " AND [People-Services-Referrals Junction].ServiceID=" + CStr(nServiceID) + " AND "
                 ElseIf nStateServiceID > -1 Then
                     anonCountSQL += "PersonID=" + CStr(anonymousPersonID) + " AND StateServiceCode=" + CStr(nStateServiceID) + " AND "
                 Else
@@ -129,7 +129,7 @@ Public Class ReportingFunctions
             Else
                 anonCountSQL = "SELECT COUNT(HID) FROM [People-Services-Referrals Junction] LEFT JOIN [Services] ON [People-Services-Referrals Junction].ServiceID = [Services].ServiceID "
                 If nServiceID > -1 Then
-                    anonCountSQL += "WHERE PersonID=" + CStr(anonymousPersonID) + " AND ServiceID=" + CStr(Convert.ToInt32(nServiceID))
+                    anonCountSQL += "WHERE PersonID=" + CStr(anonymousPersonID) + " AND [People-Services-Referrals Junction].ServiceID=" + CStr(Convert.ToInt32(nServiceID))
                 ElseIf nStateServiceID > -1 Then
                     anonCountSQL += "WHERE PersonID=" + CStr(anonymousPersonID) + " AND StateServiceCode=" + CStr(Convert.ToInt32(nStateServiceID))
                 Else
@@ -239,7 +239,7 @@ Public Class ReportingFunctions
             For Each dr As DataRow In drList
                 sList &= dr("PersonID") & ","
             Next
-            If (sList.Length > 0) Then sList = sList.Remove(sList.Length - 1, 1)
+            If (sList.Length > 0) Then sList = sList.Remove(sList.Length - 1, 1) Else sList = "Null"
 
             countyStr = "People.PersonID in (" & sList & ") AND "
 
@@ -482,11 +482,11 @@ Public Class ReportingFunctions
 
     Public Shared Function PersonsAgebyReportDate(ByRef _Dataclient As CDataClientBase, _PersonDOB As Date, _ReportEndDate As Date) As Integer
         Dim persAge As Integer = 0
-        ' The age is the year difference, less one if the birthday's day of the year comes
+        ' The age is the year difference, less one if the birthday's month and day come
         ' after the report date's. With DOB Jun 15, 1990 and report date Mar 1, 2020, it gives
         ' 30 - 1 = 29.
         persAge = _ReportEndDate.Year - _PersonDOB.Year
-        If (Date.Parse(CStr(_PersonDOB)).DayOfYear > _ReportEndDate.DayOfYear) Then persAge -= 1
+        If (_PersonDOB.Month > _ReportEndDate.Month OrElse (_PersonDOB.Month = _ReportEndDate.Month AndAlso _PersonDOB.Day > _ReportEndDate.Day)) Then persAge -= 1
         Return persAge
     End Function
 
