@@ -25,7 +25,7 @@ Partial Public Class c704Report
         Dim oTemp, oServTemp As CBuildSQL         ' Used to build SQL query
         Dim oPartGoals, oPartServices As CBuildSQL    ' Copies of the participating queries
 
-        ' Any exception ends the method with False, and the ImprovedAccess row is not added.
+        ' Any exception is passed to the caller, and the ImprovedAccess row is not added.
         Try
 
             ' Initialize Objects
@@ -48,7 +48,7 @@ Partial Public Class c704Report
                 sSqlCriteria = "[Intake History].GrantId=" & m_iGrantID & " AND (([Intake History].StartDate < " + _
                     m_oApp.DataClient.FormatDate(StopDate, False) + " And [Intake History].EndDate is Null) OR " + _
                     "([Intake History].EndDate >= " + _
-                    m_oApp.DataClient.FormatDate(StartDate, False) + " And [Intake History].EndDate < " + _
+                    m_oApp.DataClient.FormatDate(StartDate, False) + " And [Intake History].StartDate < " + _
                     m_oApp.DataClient.FormatDate(StopDate, False) + "))"
 
                 ' Add criteria to filter query
@@ -222,7 +222,7 @@ Partial Public Class c704Report
 
             bRet = True     ' Set complete
         Catch ex As Exception
-            ' Do Nothing
+            Throw
 
         End Try
         Return bRet
