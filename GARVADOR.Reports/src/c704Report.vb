@@ -346,6 +346,8 @@ Partial Public Class c704Report
 			ReportDataSet.Tables("ConsumersServed").Rows.Add(dr)
 		End If
 
+		bReturn = True
+
 		Return bReturn
 
 	End Function
