@@ -595,12 +595,15 @@ Public Class c752Report
             Me.RaiseEventStatusBarInitProgress(20)
             sqlAdd = ""
             sVal = Nothing
-            ' One query per BFSServiceID. Each counts distinct people in this grant with a
+            ' One query per BFSServiceID, except that 12 and 13 share one. Each counts distinct people in this grant with a
             ' matching history entry in the period and a HistoryCodeID other than 4. A zero count
             ' writes nothing and leaves the column at its default 0.
             For iBFSServiceID = 1 To 13
-                ' sqlAdd always holds a single ID here, so the length test below is always true.
+                ' Services 12 and 13 are counted together under 12, so sqlAdd is empty for 13 and
+                ' the length test below skips it.
                 sqlAdd = "(" & iBFSServiceID & ") "
+                If iBFSServiceID = 12 Then sqlAdd = "(12, 13) "
+                If iBFSServiceID = 13 Then sqlAdd = ""
                 If sqlAdd.Length > 0 Then
                     sql = "SELECT Count(PersonID) from (Select DISTINCT PersonID FROM [Consumer History] WHERE HistoryCodeID <> 4 AND GrantID=" & CStr(Me.m_iGrantID) & " AND BFSServiceID in " & sqlAdd & " AND Date >= #" & CStr(Me.m_dThisStartDate) & "# And Date < #" & CStr(Me.m_dThisStopDate) & "#)"
                     sVal = Me.m_oApp.DataClient.ExecuteScalar(sql)
@@ -659,8 +662,8 @@ Public Class c752Report
                                 dtHistory("C8") = CInt(sVal)
                             Case 11
                                 dtHistory("C9") = CInt(sVal)
-                            ' Case Else takes both 12 and 13. A nonzero count for 13 replaces the
-                            ' one written for 12.
+                            ' Case Else takes 12, whose count covers the distinct people served
+                            ' by 12 or 13.
                             Case Else
                                 dtHistory("C10") = CInt(sVal)
                         End Select
