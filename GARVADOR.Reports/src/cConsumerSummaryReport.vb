@@ -1341,7 +1341,7 @@ Imports GARVADOR.Core.Constants
 
         If oPerson.DOB <> Nothing Then
             Dim iAge As Integer = DateDiff(DateInterval.Year, Date.Parse(CStr(oPerson.DOB)), m_dThisStopDate)
-            If Date.Parse(CStr(oPerson.DOB)).DayOfYear > m_dThisStopDate.DayOfYear Then
+            If Date.Parse(CStr(oPerson.DOB)).AddYears(iAge) > m_dThisStopDate Then
                 iAge -= 1
             End If
             If iAge < 0 Then
@@ -1528,7 +1528,11 @@ Imports GARVADOR.Core.Constants
         Dim _sql As String = ""
         oRow("DBID") = oPerson.PersonID
 
-        oRow("Name") = oPerson.LastName & ", " & oPerson.FirstName
+        If m_AnonResults Then
+            oRow("Name") = ""
+        Else
+            oRow("Name") = oPerson.LastName & ", " & oPerson.FirstName
+        End If
 
 
         If Not IsDBNull(oPerson.ContactID) Then
@@ -1560,12 +1564,15 @@ Imports GARVADOR.Core.Constants
         oDS.Dispose()
 
         For Each orow2 As DataRow In oTable.Rows
-            oRow("Date") = orow2("Date")
-            oRow("Service") = orow2("Service")
-            oRow("Notes") = orow2("Notes")
+            Dim oNoteRow As DataRow = m_dsCILRDataSet.Tables("Notes").NewRow
+            oNoteRow.ItemArray = oRow.ItemArray
+            oNoteRow("Date") = orow2("Date")
+            oNoteRow("Service") = orow2("Service")
+            oNoteRow("Notes") = orow2("Notes")
+            m_dsCILRDataSet.Tables("Notes").Rows.Add(oNoteRow)
         Next
 
-        m_dsCILRDataSet.Tables("Notes").Rows.Add(oRow)
+        If oTable.Rows.Count = 0 Then m_dsCILRDataSet.Tables("Notes").Rows.Add(oRow)
 
     End Sub
 
