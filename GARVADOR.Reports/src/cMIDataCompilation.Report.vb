@@ -28,7 +28,7 @@ Partial Public Class cMIDataCompilation
             Dim aServicesValues() As Integer = [Enum].GetValues(GetType(Constants.MIConsumerServiceCodes))
 
             RaiseEventStatusBarText("Calculating Individual Priority Services")
-            RaiseEventStatusBarInitProgress(aPrioritySAValues.Length)
+            RaiseEventStatusBarInitProgress(aServicesValues.Length)
 
             ' A single row gathers every figure and is added to the table only at the end, so an
             ' exception leaves the table untouched.
@@ -81,7 +81,7 @@ Partial Public Class cMIDataCompilation
             ' "<priority>_<service>_Ind" and "<priority>_<service>_Hours".
             For i = 0 To aPrioritySANames.Length - 1
                 RaiseEventStatusBarText("Calculating Individual Services for " & aPrioritySANames(i))
-                RaiseEventStatusBarInitProgress(aPrioritySAValues.Length)
+                RaiseEventStatusBarInitProgress(aServicesValues.Length)
 
                 For j = 0 To aServicesNames.Length - 1
                     ' BusinessAsUsual takes history rows with ContactTypeID of 11 or above, or no
@@ -162,7 +162,7 @@ Partial Public Class cMIDataCompilation
             dRow = m_dsMIDataSet.Tables("CommunityActivities").NewRow
             For i = 0 To aPrioritySANames.Length - 1
                 RaiseEventStatusBarText("Calculating Community Activities for " & aPrioritySANames(i))
-                RaiseEventStatusBarInitProgress(aPrioritySAValues.Length)
+                RaiseEventStatusBarInitProgress(aActivitiesValues.Length)
                 For j = 0 To aActivitiesNames.Length - 1
                     ' WorkLogID is compared with the priority area value and ATOutreachID with the
                     ' activity value. When no rows match, the column keeps its default.
