@@ -156,7 +156,7 @@ Partial Public Class cMIDataCompilation
                 _co.Transportation_ServiceHoursExpanded = _dt.Rows(0)("Transportation_ServiceHoursExpanded")
                 _co.Transportation_ServiceIncreasedAccess = _dt.Rows(0)("Transportation_ServiceIncreasedAccess")
                 _co.Transportation_Other = _dt.Rows(0)("Transportation_Other")
-                _co.Transportation_Other = _dt.Rows(0)("Other_Total")
+                _co.Other_Total = _dt.Rows(0)("Other_Total")
                 _co.Relocation_Total = _dt.Rows(0)("Relocation_Total")
                 _co.Recreation_Total = _dt.Rows(0)("Recreation_Total")
 
@@ -181,7 +181,7 @@ Partial Public Class cMIDataCompilation
                 _cso.Education_Aquired = _dt.Rows(0)("Education_Aquired")
                 _cso.Education_CompletedTraining = _dt.Rows(0)("Education_CompletedTraining")
                 _cso.Education_EnrolledTraining = _dt.Rows(0)("Education_EnrolledTraining")
-                _cso.Education_Other = _dt.Rows(0)("Education_IncreasedILSkills")
+                _cso.Education_IncreasedILSkills = _dt.Rows(0)("Education_IncreasedILSkills")
                 _cso.Education_Other = _dt.Rows(0)("Education_Other")
                 _cso.Employment_ImprovedJobStatus = _dt.Rows(0)("Employment_ImprovedJobStatus")
                 _cso.Employment_IncreasedKnowledge = _dt.Rows(0)("Employment_IncreasedKnowledge")
