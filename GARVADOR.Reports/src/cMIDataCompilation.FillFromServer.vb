@@ -115,7 +115,7 @@ Partial Public Class cMIDataCompilation
             dr("Transportation_ServiceHoursExpanded") = clsData.Transportation_ServiceHoursExpanded
             dr("Transportation_ServiceIncreasedAccess") = clsData.Transportation_ServiceIncreasedAccess
             dr("Transportation_Other") = clsData.Transportation_Other
-            dr("Other_Total") = clsData.Transportation_Other
+            dr("Other_Total") = clsData.Other_Total
             dr("Relocation_Total") = clsData.Relocation_Total
             dr("Recreation_Total") = clsData.Recreation_Total
             m_dsMIDataSet.Tables("CommunityOutcomes").Rows.Add(dr)
