@@ -543,15 +543,15 @@ Partial Public Class cNYACCESExport
                     ' A negative age from the helper also counts as unknown.
                     If AgeThisStopDate < 0 Then
                         rDemo("Age_Unknown") += 1
-                    ElseIf AgeThisStopDate < 5 Then
+                    ElseIf AgeThisStopDate < 6 Then
                         rDemo("Age_Under6") += 1
-                    ElseIf AgeThisStopDate < 20 Then
+                    ElseIf AgeThisStopDate < 18 Then
                         rDemo("Age_6to17") += 1
-                    ElseIf AgeThisStopDate < 25 Then
+                    ElseIf AgeThisStopDate < 23 Then
                         rDemo("Age_18to22") += 1
-                    ElseIf AgeThisStopDate < 60 Then
+                    ElseIf AgeThisStopDate < 55 Then
                         rDemo("Age_23to54") += 1
-                    ElseIf AgeThisStopDate >= 60 Then
+                    ElseIf AgeThisStopDate >= 55 Then
                         rDemo("Age_55andUp") += 1
                     End If
                 Else
