@@ -421,10 +421,11 @@ Partial Public Class cNYACCESExport
             ' And column (E) for those that have more than one of the above impairments.
             .Selection.GoTo(-1, , , "SecIIETotal")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Multiple_Disabilities")))
-            ' Multiple_Disabilities is printed in column E but is not added to iCognitiveTotal.
-            ' IIF is the sum of the IIA to IID subtotals only. For example, subtotals of 5, 3, 2
-            ' and 1 with E = 4 give IIF = 11.
+            ' Multiple_Disabilities is printed in column E and is added to iCognitiveTotal.
+            ' IIF is the sum of the IIA to IID subtotals plus E. For example, subtotals of 5, 3, 2
+            ' and 1 with E = 4 give IIF = 15.
             iCognitiveRange = dsVesid.Tables("DisabilityData").Rows(i)("Multiple_Disabilities")
+            iCognitiveTotal = iCognitiveTotal + iCognitiveRange
 
             'Total, Section IIF
             .Selection.GoTo(-1, , , "SecIIF")
