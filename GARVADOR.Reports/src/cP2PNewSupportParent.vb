@@ -111,7 +111,7 @@
                 If Not IsDBNull(dr1("CountyID")) AndAlso IsNumeric(dr1("Countyid")) Then
                     ' One lookup query is run per row, and a non-numeric CountyID is treated the
                     ' same as a missing one.
-                    dr_new("County") = Me.m_oApp.DataClient.ExecuteScalar("Select County from Counties where CountyID = " & CInt(dr1("CountyID"))).ToString
+                    dr_new("County") = Convert.ToString(Me.m_oApp.DataClient.ExecuteScalar("Select County from Counties where CountyID = " & CInt(dr1("CountyID"))))
                 Else
                     dr_new("County") = ""
                 End If
