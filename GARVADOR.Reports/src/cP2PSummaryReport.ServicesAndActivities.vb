@@ -171,6 +171,7 @@ Partial Public Class cP2PSummaryReport
         Catch Exc As Exception
             Throw Exc
         Finally
+            If oReader IsNot Nothing Then oReader.Dispose()
         End Try
         Return bReturn
     End Function
@@ -187,7 +188,7 @@ Partial Public Class cP2PSummaryReport
         Dim oRow As DataRow
         Try
             RaiseEventStatusBarText("Calculating Section A2")
-            RaiseEventStatusBarInitProgress(8)
+            RaiseEventStatusBarInitProgress(2)
 
             ' Null name parts become empty strings, so a missing last name still yields a row
             ' whose name starts with ", ". Grouping on PersonID2 keeps two caregivers with the
@@ -211,8 +212,8 @@ Partial Public Class cP2PSummaryReport
                 End If
                 m_dsP2PSummary.Tables("SectionA2Caregivers").Rows.Add(oRow)
 
-                RaiseEventStatusBarIncreaseProgress()
             Loop
+            RaiseEventStatusBarIncreaseProgress()
             ' The first reader is closed before the variable is reused for the organization query.
             oReader.Dispose()
 
@@ -236,14 +237,15 @@ Partial Public Class cP2PSummaryReport
                 End If
                 m_dsP2PSummary.Tables("SectionA2Organizations").Rows.Add(oRow)
 
-                RaiseEventStatusBarIncreaseProgress()
             Loop
+            RaiseEventStatusBarIncreaseProgress()
             oReader.Dispose()
             oReader = Nothing
             bReturn = True
         Catch Exc As Exception
             Throw Exc
         Finally
+            If oReader IsNot Nothing Then oReader.Dispose()
         End Try
         Return bReturn
     End Function
@@ -277,9 +279,10 @@ Partial Public Class cP2PSummaryReport
         sSql = ""
         Dim sTable As String = ""
         RaiseEventStatusBarText("Calculating ActivityData")
-        RaiseEventStatusBarInitProgress(6)
+        RaiseEventStatusBarInitProgress(11)
         ' The mapping below is the only link between an outreach ID and its section. Reordering it
         ' moves entries into different report sections.
+        Try
         For i As Integer = 1 To 11
             Select Case i
                 Case 1
@@ -402,5 +405,8 @@ Partial Public Class cP2PSummaryReport
             RaiseEventStatusBarIncreaseProgress()
         Next i
         oReader = Nothing
+        Finally
+            If oReader IsNot Nothing Then oReader.Dispose()
+        End Try
     End Function
 End Class
