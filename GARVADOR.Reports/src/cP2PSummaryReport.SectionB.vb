@@ -49,9 +49,9 @@ Partial Public Class cP2PSummaryReport
             'B incomplete - incomplete is anyone active but doesn't qualify as dropped
             'All that entered the program before the end of the reporting period but left after the end of the reporting period
             ' or have not left
-            sFilter = "Select Count(personID) from [People-Services-Referrals Junction] Where (EndDate is null or EndDate > " & m_oApp.DataClient.FormatDate(m_dThisStopDate, False) & ") And ServiceID = 1 And RequestDate < " & m_oApp.DataClient.FormatDate(m_dThisStopDate, False)
+            sFilter = "Select Count(personID) from [People-Services-Referrals Junction] Where (EndDate is null or EndDate >= " & m_oApp.DataClient.FormatDate(m_dThisStopDate, False) & ") And ServiceID = 1 And RequestDate < " & m_oApp.DataClient.FormatDate(m_dThisStopDate, False)
             ' Has no start bound, so a referral made before the period that is still open at its
-            ' end is counted. EndDate must be strictly after the stop date.
+            ' end is counted. EndDate must be on or after the stop date.
             iCount = m_oApp.DataClient.ExecuteScalar(sFilter)
             If IsNothing(iCount) OrElse IsDBNull(iCount) Then
                 iCount = 0
@@ -110,6 +110,7 @@ Partial Public Class cP2PSummaryReport
             ' referrals scored -1 are listed too.
             sFilter = "Select psr.DisabilityID, psr.age, people.CountyID, psr.gender from [People-Services-Referrals Junction] psr inner join [People] on psr.personid = people.personid Where personID2 is not null and personID2 > 0 and serviceid = 1 AND psr.enddate >= " & m_oApp.DataClient.FormatDate(m_dThisStartDate, False) & " And psr.enddate < " & m_oApp.DataClient.FormatDate(m_dThisStopDate, False)
             drQueryResults = m_oApp.DataClient.ExecuteReader(sFilter)
+            Try
 
             Do While drQueryResults.Read()
                 ' b Completed Match
@@ -124,7 +125,7 @@ Partial Public Class cP2PSummaryReport
 
                 If Not IsDBNull(drQueryResults.Item("DisabilityID")) Then
                     ' Runs one lookup query for each result row.
-                    drNew.Item("Disability") = m_oApp.DataClient.ExecuteScalar("Select DisabilityName from [Disability Codes] where DisabilityID = " & drQueryResults.Item("DisabilityID")).ToString
+                    drNew.Item("Disability") = Convert.ToString(m_oApp.DataClient.ExecuteScalar("Select DisabilityName from [Disability Codes] where DisabilityID = " & drQueryResults.Item("DisabilityID")))
                 Else
                     drNew.Item("Disability") = ""
                 End If
@@ -154,11 +155,14 @@ Partial Public Class cP2PSummaryReport
 
             Loop
 
-            drQueryResults.Dispose()
+            Finally
+                drQueryResults.Dispose()
+            End Try
 
             'Incomplete Matches
-            sFilter = "Select people.personid, psr.DisabilityID, psr.age, people.CountyID, psr.gender from [People-Services-Referrals Junction] psr inner join [People] on psr.personid = people.personid Where serviceID = 1 AND (psr.EndDate is null or psr.EndDate > " & m_oApp.DataClient.FormatDate(m_dThisStopDate, False) & ") AND psr.RequestDate < " & m_oApp.DataClient.FormatDate(m_dThisStopDate, False)
+            sFilter = "Select people.personid, psr.DisabilityID, psr.age, people.CountyID, psr.gender from [People-Services-Referrals Junction] psr inner join [People] on psr.personid = people.personid Where serviceID = 1 AND (psr.EndDate is null or psr.EndDate >= " & m_oApp.DataClient.FormatDate(m_dThisStopDate, False) & ") AND psr.RequestDate < " & m_oApp.DataClient.FormatDate(m_dThisStopDate, False)
             drQueryResults = m_oApp.DataClient.ExecuteReader(sFilter)
+            Try
 
             Do While drQueryResults.Read()
                 ' b Incomplete Match
@@ -171,7 +175,7 @@ Partial Public Class cP2PSummaryReport
                 End If
 
                 If Not IsDBNull(drQueryResults.Item("DisabilityID")) Then
-                    drNew.Item("Disability") = m_oApp.DataClient.ExecuteScalar("Select DisabilityName from [Disability Codes] where DisabilityID = " & drQueryResults.Item("DisabilityID")).ToString
+                    drNew.Item("Disability") = Convert.ToString(m_oApp.DataClient.ExecuteScalar("Select DisabilityName from [Disability Codes] where DisabilityID = " & drQueryResults.Item("DisabilityID")))
                 Else
                     drNew.Item("Disability") = ""
                 End If
@@ -199,7 +203,9 @@ Partial Public Class cP2PSummaryReport
 
             Loop
 
-            drQueryResults.Dispose()
+            Finally
+                drQueryResults.Dispose()
+            End Try
             drQueryResults = Nothing
 
             Return True
