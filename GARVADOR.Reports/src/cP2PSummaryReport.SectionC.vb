@@ -158,6 +158,7 @@ Partial Public Class cP2PSummaryReport
             ' Completed. DISTINCT applies to all five columns, so one person can appear more than
             ' once. For example, two referrals with different ages give two rows.
             oDR = m_oApp.DataClient.ExecuteReader(sSQL)
+            Try
             Do While oDR.Read
                 odrData = m_dsP2PSummary.Tables("SectionCDisability").NewRow
                 ' A NULL age leaves Age unset rather than 0.
@@ -165,14 +166,14 @@ Partial Public Class cP2PSummaryReport
                     odrData.Item("Age") = oDR.Item("Age")
                 End If
                 If Not IsDBNull(oDR.Item("DisabilityID")) Then
-                    odrData.Item("Disability") = m_oApp.DataClient.ExecuteScalar("Select DisabilityName from [Disability Codes] where DisabilityID = " & oDR.Item("DisabilityID")).ToString
+                    odrData.Item("Disability") = Convert.ToString(m_oApp.DataClient.ExecuteScalar("Select DisabilityName from [Disability Codes] where DisabilityID = " & oDR.Item("DisabilityID")))
                 Else
                     odrData.Item("Disability") = ""
                 End If
                 ' CountyID is checked as numeric before CInt, so a non-numeric value gives an
                 ' empty County instead of a cast exception.
                 If Not IsDBNull(oDR.Item("CountyID")) AndAlso IsNumeric(oDR.Item("Countyid")) Then
-                    odrData.Item("County") = m_oApp.DataClient.ExecuteScalar("Select County from Counties where CountyID = " & CInt(oDR.Item("CountyID"))).ToString
+                    odrData.Item("County") = Convert.ToString(m_oApp.DataClient.ExecuteScalar("Select County from Counties where CountyID = " & CInt(oDR.Item("CountyID"))))
                 Else
                     odrData.Item("County") = ""
                 End If
@@ -192,7 +193,9 @@ Partial Public Class cP2PSummaryReport
 
                 m_dsP2PSummary.Tables("SectionCDisability").Rows.Add(odrData)
             Loop
-            oDR.Dispose()
+            Finally
+                oDR.Dispose()
+            End Try
 
             'Face to Face
 
