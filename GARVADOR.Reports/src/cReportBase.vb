@@ -411,6 +411,7 @@ Public MustInherit Class cReportBase
                 stmDest.Flush()
             Finally
                 If bdrTemplate IsNot Nothing Then bdrTemplate.Close()
+                If bdrTemplate Is Nothing Then stmTemplate.Close()
                 If stmDest IsNot Nothing Then
                     stmDest.Close()
                     stmDest.Dispose()
