@@ -168,7 +168,7 @@ Partial Public Class cVESIDReport
                                 End If
 
                                 If IsDBNull(oPerson.DisabilityID) = False Then
-                                    If (oPerson.DisabilityID > Integer.MinValue) Then
+                                    If (oPerson.DisabilityID > Integer.MinValue) AndAlso (oPerson.BecameConsumerDuringPeriod(m_dThisStopDate, Date.MaxValue) = False) Then
 
                                         ' Look to see if we are dealing with a person who is requesting to be a CSR client (oPerson.IRClient).
                                         If ReportingFunctions.NYReceivedIRService(m_oApp.DataClient, oPerson.PersonID, m_dThisStartDate, m_dThisStopDate) Then
@@ -551,20 +551,20 @@ Partial Public Class cVESIDReport
                 ' Prepare Age Data
                 If oPerson.DOB <> Date.MinValue Then
                     ' A DOB of Date.MinValue means unknown. Age is taken at the stop date and
-                    ' bucketed at 5, 20, 25 and 60, so 19 goes to Age_6to17, 22 to Age_18to22 and
-                    ' 59 to Age_23to54. A negative age counts as unknown.
+                    ' bucketed at 6, 18, 23 and 55, so 17 goes to Age_6to17, 22 to Age_18to22 and
+                    ' 54 to Age_23to54. A negative age counts as unknown.
                     i = ReportingFunctions.PersonsAgebyReportDate(m_oApp.DataClient, oPerson.DOB, m_dThisStopDate)
                     If i < 0 Then
                         drDemographicData("Age_Unknown") += 1
-                    ElseIf i < 5 Then
+                    ElseIf i < 6 Then
                         drDemographicData("Age_Under6") += 1
-                    ElseIf i < 20 Then
+                    ElseIf i < 18 Then
                         drDemographicData("Age_6to17") += 1
-                    ElseIf i < 25 Then
+                    ElseIf i < 23 Then
                         drDemographicData("Age_18to22") += 1
-                    ElseIf i < 60 Then
+                    ElseIf i < 55 Then
                         drDemographicData("Age_23to54") += 1
-                    ElseIf i >= 60 Then
+                    ElseIf i >= 55 Then
                         drDemographicData("Age_55andUp") += 1
                     End If
                 Else
