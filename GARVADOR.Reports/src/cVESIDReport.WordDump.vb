@@ -343,10 +343,10 @@ Partial Public Class cVESIDReport
         WordApp.Selection.GoTo(-1, , , "SecIIETotal")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Multiple_Disabilities")))
         iIIA = dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Multiple_Disabilities")
+        iIIATotal = iIIATotal + iIIA
 
-        ' SecIIF is the sum of the A, B, C and D subtotals only. Multiple_Disabilities is
-        ' written to SecIIETotal but is never added to iIIATotal. With A=5, B=3, C=2, D=1 and
-        ' E=4, this field shows 11.
+        ' SecIIF is the sum of the A, B, C and D subtotals plus Multiple_Disabilities. With
+        ' A=5, B=3, C=2, D=1 and E=4, this field shows 15.
         WordApp.Selection.GoTo(-1, , , "SecIIF")
         WordApp.Selection.TypeText(iIIATotal.ToString())
 
