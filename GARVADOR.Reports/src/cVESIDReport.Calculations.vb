@@ -310,7 +310,11 @@ Partial Public Class cVESIDReport
                        ' housing-history county decides the filter. The trailing " AND " lets the
                        ' text sit in front of the other WHERE conditions. An empty sPersonIDs
                        ' means no county filter.
-                       sPersonIDs = "People.PersonID in (" & sHPeople & ") AND "
+                       If sHPeople.Length > 0 Then
+                           sPersonIDs = "People.PersonID in (" & sHPeople & ") AND "
+                       Else
+                           sPersonIDs = "1=0 AND "
+                       End If
 
                        dsHCounty = Nothing
 
