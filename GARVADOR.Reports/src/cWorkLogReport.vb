@@ -121,7 +121,7 @@ Public Class cWorkLogReport
             End If
         Else
             If m_bIsP2P Then
-                SQL = "SELECT [Work Log].[Date], [Work Log].[Hours], [Work Log].Attendees, " & _
+                SQL = "SELECT [Work Log].[Date], [Work Log].[Hours], '' AS Attendees, " & _
                     "[Database Users].Initials AS [Staff], " & _
                     "[Work Log].[Notes], Organizations.OrgName AS Organization, " & _
                     "[Community Goal History].GoalName AS [Community Activity], " & _
@@ -139,7 +139,7 @@ Public Class cWorkLogReport
                "ORDER BY [Work Log].[Date], [Database Users].Initials"
 
             Else
-                SQL = "SELECT [Work Log].[Date], [Work Log].[Hours], [Work Log].Attendees, " & _
+                SQL = "SELECT [Work Log].[Date], [Work Log].[Hours], '' AS Attendees, " & _
                     "[Database Users].Initials AS [Staff], " & _
                     "[Work Log].Notes, Organizations.OrgName AS Organization, " & _
                     "[Community Goal History].GoalName AS [Community Activity], " & _
