@@ -5,6 +5,7 @@ Imports System.Data
 Imports System.Data.OleDb
 Imports System.Runtime.InteropServices
 Imports System.IO
+Imports System.Globalization
 
 <Serializable()> _
 Partial Public Class CAccessDataClient
@@ -201,14 +202,14 @@ Partial Public Class CAccessDataClient
     End Function
 
     ''' <summary>
-    ''' Access date literals are enclosed in # signs. The text uses the current culture's date
-    ''' format, and stripTime keeps only the short date.
+    ''' Access date literals are enclosed in # signs. The text uses the ISO date format,
+    ''' and stripTime keeps only the date.
     ''' </summary>
     Public Overrides Function FormatDate(ByVal dt As Date, Optional ByVal stripTime As Boolean = False) As String
         If stripTime Then
-            Return "#" + dt.ToShortDateString() + "#"
+            Return "#" + dt.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture) + "#"
         Else
-            Return "#" + dt.ToString() + "#"
+            Return "#" + dt.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) + "#"
         End If
     End Function
 
@@ -370,7 +371,7 @@ Partial Public Class CAccessDataClient
         If d = Date.MinValue Then
             Return "Null"
         Else
-            Return "#" + d.ToString + "#"
+            Return "#" + d.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) + "#"
         End If
     End Function
 #End Region
@@ -477,8 +478,8 @@ Partial Public Class CAccessDataClient
                 Dim user As String = ""
 
                 For i As Integer = 0 To cnt - 1 Step 1
-                    ' Zero padding and bytes equal to 50 are left out of both names.
-                    If buffer(i) <> 50 AndAlso buffer(i) <> 0 Then
+                    ' Zero padding is left out of both names.
+                    If buffer(i) <> 0 Then
                         If i < 32 Then
                             machine += Convert.ToChar(buffer(i))
                         Else
