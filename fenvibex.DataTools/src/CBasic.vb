@@ -222,6 +222,7 @@ Public Class CComboList
         Catch exp As Exception
             Throw (exp)
         Finally
+            If oReader IsNot Nothing Then oReader.Close()
             oReader = Nothing
         End Try
     End Function
@@ -301,6 +302,7 @@ Public Class CComboList
         Catch exp As Exception
             Throw (exp)
         Finally
+            If oReader IsNot Nothing Then oReader.Close()
             oReader = Nothing
         End Try
     End Function
