@@ -77,6 +77,7 @@ Imports System.Data.SqlClient
       m_Transaction = oTransaction
       m_TransactionConn = oConnection
     Catch exTrans As Exception
+      If (Not IsNothing(oConnection)) Then oConnection.Dispose()
       Throw New DataClientTransactionException("Could not BeginTransaction; " & exTrans.Message, exTrans)
     End Try
   End Sub
@@ -243,11 +244,11 @@ Imports System.Data.SqlClient
   ''' <returns>DateTime in single quotes, ready to be inserted into a SQL Statement</returns>
   Public Overrides Function FormatDate(ByVal dt As DateTime, Optional ByVal stripTime As Boolean = False) As String
     If stripTime Then
-      ' The text follows the current thread culture's date format. The server must accept that
-      ' format for the literal to parse.
-      Return "'" & dt.ToShortDateString & "'"
+      ' The text uses a culture-independent ISO format that the server parses the same way
+      ' under any language or date format setting.
+      Return "'" & dt.Date.ToString("yyyy-MM-ddTHH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "'"
     Else
-      Return "'" & dt.ToString & "'"
+      Return "'" & dt.ToString("yyyy-MM-ddTHH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "'"
     End If
   End Function
 
@@ -420,6 +421,7 @@ Imports System.Data.SqlClient
     Catch ex As Exception
       Throw ex
     Finally
+      conn.Dispose()
       conn = Nothing
     End Try
     Return dt
@@ -441,6 +443,7 @@ Imports System.Data.SqlClient
     Catch ex As Exception
       Throw ex
     Finally
+      conn.Dispose()
       conn = Nothing
     End Try
     Return dt
@@ -643,6 +646,7 @@ Imports System.Data.SqlClient
         Throw ex
       Finally
         _oCommand = Nothing
+        If Not conn Is Nothing Then conn.Dispose()
         conn = Nothing
       End Try
     End If
@@ -705,6 +709,7 @@ Imports System.Data.SqlClient
           myReader = _oCommand.ExecuteReader(CommandBehavior.CloseConnection)
         End If
       Catch ex As Exception
+        If Not conn Is Nothing Then conn.Dispose()
         Throw ex
       End Try
     End If
