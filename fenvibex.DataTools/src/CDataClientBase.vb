@@ -243,8 +243,8 @@ Public MustInherit Class CDataClientBase
 #Region " ISerializable "
     ' Deserialize 
     Public Sub New(ByVal info As SerializationInfo, ByVal ctxt As StreamingContext)
-        ' Key names must match those written in GetObjectData. ExtendedProperties is neither
-        ' written nor read, so a deserialized copy, including one made by Clone, has it empty.
+        ' Key names must match those written in GetObjectData. ExtendedProperties is read only
+        ' when present, so data written without it leaves it empty.
         m_sServer = CStr(info.GetValue("Server", GetType(String)))
         m_sUsername = CStr(info.GetValue("Username", GetType(String)))
         m_sPassword = CStr(info.GetValue("Password", GetType(String)))
@@ -253,6 +253,9 @@ Public MustInherit Class CDataClientBase
         m_sTrustedConnection = CStr(info.GetValue("TrustedConnection", GetType(String)))
         m_sProvider = CStr(info.GetValue("Provider", GetType(String)))
         m_sDataSource = CStr(info.GetValue("DataSource", GetType(String)))
+        For Each _entry As SerializationEntry In info
+            If _entry.Name = "ExtendedProperties" Then m_sExtendedProperties = CStr(_entry.Value)
+        Next
         m_Transaction = DirectCast(info.GetValue("Transaction", GetType(IDbTransaction)), IDbTransaction)
         m_TransactionConn = DirectCast(info.GetValue("TransactionConn", GetType(IDbConnection)), IDbConnection)
         m_nCmdTimeout = CInt(info.GetValue("CommandTimeout", GetType(Integer)))
@@ -267,12 +270,12 @@ Public MustInherit Class CDataClientBase
         Dim _parts() As String
         Dim _connparams() As String
 
-        ' Each ";"-separated pair is split at every "=". The key is trimmed and matched
-        ' case-insensitively, and the value is kept untrimmed up to the next "=". For "Server=db1;
+        ' Each ";"-separated pair is split at the first "=". The key is trimmed and matched
+        ' case-insensitively, and the value is kept untrimmed, including any further "=". For "Server=db1;
         ' Database=Sales;uid=u1" this sets Server "db1", Database "Sales" and Username "u1".
         _connparams = Split(_sConnectionString, ";", , CompareMethod.Text)
         For Each _currparam As String In _connparams
-            _parts = Split(_currparam, "=")
+            _parts = Split(_currparam, "=", 2)
             ' Unknown keys, and the empty pair after a trailing ";", match no case and are
             ' ignored. A known key with no "=" throws IndexOutOfRangeException. Extended
             ' Properties is never read here.
@@ -330,7 +333,7 @@ Public MustInherit Class CDataClientBase
                 ' cleanup managed objects by calling their dispose method
                 If Not IsNothing(m_Transaction) Then
                     ' A transaction still open at disposal is rolled back, never committed.
-                    If m_Transaction.Connection.State = ConnectionState.Open Then
+                    If Not IsNothing(m_Transaction.Connection) AndAlso m_Transaction.Connection.State = ConnectionState.Open Then
                         m_Transaction.Rollback()
                     End If
                     m_Transaction.Dispose()
@@ -360,11 +363,12 @@ Public MustInherit Class CDataClientBase
         info.AddValue("Database", m_sDatabase)
         info.AddValue("DSN", m_sDSN)
         info.AddValue("TrustedConnection", m_sTrustedConnection)
-        info.AddValue("Transaction", m_Transaction)
-        info.AddValue("TransactionConn", m_TransactionConn)
+        info.AddValue("Transaction", Nothing, GetType(IDbTransaction))
+        info.AddValue("TransactionConn", Nothing, GetType(IDbConnection))
         info.AddValue("CommandTimeout", m_nCmdTimeout)
         info.AddValue("Provider", m_sProvider)
         info.AddValue("DataSource", m_sDataSource)
+        info.AddValue("ExtendedProperties", m_sExtendedProperties)
     End Sub
 
 #Region " IDataClient "
