@@ -164,14 +164,13 @@ Public Class CDelimitedFile : Inherits CTextFile
         Try
             If String.IsNullOrEmpty(fileContents) = False Then
 
-                ' CChar keeps only the first character of EOL, so that character alone separates
-                ' the lines.
-                Dim strFileLines As String() = fileContents.Split(CChar(EOL))
+                ' The whole EOL string separates the lines; a final EOL only ends the last line.
+                If fileContents.EndsWith(EOL) Then fileContents = fileContents.Substring(0, fileContents.Length - EOL.Length)
+                Dim strFileLines As String() = fileContents.Split(New String() {EOL}, StringSplitOptions.None)
 
                 ' Loop through strFileLines
                 Dim strPreviousLine As String = String.Empty
-                ' Every piece becomes a row, including an empty piece after a trailing separator;
-                ' that row holds DBNull in Column1.
+                ' Every piece becomes a row; an empty piece holds DBNull in Column1.
                 For Each strCurrentLine As String In strFileLines
                     ' previousLine is passed for overriding classes; this class does not read it.
                     ProcessLine(strCurrentLine, strPreviousLine)
@@ -299,7 +298,7 @@ Public Class CDelimitedFile : Inherits CTextFile
             Dim newRow As DataRow = GetRow(delimitedLine)
             'hazzah, we can finally do it
             m_dtData.Rows.InsertAt(newRow, pos)
-            m_lstLines.Add(delimitedLine)
+            m_lstLines.Insert(Math.Min(pos, m_lstLines.Count), delimitedLine)
             boolRet = True
         Catch exc As Exception
 
@@ -442,6 +441,7 @@ Public Class CDelimitedFile : Inherits CTextFile
             End If
             ' colWidths holds the current row's values, not widths.
             colWidths = oDataRow.ItemArray
+            Dim wroteColumn As Boolean = False
 
             For col As Integer = 0 To colWidths.GetUpperBound(0)
                 If matchColumnName Is Nothing OrElse matchColumnName.IsMatch(m_dtData.Columns(col).ColumnName) Then
@@ -463,12 +463,13 @@ Public Class CDelimitedFile : Inherits CTextFile
                         colValue = """" & colValue.Replace("""", """""") & """"
                     End If
 
-                    sw.Write(colValue)
-
-                    ' The delimiter follows every written column except the table's last column.
-                    If col < colWidths.GetUpperBound(0) Then
+                    ' The delimiter precedes every written column except the first one written.
+                    If wroteColumn Then
                         sw.Write(m_strDelimiter)
                     End If
+
+                    sw.Write(colValue)
+                    wroteColumn = True
                 End If
             Next col
 
