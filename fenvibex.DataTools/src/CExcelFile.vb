@@ -45,11 +45,13 @@ Public Class CExcelFile
             m_sFileName = _FileName
             m_sSheetName = sheetName
 
-            ' EndsWith is case-sensitive, so only a lower-case "xlsx" uses the ACE provider.
+            ' The extension is compared case-insensitively; newer-format workbooks use the ACE provider.
             ' HDR=YES takes column names from the first row; IMEX=1 reads mixed-type columns as
             ' text.
-            If _FileName.EndsWith("xlsx") Then
-                strConnString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & _FileName & """;Extended Properties=""Excel 12.0 Xml;HDR=YES;IMEX=1"";"
+            Dim sExt As String = System.IO.Path.GetExtension(_FileName).ToLowerInvariant()
+            If sExt = ".xlsx" OrElse sExt = ".xlsm" OrElse sExt = ".xlsb" Then
+                Dim sXlType As String = If(sExt = ".xlsx", "Excel 12.0 Xml", If(sExt = ".xlsm", "Excel 12.0 Macro", "Excel 12.0"))
+                strConnString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & _FileName & """;Extended Properties=""" & sXlType & ";HDR=YES;IMEX=1"";"
             Else
                 strConnString = "Provider=Microsoft.Jet.OleDb.4.0;Data Source=""" & _FileName & """;Extended Properties=""Excel 8.0;HDR=YES;IMEX=1"";"
             End If
@@ -60,14 +62,18 @@ Public Class CExcelFile
             Dim oCmd As OleDbCommand = Nothing
 
             If String.IsNullOrEmpty(m_sSheetName) Then
-                ' Without a sheet name, the first table the provider lists is used; index 2 is
-                ' TABLE_NAME.
+                ' Without a sheet name, the first worksheet the provider lists is used (named
+                ' ranges are skipped); index 2 is TABLE_NAME.
                 Dim schemaTable As DataTable = oConn.GetSchema("Tables")
 
                 ' get the name of the first worksheet
-                If schemaTable.Rows.Count > 0 Then
-                    m_sSheetName = schemaTable.Rows(0)(2).ToString
-                End If
+                For Each oRow As DataRow In schemaTable.Rows
+                    Dim sTable As String = oRow(2).ToString
+                    If sTable.EndsWith("$") OrElse sTable.EndsWith("$'") Then
+                        m_sSheetName = sTable
+                        Exit For
+                    End If
+                Next
             End If
 
             ' When no sheet is found, DataTable is left unchanged and no error is raised.
