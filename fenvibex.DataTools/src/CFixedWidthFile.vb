@@ -248,6 +248,7 @@ Public Class CFixedWidthFile : Inherits CTextFile
             Dim oDataRow As DataRow = m_dtData.NewRow
             Dim startPos As Int32 = 0
             For idx As Int32 = 0 To m_ColumnWidths.Length - 1
+                If _FormattedLine.Length < startPos + m_ColumnWidths(idx) Then Return False
                 oDataRow.Item("Column" & (idx + 1).ToString()) = _FormattedLine.Substring(startPos, m_ColumnWidths(idx))
                 startPos += m_ColumnWidths(idx)
             Next
