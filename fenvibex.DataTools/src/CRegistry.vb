@@ -29,9 +29,9 @@ Public Class CRegistry
         Dim lrRet As Boolean = False
         Try
             loKey = GetRegKey(_lnRootKey)
-            ' Opened read-only, since only presence is checked. Nothing means the subkey is
-            ' absent.
-            loKey = loKey.OpenSubKey(_sKey, False)
+            ' Opened read-only, since only presence is checked. Nothing means the root is unmapped
+            ' or the subkey is absent.
+            If loKey IsNot Nothing Then loKey = loKey.OpenSubKey(_sKey, False)
             If loKey Is Nothing Then ' Si es vacio el registry key no existe
                 lrRet = False
             Else
@@ -55,7 +55,7 @@ Public Class CRegistry
             loKey = GetRegKey(_lnRootkey)
             ' CreateSubKey also opens a key that already exists, so True does not mean a new key
             ' was made.
-            loKey = loKey.CreateSubKey(_sKey)
+            If loKey IsNot Nothing Then loKey = loKey.CreateSubKey(_sKey)
             If loKey Is Nothing Then
                 lrRet = False
             Else
@@ -77,6 +77,7 @@ Public Class CRegistry
         Dim lrRet As Boolean = False
         Try
             loRegKey = GetRegKey(_lnRootkey)
+            If loRegKey Is Nothing Then Return lrRet
             ' DeleteSubKey throws when the key still has subkeys, so only the recursive path
             ' removes a populated key.
             If _bRecursive Then ' If for Recursive
@@ -154,7 +155,7 @@ Public Class CRegistry
         Dim lrRet As Boolean = False
         Try
             loKey = GetRegKey(_lnRootkey)
-            loKey = loKey.OpenSubKey(_sKey, True)
+            If loKey IsNot Nothing Then loKey = loKey.OpenSubKey(_sKey, True)
             If loKey IsNot Nothing Then
                 ' The one-argument DeleteValue throws when the value name is absent, so False only
                 ' signals a missing key.
