@@ -89,7 +89,7 @@ Public Class CWebMail
             If m_sToName <> Nothing Then sToName = m_sToName
             If m_sFromName <> Nothing Then sFromName = m_sFromName
 
-            Dim objSmtpMail As New System.Net.Mail.SmtpClient()
+            Using objSmtpMail As New System.Net.Mail.SmtpClient()
 
             ' Only specify the smtp email server name if we were given one.
             If m_sServer <> Nothing Then objSmtpMail.Host = m_sServer
@@ -97,10 +97,12 @@ Public Class CWebMail
             ' MailAddress throws on a Nothing, empty or malformed address, so From and To must be
             ' set before calling Send.
             Message.From = New MailAddress(m_sFrom, sFromName)
+            Message.To.Clear()
             Message.To.Add(New MailAddress(m_sTo, sToName))
 
             ' Send mail
             objSmtpMail.Send(Message)
+            End Using
 
             ' Any failure propagates as an exception, so Send returns True or throws.
             blnSuccess = True
