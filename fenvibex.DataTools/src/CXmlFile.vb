@@ -128,6 +128,7 @@ Public Class CXmlFile
         GetNodeWithAttribute = Nothing
         Dim sNameRegExPattern As String = IIf(attributeName.StartsWith("^"), "", "^.*") & attributeName & IIf(attributeName.EndsWith("$"), "", "$")
         For Each chNode As XmlNode In root.ChildNodes
+            If chNode.Attributes Is Nothing Then Continue For
             '
             ' Check the child node's attributes first.
             '
@@ -144,8 +145,8 @@ Public Class CXmlFile
             '
             ' Check the child node's child (element) nodes
             '
-            For Each element As XmlElement In chNode.ChildNodes
-                If Regex.IsMatch(element.Name, sNameRegExPattern, RegexOptions.IgnoreCase) AndAlso element.Value = attributeValue Then
+            For Each element As XmlElement In chNode.ChildNodes.OfType(Of XmlElement)()
+                If Regex.IsMatch(element.Name, sNameRegExPattern, RegexOptions.IgnoreCase) AndAlso element.InnerText = attributeValue Then
                     If GetNodeWithAttribute IsNot Nothing Then
                         ' 
                         ' found another match! 
@@ -184,7 +185,7 @@ Public Class CXmlFile
         If String.IsNullOrEmpty(GetValue) Then
             ' An attribute with an empty value counts as not found, so the element search still
             ' runs.
-            For Each element As XmlElement In node.ChildNodes
+            For Each element As XmlElement In node.ChildNodes.OfType(Of XmlElement)()
                 '
                 ' Is it in fact an element with one child node?
                 '
