@@ -42,6 +42,7 @@ Public Class ClassBuilder
 		' An existing file of the same name is overwritten. ASCII encoding writes any
 		' non-ASCII character in names as '?'.
 		Dim txtWriter As TextWriter = New StreamWriter(m_OutputPath & System.IO.Path.DirectorySeparatorChar & className & ".vb", False, System.Text.Encoding.ASCII)
+		Try
 
 		' Class declaration
 		txtWriter.WriteLine("Imports System" & Environment.NewLine & "Imports System.Data" & Environment.NewLine & "Imports System.Collections" & Environment.NewLine & "Imports fenvibex.DataTools")
@@ -64,7 +65,7 @@ Public Class ClassBuilder
 		txtWriter.WriteLine(vbTab & vbTab & vbTab & "Me.Load(__id)")
 		txtWriter.WriteLine(vbTab & vbTab & "End If")
 		txtWriter.WriteLine(vbTab & "End Sub")
-		' The hash comes from ToString, which lists every non-image column, so it changes
+		' The hash comes from ToString, which lists every non-image, non-timestamp column, so it changes
 		' whenever any loaded value changes. Load, Add and Update store it in
 		' m_OriginalHashCode as the baseline for the check in Update.
 		txtWriter.WriteLine(vbTab & "Public Shadows Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode")
@@ -108,7 +109,7 @@ Public Class ClassBuilder
 		For Each dr As DataRow In dt.Rows
 			' Image columns get no field, property, load, reset, ToString or INSERT code
 			' anywhere in the generated class.
-			If dr("DATA_TYPE").ToString() <> "image" Then
+			If dr("DATA_TYPE").ToString() <> "image" AndAlso dr("DATA_TYPE").ToString() <> "timestamp" Then
 				Dim colInfo As ColumnInfo = GetColSchema(dr("COLUMN_NAME").ToString(), dr("DATA_TYPE").ToString())
 				txtWriter.WriteLine(vbTab & "Private " & colInfo.PrivateName & " As " & colInfo.CodeDataType & " = " & defaultValue(colInfo.CodeDataType))
 			End If
@@ -136,7 +137,7 @@ Public Class ClassBuilder
 		' public properties
 		txtWriter.WriteLine("#Region "" Public Properties """ & Environment.NewLine)
 		For Each dr As DataRow In dt.Rows
-			If dr("DATA_TYPE").ToString() <> "image" Then
+			If dr("DATA_TYPE").ToString() <> "image" AndAlso dr("DATA_TYPE").ToString() <> "timestamp" Then
 				Dim colInfo As ColumnInfo = GetColSchema(dr("COLUMN_NAME").ToString(), dr("DATA_TYPE").ToString())
 				If dr("COLUMN_NAME").ToString() = sId Then
 					' Readonly primary key
@@ -211,7 +212,7 @@ Public Class ClassBuilder
 
 		Dim builtLoadCode As String = Environment.NewLine
 		For Each dr As DataRow In dt.Rows
-			If dr("DATA_TYPE").ToString() <> "image" Then
+			If dr("DATA_TYPE").ToString() <> "image" AndAlso dr("DATA_TYPE").ToString() <> "timestamp" Then
 				' do not pre-read in image based fields!
 				Dim colInfo As ColumnInfo = GetColSchema(dr("COLUMN_NAME").ToString(), dr("DATA_TYPE").ToString())
 
@@ -281,7 +282,7 @@ Public Class ClassBuilder
 		txtWriter.WriteLine(vbTab & "Public Overrides Function ToString() As String Implements IDatabaseObject.ToString")
 		txtWriter.WriteLine(vbTab & vbTab & "Dim sb as New System.Text.StringBuilder(""" & className & """ & Environment.NewLine)")
 		For Each dr As DataRow In dt.Rows
-			If dr("DATA_TYPE").ToString() <> "image" Then
+			If dr("DATA_TYPE").ToString() <> "image" AndAlso dr("DATA_TYPE").ToString() <> "timestamp" Then
 				Dim colInfo As ColumnInfo = GetColSchema(dr("COLUMN_NAME").ToString(), dr("DATA_TYPE").ToString())
 				If colInfo.CodeDataType = "String" Then
 					' ToString output feeds the hash used for change detection, so any change
@@ -309,7 +310,7 @@ Public Class ClassBuilder
 		txtWriter.WriteLine(vbTab & vbTab & "m_OriginalHashCode = 0")
 		txtWriter.WriteLine("")
 		For Each dr As DataRow In dt.Rows
-			If dr("DATA_TYPE").ToString() <> "image" Then
+			If dr("DATA_TYPE").ToString() <> "image" AndAlso dr("DATA_TYPE").ToString() <> "timestamp" Then
 				Dim colInfo As ColumnInfo = GetColSchema(dr("COLUMN_NAME").ToString(), dr("DATA_TYPE").ToString())
 				txtWriter.WriteLine(vbTab & vbTab & colInfo.PrivateName & " = " & defaultValue(colInfo.CodeDataType))
 			End If
@@ -418,13 +419,15 @@ Public Class ClassBuilder
 		txtWriter.WriteLine(vbTab & vbTab & "Try")
 		txtWriter.Write(vbTab & vbTab & vbTab & "Dim mySql As String = ""INSERT INTO [" & tableName & "] (")
 		Dim builtSQL As String = ""
+		Dim lastValueRow As Integer = -1
 
 		For x As Integer = 0 To dt.Rows.Count - 1
 			Dim dr As DataRow = dt.Rows(x)
-			If dr("COLUMN_NAME").ToString <> sId AndAlso dr("DATA_TYPE").ToString() <> "image" Then
+			If dr("COLUMN_NAME").ToString <> sId AndAlso dr("DATA_TYPE").ToString() <> "image" AndAlso dr("DATA_TYPE").ToString() <> "timestamp" Then
 				Dim colInfo As ColumnInfo = GetColSchema(dr("COLUMN_NAME").ToString(), dr("DATA_TYPE").ToString())
 				If builtSQL.Length > 0 Then builtSQL &= ", "
 				builtSQL &= colInfo.ColumnName
+				lastValueRow = x
 			End If
 
 			' The column list is closed when the last schema row is reached, whether or not
@@ -434,7 +437,7 @@ Public Class ClassBuilder
 
 		For x As Integer = 0 To dt.Rows.Count - 1
 			Dim dr As DataRow = dt.Rows(x)
-			If dr("COLUMN_NAME").ToString <> sId And dr("DATA_TYPE").ToString() <> "image" Then
+			If dr("COLUMN_NAME").ToString <> sId And dr("DATA_TYPE").ToString() <> "image" And dr("DATA_TYPE").ToString() <> "timestamp" Then
 				Dim colInfo As ColumnInfo = GetColSchema(dr("COLUMN_NAME").ToString(), dr("DATA_TYPE").ToString())
 				If colInfo.CodeDataType = "String" Then
 					' A value equal to its type's default is inserted as Null, so an empty
@@ -451,7 +454,7 @@ Public Class ClassBuilder
 					txtWriter.Write(vbTab & vbTab & vbTab & vbTab & "IIf(" & colInfo.PrivateName & " <> " & defaultValue(colInfo.CodeDataType) & ", " & colInfo.PrivateName & ".ToString(), ""Null"") & ")
 				End If
 
-				If x < dt.Rows.Count - 1 Then txtWriter.Write(""", "" & ")
+				If x < lastValueRow Then txtWriter.Write(""", "" & ")
 				txtWriter.WriteLine("_")
 			End If
 		Next
@@ -543,6 +546,11 @@ Public Class ClassBuilder
 		End If
 
 		txtWriter.Close()
+		Catch
+			txtWriter.Close()
+			File.Delete(m_OutputPath & System.IO.Path.DirectorySeparatorChar & className & ".vb")
+			Throw
+		End Try
 	End Sub
 
 	''' <summary>
