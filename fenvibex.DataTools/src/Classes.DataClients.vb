@@ -32,8 +32,9 @@ Partial Public Class CODBCDataClient
             Throw New DataClientTransactionException("Could not BeginTransaction because the Transaction connection object is already set.")
         End If
 
+        Dim oConn As OdbcConnection = Nothing
         Try
-            Dim oConn As New OdbcConnection(Me.ConnectionString)
+            oConn = New OdbcConnection(Me.ConnectionString)
             oConn.Open()
             ' Unspecified lets the provider use its default isolation level instead of passing
             ' Unspecified through.
@@ -46,6 +47,7 @@ Partial Public Class CODBCDataClient
             ' before this point leaves both fields empty.
             m_TransactionConn = oConn
         Catch ex As Exception
+            If Not oConn Is Nothing Then oConn.Close()
             ' Any failure is wrapped, and the provider error is kept as InnerException.
             Throw New DataClientTransactionException("Could not BeginTransaction; " & ex.Message, ex)
         End Try
@@ -56,15 +58,15 @@ Partial Public Class CODBCDataClient
 #Region "IDataClient Members"
 
     ''' <summary>
-    ''' The result is a quoted literal in the current culture's format; with stripTime True only
-    ''' the short date is written. The database must accept that format.
+    ''' The result is a quoted literal in the culture-independent ISO format; with stripTime True
+    ''' the time is written as midnight.
     ''' </summary>
     Public Overrides Function FormatDate(ByVal dt As Date, Optional ByVal stripTime As Boolean = False) As String
         Dim str As String
         If stripTime Then
-            str = "'" & dt.ToShortDateString & "'"
+            str = "'" & dt.Date.ToString("yyyy-MM-ddTHH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "'"
         Else
-            str = "'" & dt.ToString & "'"
+            str = "'" & dt.ToString("yyyy-MM-ddTHH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         Return str
     End Function
@@ -165,6 +167,7 @@ Partial Public Class CODBCDataClient
         Catch ex As Exception
             Throw ex
         Finally
+            oConn.Close()
             oConn = Nothing
         End Try
         Return dt
@@ -182,6 +185,7 @@ Partial Public Class CODBCDataClient
         Catch ex As Exception
             Throw ex
         Finally
+            oConn.Close()
             oConn = Nothing
         End Try
         Return dt
@@ -205,7 +209,12 @@ Partial Public Class CODBCDataClient
         End If
         ' Returns the first column of the first row, and Nothing when the query returns no
         ' rows.
-        myResults = oCommand.ExecuteScalar()
+        Try
+            myResults = oCommand.ExecuteScalar()
+        Catch
+            If Not oConn Is Nothing Then oConn.Close()
+            Throw
+        End Try
         oCommand = Nothing
         ' Only a connection opened by this call is closed; the transaction connection stays
         ' open for later calls.
@@ -248,6 +257,7 @@ Partial Public Class CODBCDataClient
                 Throw ex
             Finally
                 _oCommand = Nothing
+                If Not oConn Is Nothing Then oConn.Close()
                 oConn = Nothing
             End Try
         End If
@@ -267,7 +277,7 @@ Partial Public Class CODBCDataClient
     End Function
     Public Overrides Function ExecuteReader(ByVal _oCommand As System.Data.IDbCommand) As System.Data.IDataReader
         Dim _oReader As OdbcDataReader = Nothing
-        Dim _oConnect As OdbcConnection
+        Dim _oConnect As OdbcConnection = Nothing
         ' A Nothing command returns Nothing rather than throwing.
         If Not _oCommand Is Nothing Then
             _oCommand.CommandTimeout = Me.CommandTimeout
@@ -287,6 +297,7 @@ Partial Public Class CODBCDataClient
                     _oReader = _oCommand.ExecuteReader(CommandBehavior.CloseConnection)
                 End If
             Catch ex As Exception
+                If Not _oConnect Is Nothing Then _oConnect.Close()
                 Throw ex
             End Try
         End If
@@ -348,8 +359,9 @@ Public Class COracleDataClient
             Throw New DataClientTransactionException("Could not BeginTransaction because the Transaction connection object is already set.")
         End If
 
+        Dim oConn As OracleConnection = Nothing
         Try
-            Dim oConn As New OracleConnection(Me.ConnectionString)
+            oConn = New OracleConnection(Me.ConnectionString)
             oConn.Open()
             If iso = IsolationLevel.Unspecified Then
                 m_Transaction = oConn.BeginTransaction
@@ -360,6 +372,7 @@ Public Class COracleDataClient
             ' before this point leaves both fields empty.
             m_TransactionConn = oConn
         Catch ex As Exception
+            If Not oConn Is Nothing Then oConn.Close()
             Throw New DataClientTransactionException("Could not BeginTransaction; " & ex.Message, ex)
         End Try
     End Sub
@@ -529,6 +542,7 @@ Public Class COracleDataClient
         Catch ex As Exception
             Throw ex
         Finally
+            oConn.Close()
             oConn = Nothing
         End Try
         Return dt
@@ -547,6 +561,7 @@ Public Class COracleDataClient
         Catch ex As Exception
             Throw ex
         Finally
+            oConn.Close()
             oConn = Nothing
         End Try
         Return dt
@@ -614,7 +629,7 @@ Public Class COracleDataClient
                 myResults = oCommand.ExecuteScalar()
                 bRetry = False
             Catch Eex As OracleException
-
+                If Not oConn Is Nothing Then oConn.Close()
                 Throw Eex
             End Try
         End While
@@ -699,6 +714,7 @@ Public Class COracleDataClient
                     _oCommand.Dispose()
                     _oCommand = Nothing
                 End If
+                If Not _oConnection Is Nothing Then _oConnection.Close()
                 _oConnection = Nothing
             End Try
         End If
@@ -720,7 +736,7 @@ Public Class COracleDataClient
     Public Overrides Function ExecuteReader(ByVal _oCommand As System.Data.IDbCommand) _
     As System.Data.IDataReader
         Dim _oReader As OracleDataReader = Nothing
-        Dim _oConnection As OracleConnection
+        Dim _oConnection As OracleConnection = Nothing
         ' A Nothing command returns Nothing rather than throwing.
         If Not _oCommand Is Nothing Then
             _oCommand.CommandTimeout = Me.CommandTimeout
@@ -742,6 +758,7 @@ Public Class COracleDataClient
                     _oReader = _oCommand.ExecuteReader(CommandBehavior.CloseConnection)
                 End If
             Catch ex As Exception
+                If Not _oConnection Is Nothing Then _oConnection.Close()
                 Throw ex
             End Try
         End If
