@@ -99,9 +99,9 @@ Public MustInherit Class CollectionOnDemand(Of myObject As IDatabaseObject)
 	''' </summary>
 	Public Sub CopyTo(ByVal array As Array, ByVal index As Integer) Implements IList.CopyTo
 		Dim i As Integer
-		If Not IsNothing(array) AndAlso index < m_alIDs.Count AndAlso index >= 0 Then
-			For i = index To m_alIDs.Count - 1
-				array.SetValue(Item(i), i)
+		If Not IsNothing(array) AndAlso index >= 0 Then
+			For i = 0 To m_alIDs.Count - 1
+				array.SetValue(Item(i), index + i)
 			Next
 		End If
 	End Sub
@@ -197,9 +197,9 @@ Public MustInherit Class CollectionOnDemand(Of myObject As IDatabaseObject)
 	End Sub
 
 	Public Sub Insert(ByVal index As Integer, ByVal value As Object) Implements IList.Insert
-		' The index must be below Count, so appending goes through Add. Invalid arguments are
-		' ignored without an exception.
-		If index >= 0 And index < m_alIDs.Count AndAlso Not IsNothing(value) AndAlso TypeOf (value) Is IDatabaseObject Then
+		' The index must be below Count, so appending goes through Add. Invalid arguments, and
+		' an ID already in the list, are ignored without an exception.
+		If index >= 0 And index < m_alIDs.Count AndAlso Not IsNothing(value) AndAlso TypeOf (value) Is IDatabaseObject AndAlso Not m_alIDs.Contains(CType(value, IDatabaseObject).UniqueIdentifier) Then
 			m_alIDs.Insert(index, CType(value, IDatabaseObject).UniqueIdentifier)
 
 			Dim _index As Integer = m_alIDs.Count
