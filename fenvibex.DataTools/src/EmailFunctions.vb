@@ -4,7 +4,7 @@ Imports System.Text
 
 Public Module EmailFunctions
 
-    Public Const EmailRegexPattern As String = "^[a-zA-Z][\w\.\-\']*[a-zA-Z0-9]@[a-zA-Z0-9][\w\.-]*[a-zA-Z0-9]\.[a-zA-Z][a-zA-Z\.]*[a-zA-Z]$"
+    Public Const EmailRegexPattern As String = "^[a-zA-Z0-9](?:[\w\.\-\'\+]*[a-zA-Z0-9])?@[a-zA-Z0-9][\w\.-]*[a-zA-Z0-9]\.[a-zA-Z][a-zA-Z\.]*[a-zA-Z]$"
 
     Public Function ValidateEmailAddress(address As String) As Boolean
         ' Nothing is reported as invalid instead of throwing.
@@ -80,7 +80,7 @@ Public Module EmailFunctions
         ''' Body must not be Nothing.
         ''' </summary>
         Private Shared Function formatText(s As String) As String
-            Return s.Replace(Environment.NewLine, "%0D%0A").Replace("&", "%26").Replace("?", "%3F").Replace("=", "%3D")
+            Return s.Replace("%", "%25").Replace(vbCrLf, "%0D%0A").Replace(vbCr, "%0D%0A").Replace(vbLf, "%0D%0A").Replace("#", "%23").Replace("&", "%26").Replace("?", "%3F").Replace("=", "%3D")
         End Function
 
     End Class
