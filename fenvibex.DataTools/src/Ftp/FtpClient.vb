@@ -41,7 +41,7 @@ Public Class FtpClient
         ''' Matches "ls -l" style lines. The entry shows either a time (recent files) or a
         ''' four-digit year, never both. The name takes the rest of the line, spaces included.
         ''' </summary>
-        Public Shared ReadOnly Unix As New Regex("^(?<dir>[-dl])(?<ownerSec>[-r][-w][-x])(?<groupSec>[-r][-w][-x])(?<everyoneSec>[-r][-w][-x])\s+(?:\d)\s+(?<owner>\w+)\s+(?<group>\w+)\s+(?<size>\d+)\s+(?<month>\w+)\s+(?<day>\d{1,2})\s+(((?<hour>\d{1,2}):(?<minutes>\d{1,2}))|(?<year>\d{4}))\s+(?<name>.*)$", RegexOptions.IgnoreCase)
+        Public Shared ReadOnly Unix As New Regex("^(?<dir>[-dl])(?<ownerSec>[-r][-w][-x])(?<groupSec>[-r][-w][-x])(?<everyoneSec>[-r][-w][-x])\s+(?:\d+)\s+(?<owner>\w+)\s+(?<group>\w+)\s+(?<size>\d+)\s+(?<month>\w+)\s+(?<day>\d{1,2})\s+(((?<hour>\d{1,2}):(?<minutes>\d{1,2}))|(?<year>\d{4}))\s+(?<name>.*)$", RegexOptions.IgnoreCase)
         ''' <summary>
         ''' Matches DOS style lines such as "03-07-24 03:15PM &lt;DIR&gt; name" or "03-07-24 03:15PM
         ''' 1024 name". The size group is empty for folders.
@@ -126,7 +126,8 @@ Public Class FtpClient
                             Dim month As String = m.Groups("month").Value
                             Dim day As String = m.Groups("day").Value
                             ' Unix listings show a time instead of a year for recent entries, so
-                            ' the current year is assumed.
+                            ' the current year is assumed, or the previous one if the date would
+                            ' otherwise lie in the future.
                             Dim year As String = Now.Year
 
                             'If a year is present in the date, update the year value
@@ -147,6 +148,9 @@ Public Class FtpClient
                                 ' en-US culture.
                                 item.Created = Date.Parse(month & " " & day & " " & year, New System.Globalization.CultureInfo("en-US"))
                             End If
+                            If String.IsNullOrEmpty(m.Groups("year").Value) AndAlso item.Created > Now Then
+                                item.Created = item.Created.AddYears(-1)
+                            End If
 
                             'Default hours and minutes to '0' if not set
                             Dim hour As Integer = 0
@@ -163,6 +167,9 @@ Public Class FtpClient
                                 ' Turns the 12-hour clock into 24 hours: 03:15PM becomes 15:15,
                                 ' and 12:xxPM stays 12.
                                 hour += 12
+                            ElseIf m.Groups("ampm").Value.ToLower = "am" AndAlso hour = 12 Then
+                                ' 12:xxAM is just after midnight.
+                                hour = 0
                             End If
 
                             'Add hours and minutes to the items created date/time ('time' value)
@@ -876,7 +883,7 @@ Public Class FtpClient
         End If
 
         'Create the URI to transfer the file to
-        Return New Uri("ftp://" & Me.m_ftpServer & path & fileName)
+        Return New Uri("ftp://" & Me.m_ftpServer & path & fileName.Replace("#", "%23").Replace("?", "%3F"))
     End Function
     'Creates a web request for file/folder transfer
     Private Function createRequest(ByVal ftpUri As Uri, ByVal WebRequestMethod As String, ByVal keepAlive As Boolean) As FtpWebRequest
