@@ -107,6 +107,7 @@ Public Class SingletonApplication
             ' Cleared so a second Dispose does not release again.
             m_owned = False
         End If
+        m_processSyncMutex.Close()
     End Sub
 #End Region
 
