@@ -254,10 +254,10 @@ Public Module StringFormatting
 
                     _sFormattedString = _sText.Substring(0, 1).ToUpper() & _sText.Substring(1, 1) & _sText.Substring(2, 1).ToUpper() & _sText.Substring(3, _iLen - 3).ToLower()
 
-                ElseIf _bHasNumber AndAlso _sText.Substring(0, 2) = "po" Then
+                ElseIf _bHasNumber AndAlso _sText.Substring(0, 3) = "po " Then
                     ' PO prefixes are rewritten only when the text contains a digit, so a word
                     ' such as "poplar" just becomes "Poplar".
-                    _sFormattedString = "PO " & _sText.Substring(2, _sText.Length - 2)
+                    _sFormattedString = "PO " & _sText.Substring(3, _sText.Length - 3)
 
                 ElseIf _bHasNumber AndAlso _sText.Length >= 4 AndAlso (_sText.Substring(0, 4) = "p.o.") Then
                     ' "p.o. box 5" gives "PO box 5", and the space rule below then makes it "PO
