@@ -250,8 +250,10 @@ Public Class GARVADORForm
             Me.BeginInvoke(del, parent)
         Else
             If m_ContainerSizes.ContainsKey(parent.GetHashCode) Then
-                ' Hidden while its children move, to avoid a repaint for each child.
-                parent.Visible = False
+                ' Hidden while its children move, to avoid a repaint for each child. One that is hidden,
+                ' or lies in a container hidden here, is left as it is.
+                Dim wasVisible As Boolean = parent.Visible
+                If wasVisible Then parent.Visible = False
                 Dim szContainer As Size = m_ContainerSizes.Item(parent.GetHashCode)
                 Dim szMe As Size = m_ContainerSizes.Item(Me.GetHashCode)
 
@@ -266,7 +268,7 @@ Public Class GARVADORForm
                     If c.HasChildren Then resizeChildren(c)
                 Next
 
-                parent.Visible = True
+                If wasVisible Then parent.Visible = True
             End If
             m_ContainerSizes.Item(parent.GetHashCode) = parent.Size
         End If
