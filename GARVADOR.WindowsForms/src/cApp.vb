@@ -139,9 +139,9 @@ Public Class cApp
         End Get
         Set(ByVal value As Decimal)
             m_dFileServerVersion = value
-            Me.DataClient.ExecuteNonQuery("update [Site Profile] set FileServer = " & value.ToString)
-            Me.DataClient.ExecuteNonQuery("update SiteID set Version = " & value.ToString)
-            Me.DataClient.ExecuteNonQuery("update Version set VersionNumber = " & value.ToString)
+            Me.DataClient.ExecuteNonQuery("update [Site Profile] set FileServer = " & value.ToString(Globalization.CultureInfo.InvariantCulture))
+            Me.DataClient.ExecuteNonQuery("update SiteID set Version = " & value.ToString(Globalization.CultureInfo.InvariantCulture))
+            Me.DataClient.ExecuteNonQuery("update Version set VersionNumber = " & value.ToString(Globalization.CultureInfo.InvariantCulture))
         End Set
     End Property
 
@@ -493,8 +493,8 @@ Public Class cApp
                                         Case DatabaseType.SQL
                                             Me.SQLServer = dr("Server")
                                             Me.SQLDb = dr("Database")
-                                            Me.SQLUser = dr("User")
-                                            Me.SQLPassword = dr("Password")
+                                            Me.SQLUser = If(IsDBNull(dr("User")), Nothing, CStr(dr("User")))
+                                            Me.SQLPassword = If(IsDBNull(dr("Password")), Nothing, CStr(dr("Password")))
 
                                             If Not IsDBNull(dr("TrustedConnection")) Then
                                                 Me.SQLWindowsAuth = (CType(dr("TrustedConnection"), String).Trim.ToUpper = "YES")
@@ -665,8 +665,9 @@ Public Class cApp
                             Windows.Forms.MessageBox.Show(parentForm, "An unhandled exception has occurred when attempting to connect to the file server." & Environment.NewLine & "Please specify the connection information in the next dialog window." & Environment.NewLine & Environment.NewLine & "Exception Message: " & oEx2.Message, "Unhandled Connection Error", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Warning)
                         End If
 
-                        Dim oConnect = New frmConnect(Me, m_dMinFileServerVersion)
-                        If oConnect.ShowDialog(parentForm) = Windows.Forms.DialogResult.OK Then bRet = True
+                        Using oConnect = New frmConnect(Me, m_dMinFileServerVersion)
+                            If oConnect.ShowDialog(parentForm) = Windows.Forms.DialogResult.OK Then bRet = True
+                        End Using
                     End If
 
                 End Try
@@ -726,15 +727,16 @@ Public Class cApp
                     m_nUserLevel = m_oUser.UserLevel
                 Else
                     If showLoginIfUserUnknown Then
-                        Dim oLogin = New frmLogin(Me, MinimumUserLevel)
+                        Using oLogin = New frmLogin(Me, MinimumUserLevel)
 
-                        oLogin.UserName = m_oUser.UserName
+                            oLogin.UserName = m_oUser.UserName
 
-                        If oLogin.ShowDialog(parentForm) = Windows.Forms.DialogResult.OK Then
-                            bRet = True
+                            If oLogin.ShowDialog(parentForm) = Windows.Forms.DialogResult.OK Then
+                                bRet = True
 
-                            m_nUserLevel = m_oUser.UserLevel
-                        End If
+                                m_nUserLevel = m_oUser.UserLevel
+                            End If
+                        End Using
 
                     End If
                 End If
