@@ -71,8 +71,8 @@ Public Class frmConnect
 
         Me.txtSQLServer.Enabled = Me.rbServerSQL.Checked
         Me.txtSQLDatabase.Enabled = Me.rbServerSQL.Checked
-        Me.txtSQLUser.Enabled = Me.rbServerSQL.Checked
-        Me.txtSQLPassword.Enabled = Me.rbServerSQL.Checked
+        Me.txtSQLUser.Enabled = Me.rbServerSQL.Checked AndAlso Not Me.chkWindowsAuth.Checked
+        Me.txtSQLPassword.Enabled = Me.rbServerSQL.Checked AndAlso Not Me.chkWindowsAuth.Checked
         Me.btnTestSQL.Enabled = Me.rbServerSQL.Checked
         Me.chkWindowsAuth.Enabled = Me.rbServerSQL.Checked
     End Sub
