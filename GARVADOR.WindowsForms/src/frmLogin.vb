@@ -81,7 +81,11 @@ Public Class frmLogin
 #Region "Event Handlers"
 	Private Sub frmLogin_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
 		If Not m_ActivatedOnce Then
-			txtPassword.Focus()
+			If m_oApp.Defaults.Contains("UserID") AndAlso acUser.FindByValue(Convert.ToUInt32(m_oApp.Defaults("UserID"))) > -1 Then
+				txtPassword.Focus()
+			Else
+				acUser.Focus()
+			End If
 			m_ActivatedOnce = True
 		End If
 	End Sub
@@ -134,7 +138,7 @@ Public Class frmLogin
 	End Sub
 
 	Private Sub btnChangeConnection_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnChangeConnection.Click
-		Dim oFrmConnect As New frmConnect(m_oApp, Me.m_oApp.MinFileServerVersion)
+		Using oFrmConnect As New frmConnect(m_oApp, Me.m_oApp.MinFileServerVersion)
 
 		If oFrmConnect.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
 			' is there a user name
@@ -147,6 +151,7 @@ Public Class frmLogin
 		Else
 			acUser.Focus()
 		End If
+		End Using
 	End Sub
 
 	Private Sub acUser_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles acUser.KeyDown
