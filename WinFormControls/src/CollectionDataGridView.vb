@@ -763,7 +763,7 @@ Public Class CollectionDataGridView
     Public Function CheckCurrentForChanges() As Boolean
         ' Position is -1 when the list is empty. True means a row was checked, not that it was
         ' saved.
-        If EndEdit() = False OrElse Me.BindingSource.Position <= -1 Then Return False
+        If Me.BindingSource Is Nothing OrElse EndEdit() = False OrElse Me.BindingSource.Position <= -1 Then Return False
 
         Me.CheckForChanges(New IDatabaseObject() {CType(Me.BindingSource.Current, IDatabaseObject)})
         Return True
@@ -942,8 +942,8 @@ Public Class CollectionDataGridView
 
     Private Sub Form_Closing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
         ' Skips when another handler has already cancelled closing, or when the control was never
-        ' created.
-        If Me.ReadOnly OrElse Me.IsDisposed OrElse Me.Created = False OrElse e.Cancel = True Then Return
+        ' created or never given a DataSource.
+        If Me.ReadOnly OrElse Me.IsDisposed OrElse Me.Created = False OrElse e.Cancel = True OrElse Me.BindingSource Is Nothing Then Return
 
         ' Ensure user has an opportunity to save any changes to database
         If Me.CheckForChangesMode = CheckForChangesModeEnum.OnRowValidating Then
