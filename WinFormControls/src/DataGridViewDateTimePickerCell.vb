@@ -10,9 +10,9 @@ Public Class DataGridViewDateTimePickerCell
 
     Public Sub New( )
         MyBase.New( )
-        ' Without a format argument, the format string is "d". The same string is the grid's
-        ' display format and the picker's CustomFormat.
-        Style.Format = "d"
+        ' Without a format argument, the format string is the current culture's short date
+        ' pattern. The same string is the grid's display format and the picker's CustomFormat.
+        Style.Format = System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern
     End Sub
 
     Public Sub New(dateFormat As String, Optional showUpDown As Boolean = False)
@@ -69,7 +69,7 @@ Public Class DataGridViewDateTimePickerCell
 
         ' A null value or text that TryParse rejects under the current culture falls back to now.
         ' No exception is raised.
-        If vTmp <> Nothing AndAlso DateTime.TryParse(vTmp.ToString, _dateTime) Then
+        If Not IsDBNull(vTmp) AndAlso vTmp <> Nothing AndAlso DateTime.TryParse(vTmp.ToString, _dateTime) Then
             currentDateTime = _dateTime
         Else
             currentDateTime = DateTime.Now
