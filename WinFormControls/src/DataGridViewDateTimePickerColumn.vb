@@ -25,9 +25,9 @@ Public Class DataGridViewDateTimePickerColumn
         End Get
         Set(value As DataGridViewCell)
 
-            ' A null template passes this check. A value whose type cannot take a
+            ' A null template passes this check. A value that is not a
             ' DataGridViewDateTimePickerCell throws InvalidCastException.
-            If value IsNot Nothing AndAlso Not value.[GetType]( ).IsAssignableFrom(GetType(DataGridViewDateTimePickerCell)) Then
+            If value IsNot Nothing AndAlso Not GetType(DataGridViewDateTimePickerCell).IsAssignableFrom(value.[GetType]( )) Then
 
                 Throw New InvalidCastException("Must be a DataGridViewDateTimePickerCell")
 
