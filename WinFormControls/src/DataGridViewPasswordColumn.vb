@@ -45,9 +45,9 @@ Public Class DataGridViewPasswordColumn
         End Get
         Set(value As DataGridViewCell)
 
-            ' A null template passes this check. A value whose type cannot take a
+            ' A null template passes this check. A value that is not a
             ' DataGridViewPasswordCell throws InvalidCastException.
-            If value IsNot Nothing AndAlso Not value.[GetType]( ).IsAssignableFrom(GetType(DataGridViewPasswordCell)) Then
+            If value IsNot Nothing AndAlso Not GetType(DataGridViewPasswordCell).IsAssignableFrom(value.[GetType]( )) Then
 
                 Throw New InvalidCastException("Must be a DataGridViewPasswordCell")
 
