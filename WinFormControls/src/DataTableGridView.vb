@@ -355,6 +355,9 @@ Public Property [ReadOnly]() As Boolean
     End If
     Dim result As Boolean = True
     Dim NewRow As DataRow = DirectCast(NewObject.NewObject, DataRow)
+    If NewRow Is Nothing Then
+      Return False
+    End If
     ' DataTable does not override Equals, so this is a reference check for the same table
     ' instance.
     result = NewRow.Table.Equals(row.Table)            ' if row and newRow already have identical table,
@@ -545,13 +548,20 @@ Public Property [ReadOnly]() As Boolean
   End Function
 
   ''' <summary>
-  ''' Does nothing until DataSource is set. Position is taken from the row's index in the table.
+  ''' Does nothing until DataSource is set. Position is taken from the row's place in the grid's view.
   ''' </summary>
   Public Sub Add(ByVal dbObj As DataRow, Optional ByVal focusNewRow As Boolean = False)
     If Not Me.BindingSource Is Nothing Then
       Me.DataSource.Rows.Add(dbObj)
       If focusNewRow Then
-        Dim rowIndex As Integer = Me.DataSource.Rows.IndexOf(dbObj)
+        Dim rowIndex As Integer = -1
+        For i As Integer = 0 To Me.BindingSource.Count - 1
+          Dim view As DataRowView = TryCast(Me.BindingSource.Item(i), DataRowView)
+          If view IsNot Nothing AndAlso view.Row Is dbObj Then
+            rowIndex = i
+            Exit For
+          End If
+        Next
         Me.BindingSource.Position = rowIndex
         dgv.Focus()
       End If
