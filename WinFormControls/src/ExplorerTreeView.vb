@@ -129,7 +129,8 @@ Public Class ExplorerTreeView
         For Each tn As TreeNode In nodes
             oHash = DirectCast(tn.Tag, Hashtable)
             If Not IsNothing(oHash) Then
-                If _FullPath.StartsWith(oHash(TagItem.PATH)) Then
+                Dim sNodePath As String = CStr(oHash(TagItem.PATH))
+                If _FullPath = sNodePath OrElse _FullPath.StartsWith(sNodePath.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar) Then
                     tn.Expand()
                     Me.SelectedNode = tn
                     subnodes = tn.Nodes
@@ -551,6 +552,8 @@ Public Class ShellIcon
     ByVal cbFileInfo As Integer, _
     ByVal uFlags As Integer) As Integer
 
+    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
+
     Const SHGFI_SMALLICON As Integer = &H1
     Const SHGFI_LARGEICON As Integer = &H0
     Const SHGFI_ICON As Integer = &H100
@@ -592,7 +595,8 @@ Public Class ShellIcon
                           shinfo, _
                           Marshal.SizeOf(shinfo), _
                           SHGFI_ICON Or SHGFI_SMALLICON)
-            smallIcon = System.Drawing.Icon.FromHandle(shinfo.hIcon)
+            smallIcon = DirectCast(System.Drawing.Icon.FromHandle(shinfo.hIcon).Clone(), Icon)
+            DestroyIcon(shinfo.hIcon)
         Catch ex As Exception
             smallIcon = Nothing
         End Try
