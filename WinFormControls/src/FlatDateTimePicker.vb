@@ -349,7 +349,9 @@ Public Class FlatDateTimePicker
 
         ' The check box hit area is taken as the font height of "X" in pixels, measured from the
         ' left edge.
-        Return Convert.ToInt32(Me.CreateGraphics.MeasureString("X", Me.Font).Height)
+        Using g As Graphics = Me.CreateGraphics
+            Return Convert.ToInt32(g.MeasureString("X", Me.Font).Height)
+        End Using
 
     End Function
 
@@ -463,7 +465,7 @@ Public Class FlatDateTimePicker
     Private Sub Parent_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
         ' The handler removes itself, so the focus round trip runs once on the first parent paint
         ' after each parent change.
-        RemoveHandler Parent.Paint, AddressOf Parent_Paint
+        RemoveHandler CType(sender, Control).Paint, AddressOf Parent_Paint
         KlugeFocusBug()
     End Sub
 
@@ -527,6 +529,7 @@ Public Class FlatDateTimePicker
                 Dim pen As New Pen(brushColor, 2)
 
                 gr.DrawRectangle(pen, New Rectangle(2, 2, Width - 3, Height - 3))
+                pen.Dispose()
 
                 PaintFlatDropDown(Me, gr)
                 PaintFlatControlBorder(Me, gr)
@@ -554,7 +557,7 @@ Public Class FlatDateTimePicker
                 ' A click inside the check box extent toggles it. Elsewhere an unchecked box has
                 ' its real format restored before the base handles the click, and CheckedChanged
                 ' is raised after.
-                If x <= GetCheckBoxExtent() Then
+                If ShowCheckBox AndAlso x <= GetCheckBoxExtent() Then
                     OnMouseDown(New System.Windows.Forms.MouseEventArgs( _
                         Windows.Forms.MouseButtons.Left, 1, x, y, 0))
                     Checked = Not Checked 'OnMouseUp will get called
@@ -655,9 +658,9 @@ Public Class FlatDateTimePicker
         Private Declare Function GetComboBoxInfo Lib "user32" (ByVal hwndCombo As IntPtr, ByRef info As ComboBoxInfo) As Boolean
 
         Public Shared Function GetComboDropDownWidth() As Int32
-            ' A temporary picker is created only so it has a handle to query, and it is disposed
-            ' right after.
-            Dim combo As New System.Windows.Forms.DateTimePicker
+            ' A temporary combo box is created only so it has a handle to query, and it is
+            ' disposed right after.
+            Dim combo As New System.Windows.Forms.ComboBox
             Dim ret As Int32 = GetComboDropDownWidth(combo.Handle)
             combo.Dispose()
 
