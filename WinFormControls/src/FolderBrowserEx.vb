@@ -87,7 +87,7 @@ Public Class FolderBrowserEx : Inherits FolderBrowser
 
     Public Overloads Function ShowDialog() As System.Windows.Forms.DialogResult
 
-        SelectedPath = MyBase.DoBrowse(SelectedPath)
+        SelectedPath = DoBrowse(SelectedPath)
 
         ' A null or empty path is reported as Cancel, so OK always comes with a path.
         Return IIf(String.IsNullOrEmpty(SelectedPath), System.Windows.Forms.DialogResult.Cancel, System.Windows.Forms.DialogResult.OK)
@@ -98,6 +98,12 @@ Public Class FolderBrowserEx : Inherits FolderBrowser
         ' Polling is started only when NewUI is set. Both constructors set NewUI from
         ' showNewFolderButton.
         If MyBase.NewUI Then
+            m_TimerRetries = 4
+            m_treeviewHwnd = IntPtr.Zero
+            m_treeviewItem = IntPtr.Zero
+            If m_Timer IsNot Nothing Then
+                m_Timer.Dispose()
+            End If
             m_Timer = New System.Timers.Timer(_retryInterval)
             m_Timer.Start()
         End If
