@@ -63,6 +63,7 @@ Public Class FtpListView
     Public Sub Disconnect()
         If (m_ftpClient IsNot Nothing) Then
             m_ftpClient.Dispose()
+            m_ftpClient = Nothing
         End If
 
         Me.Items.Clear()
