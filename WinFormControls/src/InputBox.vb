@@ -223,6 +223,8 @@ Public Class InputBox
         If dlgResult = Windows.Forms.DialogResult.OK Then
             enteredValue = frmInputBox.Value
         End If
+        If frmInputBox.pbIcon.Image IsNot Nothing Then frmInputBox.pbIcon.Image.Dispose()
+        frmInputBox.Dispose()
         Return dlgResult
     End Function
 
