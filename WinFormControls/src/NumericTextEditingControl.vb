@@ -156,9 +156,14 @@ Public Class NumericTextEditingControl
             ' Without that order, the grid could see a dirty cell whose committed text is stale.
             m_bValueChanged = True
             EditingControlFormattedValue = MyBase.Text
-            ' Writing the cell runs the cell's SetValue, so cleared text equal to the null value
-            ' is stored as DataSourceNullValue.
-            EditingControlDataGridView.CurrentCell.Value = MyBase.Text
+            ' Parsing the text through the cell stores cleared text equal to the null value as
+            ' DataSourceNullValue and converts numeric text to the cell's value type.
+            Try
+                EditingControlDataGridView.CurrentCell.Value = EditingControlDataGridView.CurrentCell.ParseFormattedValue(MyBase.Text, EditingControlDataGridView.CurrentCell.InheritedStyle, Nothing, Nothing)
+            Catch ex As Exception
+                ' Text the value type cannot take, such as "1." for an Integer, is left to the
+                ' grid, which raises DataError for it when the edit is committed.
+            End Try
             ' Marking the cell dirty makes the grid treat the edit as pending, so it is committed
             ' when the cell is left.
             EditingControlDataGridView.NotifyCurrentCellDirty(True)
