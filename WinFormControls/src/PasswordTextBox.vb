@@ -178,13 +178,16 @@ Public Class PasswordTextBox
             m_ConfirmDlgResult = Windows.Forms.DialogResult.OK
         Else
             If m_ConfirmDlgResult <> Windows.Forms.DialogResult.OK Then
-                Dim passconf As New PasswordConfirm(Me.Text)
-                m_ConfirmDlgResult = passconf.ShowDialog(Me.Parent)
+                Using passconf As New PasswordConfirm(Me.Text)
+                    m_ConfirmDlgResult = passconf.ShowDialog(Me.Parent)
+                End Using
             End If
 
             If m_ConfirmDlgResult <> Windows.Forms.DialogResult.OK Then
                 'User clicked Cancel we must discard the change
+                Dim dlgResult As Windows.Forms.DialogResult = m_ConfirmDlgResult
                 Me.DoUndo()
+                m_ConfirmDlgResult = dlgResult
             Else
                 'User has confirmed change, set confirmed value to current value
                 m_sOriginalValue = Me.Text
@@ -403,6 +406,9 @@ Public Class PasswordTextBox
             ' Backspace over a selection only removes the selection.
             If c = Convert.ToChar(8) Then
                 'this is a delete operation 
+                If String.Compare(oldText, Me.Text, False) <> 0 Then
+                    m_ConfirmDlgResult = Windows.Forms.DialogResult.None
+                End If
                 Exit Sub
             End If
         Else
@@ -412,6 +418,7 @@ Public Class PasswordTextBox
                     ' Backspace without a selection removes the character before the caret. At
                     ' position 0 it does nothing.
                     m_internalBuffer.Remove(startPos - 1, 1)
+                    m_ConfirmDlgResult = Windows.Forms.DialogResult.None
                     Exit Sub
                 Else
                     Exit Sub
@@ -420,6 +427,9 @@ Public Class PasswordTextBox
         End If
 
         ' For example, buffer "abc" with the caret at 3 and "d" typed gives "abcd".
+        If m_internalBuffer.Length >= Me.MaxLength Then
+            Exit Sub
+        End If
         m_internalBuffer.Insert(startPos, c)
         If String.Compare(oldText, Me.Text, False) <> 0 Then
             m_ConfirmDlgResult = Windows.Forms.DialogResult.None
