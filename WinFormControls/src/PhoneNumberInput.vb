@@ -102,9 +102,9 @@ Public Class PhoneNumberInput
         Set(ByVal Value As String)
             If IsNumeric(Trim(Value)) Then
                 If Trim(Value).Length = 10 Then
-                    txtAreaCode.Text = Value.Substring(0, 3)
-                    txtCityCode.Text = Value.Substring(3, 3)
-                    txtSubCode.Text = Value.Substring(6, 4)
+                    txtAreaCode.Text = Trim(Value).Substring(0, 3)
+                    txtCityCode.Text = Trim(Value).Substring(3, 3)
+                    txtSubCode.Text = Trim(Value).Substring(6, 4)
                 End If
             End If
         End Set
