@@ -82,7 +82,7 @@ Public Class ProgressBarEx
             Else
                 m_Val = Value
             End If
-            MyBase.Value = m_Val Mod Integer.MaxValue
+            MyBase.Value = CInt(Math.Min(Math.Max(m_Val Mod Integer.MaxValue, CLng(MyBase.Minimum)), CLng(MyBase.Maximum)))
             Dim rectNew As Rectangle = ClientRectangle
             Dim rectOld As Rectangle = ClientRectangle
             Dim percent As Decimal
@@ -136,6 +136,7 @@ Public Class ProgressBarEx
         End Get
         Set(ByVal Value As String)
             m_sText = Value
+            Invalidate()
         End Set
     End Property
 
@@ -156,6 +157,7 @@ Public Class ProgressBarEx
         End Get
         Set(ByVal Value As Color)
             m_Color = Value
+            Invalidate()
         End Set
     End Property
 
@@ -166,6 +168,7 @@ Public Class ProgressBarEx
         End Get
         Set(ByVal Value As Color)
             m_ColorGradientStart = Value
+            Invalidate()
         End Set
     End Property
 
@@ -176,6 +179,7 @@ Public Class ProgressBarEx
         End Get
         Set(ByVal Value As Color)
             m_ColorGradientStop = Value
+            Invalidate()
         End Set
     End Property
 
@@ -186,6 +190,7 @@ Public Class ProgressBarEx
         End Get
         Set(ByVal Value As Color)
             m_TextColor = Value
+            Invalidate()
         End Set
     End Property
 
