@@ -72,6 +72,11 @@ Partial Public Class cMinotroGrid
 
         End If
 
+        ' The arrow keys are this grid's own row moves above, so the base does not move again.
+        If m.Msg = WM_KEYDOWN AndAlso m.WParam.ToInt32 >= KEY_LEFT AndAlso m.WParam.ToInt32 <= KEY_DOWN Then Return False
+
+        Return MyBase.ProcessKeyPreview(m)
+
     End Function
 
 End Class
