@@ -286,9 +286,9 @@ Public Class txtPhoneInput
     End Sub
 
     Private Sub txtPhoneInput_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.TextChanged
-        ' Text.Length > 0 stops an empty box, which also counts as valid, from moving focus. The
-        ' box must have a Parent.
-        If SendTabAfterValid AndAlso Text.Length > 0 AndAlso IsValid Then
+        ' Text.Length > 0 stops an empty box, which also counts as valid, from moving focus. Focus
+        ' moves only while the box itself has focus and has a Parent.
+        If SendTabAfterValid AndAlso Text.Length > 0 AndAlso IsValid AndAlso Focused AndAlso Me.Parent IsNot Nothing Then
             ' The arguments are forward, tab stops only, nested controls, and wrap around.
             Me.Parent.SelectNextControl(Me, True, True, True, True)
         End If
