@@ -36,12 +36,14 @@ Public Class txtSocialInput
                     m_ToolTip.ShowAlways = True
                 End If
                 m_ToolTip.SetToolTip(Me, m_sToolTipText)
+            ElseIf (m_ToolTip IsNot Nothing) Then
+                m_ToolTip.SetToolTip(Me, String.Empty)
             End If
         End Set
     End Property
 
     ''' <summary>
-    ''' Valid text is selected whole so typing replaces it. Otherwise the caret goes near the end so
+    ''' Valid text is selected whole so typing replaces it. Otherwise the caret goes after the last digit so
     ''' entry can continue.
     ''' </summary>
     Private Sub txtSocialInput_Enter(ByVal sender As Object, ByVal e As EventArgs) Handles Me.GotFocus
@@ -49,7 +51,13 @@ Public Class txtSocialInput
             If IsValid Then
                 SelectAll()
             Else
-                SelectionStart = TextLength - 1
+                SelectionStart = Text.Length
+                If SelectionStart > 4 Then
+                    SelectionStart += 1
+                End If
+                If SelectionStart > 2 Then
+                    SelectionStart += 1
+                End If
                 SelectionLength = 0
             End If
         End If
@@ -173,7 +181,7 @@ Public Class txtSocialInput
                 SelectionLength = 0
 
                 ' The message is shown only when ToolTipText is set.
-                If (ToolTipText.Length > 0) Then
+                If (Not String.IsNullOrEmpty(ToolTipText)) Then
                     MessageBox.Show("You must enter a valid " & CStr(IIf(ToolTipText.Length > 0, ToolTipText, "value")) & ".", "Invalid Value Entered", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 End If
 
