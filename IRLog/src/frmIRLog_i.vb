@@ -351,6 +351,7 @@ GarvadorApp.DataClient.IsNullCheck("[HomePhone]", Chr(34) & Chr(34)) & ")) AS Se
     ''' </summary>
     Private Sub btnStoreAnon_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStoreAnon.Click
         If Me.acRefToOrg.SelectedIndex > 0 Or Me.txtNotes.Text.Length > 0 Or Me.acRefFromOrg.SelectedIndex > 0 Then
+            Dim bAdded As Boolean = False
             Try
                 Dim ServiceReferral As New cServiceReferral(GarvadorApp.DataClient, GarvadorApp.IsReplica)
                 If Me.acRefFromOrg.SelectedIndex > 0 Then ServiceReferral.FromOrganizationID = Me.acRefFromOrg.SelectedValue
@@ -362,6 +363,7 @@ GarvadorApp.DataClient.IsNullCheck("[HomePhone]", Chr(34) & Chr(34)) & ")) AS Se
                 ServiceReferral.Notes = Me.txtNotes.Text
                 ServiceReferral.UserID = GarvadorApp.User.UserID
                 ServiceReferral.Add()
+                bAdded = True
                 ' The referred-to row takes its HID from the record, so it is built only after
                 ' Add(), and a second save with Update() is made only when a to-organization was
                 ' chosen.
@@ -382,7 +384,14 @@ GarvadorApp.DataClient.IsNullCheck("[HomePhone]", Chr(34) & Chr(34)) & ")) AS Se
                 Me.sbpAnonAdded.Text = "Anonymous I&R Added this Session: " & GarvadorApp.AnonIandRAdded
                 DoSearch()
             Catch ex As Exception
-                MessageBox.Show(Me, "The following error has occured:" & Environment.NewLine & Environment.NewLine & ex.ToString() & Environment.NewLine & Environment.NewLine & "Your information was not saved.  Please try again.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                If bAdded Then
+                    Me.acRefFromOrg.SelectedIndex = -1
+                    Me.acRefToOrg.SelectedIndex = -1
+                    Me.txtNotes.Text = Nothing
+                    MessageBox.Show(Me, "The following error has occured:" & Environment.NewLine & Environment.NewLine & ex.ToString() & Environment.NewLine & Environment.NewLine & "The referral was saved, but the referred-to organization may not have been stored.  Please check the record in the log.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Else
+                    MessageBox.Show(Me, "The following error has occured:" & Environment.NewLine & Environment.NewLine & ex.ToString() & Environment.NewLine & Environment.NewLine & "Your information was not saved.  Please try again.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End If
             End Try
         End If
     End Sub
