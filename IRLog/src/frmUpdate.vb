@@ -22,7 +22,9 @@ Public Class frmUpdate
     Private Sub frmUpdate_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         bmpOK = New Bitmap(16, 16)
         Dim g As Graphics = Graphics.FromImage(bmpOK)
-        g.DrawImage(My.Resources.GreenCheck.ToBitmap, 0, 0, 16, 16)
+        Using bmpIcon As Bitmap = My.Resources.GreenCheck.ToBitmap
+            g.DrawImage(bmpIcon, 0, 0, 16, 16)
+        End Using
         g.Dispose()
         CheckIRLog()
     End Sub
