@@ -2,6 +2,7 @@ Imports fenvibex.DataTools.Ftp
 Imports GARVADOR.WindowsForms
 Imports System.Threading
 Imports System.IO
+Imports System.Text.RegularExpressions
 Imports fenvibex.DataTools
 Imports ICSharpCode.SharpZipLib.Zip
 Imports ICSharpCode.SharpZipLib.Core
@@ -235,6 +236,11 @@ Public Class TransmitDataToMichigan : Inherits TransferDataForm
                           "Data cannot be transmitted.  Please contact a system administrator."
             anyEx = ex
             If TypeOf ex Is ThreadAbortException Then
+                Try
+                    File.Delete(Path.GetTempPath() & DB.Name)
+                Catch ex2 As Exception
+
+                End Try
                 If zipDone IsNot Nothing Then
                     zipDone.WaitOne()
                     zipDone.Close()
@@ -446,9 +452,14 @@ Public Class TransmitDataToMichigan : Inherits TransferDataForm
                 m_FtpClient.SendFile(ftpFolder, dataZipFile, True)
                 success = True
             Catch ex As Exception
-                ' On cancel, removing the partly sent remote file is attempted and any failure is
-                ' ignored. anyEx stays Nothing, so only the cancel message is shown.
+                ' On cancel, removing the local zip and the partly sent remote file is attempted and
+                ' any failure is ignored. The abort is raised again after this Catch.
                 If TypeOf ex Is ThreadAbortException Then
+                    Try
+                        File.Delete(dataZipFile.FullName)
+                    Catch ex2 As Exception
+
+                    End Try
                     Try
                         m_FtpClient.DeleteRemoteFile(ftpFolder, dataZipFile.Name, False)
                     Catch ex2 As Exception
@@ -494,9 +505,9 @@ Public Class TransmitDataToMichigan : Inherits TransferDataForm
             Dim fz As New FastZip(fze)
             fz.CreateEmptyDirectories = False
             fz.RestoreDateTimeOnExtract = True
-            ' The filter is the copy's file name, so other files in the temp folder are not taken.
-            ' Recursion is off.
-            fz.CreateZip(state.OutFile.FullName, state.InFile.Directory.FullName, False, state.InFile.Name)
+            ' The filter matches only the copy's file name, escaped for the filter syntax, so other
+            ' files in the temp folder are not taken. Recursion is off.
+            fz.CreateZip(state.OutFile.FullName, state.InFile.Directory.FullName, False, Regex.Escape(Path.DirectorySeparatorChar & state.InFile.Name).Replace(";", "\;") & "$")
         Catch ex As Exception
             state.ZipException = ex
         Finally
