@@ -175,7 +175,13 @@ Public Class frmBackup
     End Function
 
     Private Function BackupDatabase(ByVal fileInfoObject As FileInfo) As BackupResult
-        Return BackupDatabase(fileInfoObject, False)
+        Try
+            Return BackupDatabase(fileInfoObject, False)
+        Catch ex As Exception When Not TypeOf ex Is ThreadAbortException
+            Dim failed As New BackupResult(False, String.Empty, ex)
+            backupComplete(failed)
+            Return failed
+        End Try
     End Function
 
     Public Function BackupDatabase(ByVal fiFileServer As FileInfo, ByVal scheduledBackup As Boolean) As BackupResult
@@ -253,8 +259,9 @@ Public Class frmBackup
                     End If
 
                     ' Strips every extension and then the text from the last underscore. For
-                    ' example, "A_B_000042_db_03.mdb.zip" becomes "A_B_000042_db". The name must
-                    ' contain an underscore, or Substring throws.
+                    ' example, "A_B_000042_db_03_mdb.zip.enc" (the name that zipping and encrypting
+                    ' give "A_B_000042_db_03.mdb") becomes "A_B_000042_db_03", the slot to reuse.
+                    ' The name must contain an underscore, or Substring throws.
                     Dim originalDbName As String = Path.GetFileNameWithoutExtension(mostRecent.Name)
 
                     While Not String.IsNullOrEmpty(Path.GetExtension(originalDbName))
@@ -296,6 +303,7 @@ Public Class frmBackup
             End If
         End Try
 
+        Try
         ' Encryption and upload run only when the local copy succeeded.
         If errException Is Nothing AndAlso fiTemp IsNot Nothing AndAlso fiTemp.Exists Then
             Using m_ecnEncryption As New fenvibex.DEncrypt.Core.EncryptionApp(Me)
@@ -316,8 +324,12 @@ Public Class frmBackup
 
                 ' A Nothing or empty error list both count as success.
                 encryptionSuccess = (aexErrorList Is Nothing) OrElse (aexErrorList.Count = 0)
+                If Not encryptionSuccess Then
+                    errException = aexErrorList(0)
+                End If
             End Using
         End If
+        Finally
 
         ' The temp copy is removed whatever the outcome, and failures here are ignored.
         Try
@@ -326,6 +338,7 @@ Public Class frmBackup
             End If
         Catch ex As Exception
             'Do nothing.
+        End Try
         End Try
 
         Dim result As New BackupResult(encryptionSuccess, copyResults, errException)
