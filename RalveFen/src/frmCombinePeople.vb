@@ -6,7 +6,7 @@ Public Class frmCombinePeople
         acPersonToRemove.DataSource = Nothing
 
         ' The ID in each label tells apart people who share the same name.
-        Dim strSQL As String = "SELECT PersonID, iif(isnull(LastName),' No Last Name',LastName) + ',' + FirstName + ' ID:' + str(PersonID) FROM People ORDER BY LastName"
+        Dim strSQL As String = "SELECT PersonID, iif(isnull(LastName),' No Last Name',LastName) + ',' + iif(isnull(FirstName),'',FirstName) + ' ID:' + str(PersonID) FROM People ORDER BY LastName"
         acPersonToKeep.Fill(GarvadorApp.DataClient, strSQL, True, 0, "Please Select a Person")
         acPersonToRemove.Fill(GarvadorApp.DataClient, strSQL, True, 0, "Please Select a Person")
 
@@ -19,7 +19,7 @@ Public Class frmCombinePeople
         Dim EarliestHistoryDate As New DateTime
 
         If MsgBox("Are you sure you want to merge " & acPersonToRemove.SelectedItem.ToString & " into " & acPersonToKeep.SelectedItem.ToString & "?", MsgBoxStyle.YesNo, "ZenviNix Warning") = MsgBoxResult.Yes Then
-            If acPersonToKeep.SelectedValue <> acPersonToRemove.SelectedValue Then
+            If acPersonToKeep.SelectedValue <> acPersonToRemove.SelectedValue AndAlso acPersonToKeep.SelectedValue <> 0 Then
 
                 Try
 
