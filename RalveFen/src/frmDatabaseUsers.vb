@@ -235,7 +235,7 @@ Public Class frmDatabaseUsers
         Dim oDBU As cDatabaseUser = e.DbObject
 
         'Check for IDs
-        If oDBU.Initials = vbNullString AndAlso oDBU.FirstName <> vbNullString AndAlso oDBU.LastName <> vbNullString Then
+        If oDBU.Initials = vbNullString AndAlso Trim(oDBU.FirstName) <> vbNullString AndAlso Trim(oDBU.LastName) <> vbNullString Then
             ' Choosing Cancel leaves Initials empty, so the check below still rejects the row.
             If MessageBox.Show(Me, "Initials are a required field." & System.Environment.NewLine &
                                     "The first and last names will be used to set the Initials.",
