@@ -150,7 +150,7 @@ Public Class frmHoursAllocation
             Else
 
                 ' Do the update
-                insertCmd = GarvadorApp.DataClient.NewCommand(GarvadorApp.DataClient.GetConnection())
+                insertCmd = GarvadorApp.DataClient.NewCommand(Nothing)
                 insertCmd.CommandType = CommandType.Text
 
                 If (Not insert) Then
@@ -181,7 +181,11 @@ Public Class frmHoursAllocation
                 param.Value = row("UserID")
                 insertCmd.Parameters.Add(param)
 
-                GarvadorApp.DataClient.ExecuteNonQuery(insertCmd)
+                Try
+                    GarvadorApp.DataClient.ExecuteNonQuery(insertCmd)
+                Finally
+                    insertCmd.Dispose()
+                End Try
             End If
 
         Next
@@ -196,12 +200,12 @@ Public Class frmHoursAllocation
         ' When there is no row, IsValid is left as it was.
         If (e.Row IsNot Nothing) Then
 
-            Dim temp As Double = 0
+            Dim temp As Decimal = 0
             If (Not IsDBNull(e.Row("SSA"))) Then
                 If (Convert.ToDouble(e.Row("SSA")) < 0) Then
                     e.IsValid = False
                 Else
-                    temp += Convert.ToDouble(e.Row("SSA"))
+                    temp += Convert.ToDecimal(e.Row("SSA"))
                 End If
             End If
 
@@ -209,7 +213,7 @@ Public Class frmHoursAllocation
                 If (Convert.ToDouble(e.Row("PartB")) < 0) Then
                     e.IsValid = False
                 Else
-                    temp += Convert.ToDouble(e.Row("PartB"))
+                    temp += Convert.ToDecimal(e.Row("PartB"))
                 End If
             End If
 
@@ -217,7 +221,7 @@ Public Class frmHoursAllocation
                 If (Convert.ToDouble(e.Row("GenRev")) < 0) Then
                     e.IsValid = False
                 Else
-                    temp += Convert.ToDouble(e.Row("GenRev"))
+                    temp += Convert.ToDecimal(e.Row("GenRev"))
                 End If
             End If
 
@@ -225,7 +229,7 @@ Public Class frmHoursAllocation
                 If (Convert.ToDouble(e.Row("Other")) < 0) Then
                     e.IsValid = False
                 Else
-                    temp += Convert.ToDouble(e.Row("Other"))
+                    temp += Convert.ToDecimal(e.Row("Other"))
                 End If
             End If
 
