@@ -611,8 +611,8 @@ Partial Public Class frmMain
                 SQL = "SELECT [History Codes].Description From [History Codes] WHERE ((([History Codes].HistoryCodeID) = " & Value & "))"
                 Result = GarvadorApp.DataClient.ExecuteScalar(SQL)
                 ' When no row is returned, the entry is inserted with its ID from the array index.
-                If Result <> Nothing Then
-                    If CStr(Result) <> HistoryCodes(Value) Then
+                If Not IsNothing(Result) Then
+                    If IsDBNull(Result) OrElse CStr(Result) <> HistoryCodes(Value) Then
                         SQL = "Update [History Codes] Set Description = '" & HistoryCodes(Value) & "' Where HistoryCodeID=" & Value
                         GarvadorApp.DataClient.ExecuteNonQuery(SQL)
                     End If
@@ -635,8 +635,8 @@ Partial Public Class frmMain
                     If ContactCodes(Value) <> "" Then
                         SQL = "SELECT [Contact Codes].Description From [Contact Codes] WHERE ((([Contact Codes].ContactID) = " & Value & "));"
                         Result = GarvadorApp.DataClient.ExecuteScalar(SQL)
-                        If Result <> Nothing Then
-                            If CStr(Result) <> ContactCodes(Value) Then
+                        If Not IsNothing(Result) Then
+                            If IsDBNull(Result) OrElse CStr(Result) <> ContactCodes(Value) Then
                                 SQL = "Update [Contact Codes] Set Description = '" & ContactCodes(Value) & "' Where [Contact Codes].ContactID =" & Value
                                 GarvadorApp.DataClient.ExecuteNonQuery(SQL)
                             End If
@@ -650,8 +650,8 @@ Partial Public Class frmMain
                     If ContactCodes(Value) <> "" Then
                         SQL = "SELECT [Contact Codes].Description From [Contact Codes] WHERE ((([Contact Codes].ContactID) = " & Value & "));"
                         Result = GarvadorApp.DataClient.ExecuteScalar(SQL)
-                        If Result <> Nothing Then
-                            If CStr(Result) <> ContactCodes(Value) Then
+                        If Not IsNothing(Result) Then
+                            If IsDBNull(Result) OrElse CStr(Result) <> ContactCodes(Value) Then
                                 SQL = "Update [Contact Codes] Set Description = '" & ContactCodes(Value) & "' Where [Contact Codes].ContactID =" & Value
                                 GarvadorApp.DataClient.ExecuteNonQuery(SQL)
                             End If
