@@ -352,7 +352,7 @@ Partial Public Class frmMain
             txtOutput.Text &= temp
             ' Selects the line just appended and scrolls to it so the newest message stays
             ' visible.
-            txtOutput.Select(txtOutput.Text.IndexOf(temp), temp.Length)
+            txtOutput.Select(txtOutput.Text.LastIndexOf(temp), temp.Length)
             txtOutput.ScrollToCaret()
         End If
     End Sub
