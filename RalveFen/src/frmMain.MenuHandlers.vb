@@ -101,7 +101,7 @@ Partial Public Class frmMain
             ' .accdb files are turned away here, before the connected users are listed. Only other
             ' extensions go on to the compaction.
             If (System.IO.Path.GetExtension(GarvadorApp.AccessPath) = ".accdb") Then
-                MsgBox("Sorry, this feature is not currently available for Access 2007 and 2010 databases." & vbNewLine & "Please open the file server directly to compact and repair.", MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.YesNo, "Function Not Available")
+                MsgBox("Sorry, this feature is not currently available for Access 2007 and 2010 databases." & vbNewLine & "Please open the file server directly to compact and repair.", MsgBoxStyle.OkOnly Or MsgBoxStyle.Information, "Function Not Available")
 
                 Return
             End If
@@ -325,6 +325,7 @@ Partial Public Class frmMain
                                        "If your password is blank or you do not enter a password when logging into your computer, press Cancel below and contact a system administrator if you need assistance setting your password." & Environment.NewLine & Environment.NewLine & _
                                        "Please enter your Windows logon password:", _
                                        "Enter Windows Logon Password", fBold, MessageBoxIcon.None, False)
+                fBold.Dispose()
 
                 ' On Cancel, result stays Cancel, so no account is set and the property sheet and
                 ' save below are skipped.
