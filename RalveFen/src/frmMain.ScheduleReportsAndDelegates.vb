@@ -97,6 +97,7 @@ Partial Public Class frmMain
 																			"This is a Microsoft Windows restriction.  If you do not specify a password when you log into your computer, you will need to set a password for your user, """ & Environment.UserName & _
 																			""", before scheduling a report task." & Environment.NewLine & "If your password is blank or you do not enter a password when logging into your computer, press Cancel below and contact a system administrator if you need assistance setting your password." & Environment.NewLine & Environment.NewLine & _
 																			"Please enter your Windows logon password:", "Enter Windows Logon Password", f, MessageBoxIcon.None, False)
+				f.Dispose()
 
 				' Any result other than Cancel is taken as accepting the entered password, even a
 				' blank one.
