@@ -397,10 +397,20 @@ Partial Public Class frmMain
 
 
     Private Function getSelectedCounties() As String
-        Return lstCounty.SelectedItems.ToString
+        Dim ids As String = ""
+        For Each item As DataRowView In lstCounty.SelectedItems
+            If ids <> "" Then ids &= ","
+            ids &= item("CountyID").ToString
+        Next
+        Return ids
     End Function
     Private Function getSelectedGrants() As String
-        Return lstGrants.SelectedItems.ToString
+        Dim ids As String = ""
+        For Each item As DataRowView In lstGrants.SelectedItems
+            If ids <> "" Then ids &= ","
+            ids &= item("GrantID").ToString
+        Next
+        Return ids
     End Function
 
 
