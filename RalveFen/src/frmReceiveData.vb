@@ -269,7 +269,13 @@ Public Class frmReceiveData
                                 dbFile.MoveTo(dbBackupFile)
 
                                 'Replace the live data with the newly downloaded data.
-                                rxDataFile.MoveTo(dataPath)
+                                'If that cannot be done, put the previous data file back in place.
+                                Try
+                                    rxDataFile.MoveTo(dataPath)
+                                Catch exMove As Exception
+                                    IO.File.Move(dbBackupFile, dataPath)
+                                    Throw
+                                End Try
 
                                 rxDataFile = New IO.FileInfo(rxDataPath)
                                 completeMsg = "Data received successfully!" & Environment.NewLine & Environment.NewLine & _
