@@ -46,7 +46,7 @@ Public Class frmUpdate
 		Me.m_GARVADORVersion = My.CheckVersion.GetGarvadorVersion
 		' A value of -1 hides the client row and skips its check; updateForm treats -1 as nothing
 		' more to wait for. CDbl throws if the text is not numeric.
-		If CDbl(Me.m_GARVADORVersion) = -1 Then
+		If Me.m_GARVADORVersion <> String.Empty AndAlso CDbl(Me.m_GARVADORVersion) = -1 Then
 			Me.lblGarvador.Visible = False
 		Else
 			Me.CheckGarvador()
@@ -128,7 +128,7 @@ Public Class frmUpdate
 
 		' If a check returns no NewVersion, its field stays Nothing and the status keeps its
 		' "Checking" text.
-		If chkNcm AndAlso (chkGarvador OrElse CDbl(Me.m_GARVADORVersion) = -1) Then
+		If chkNcm AndAlso (chkGarvador OrElse (Me.m_GARVADORVersion <> String.Empty AndAlso CDbl(Me.m_GARVADORVersion) = -1)) Then
 			Me.statusText.Text = "Check complete."
 		End If
 	End Sub
@@ -144,6 +144,11 @@ Public Class frmUpdate
 
 	Private Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOK.Click
 		Me.Close()
+	End Sub
+
+	Private Sub frmUpdate_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+		RemoveHandler My.CheckVersion.CheckVersionComplete, AddressOf Me.checkCompleteZenvinix
+		RemoveHandler My.CheckVersion.GarvadorVersionCheckComplete, AddressOf Me.checkCompleteGarvador
 	End Sub
 
 	Private Sub UpdateStatusText(ByVal msg As String)
