@@ -90,16 +90,22 @@ Module modMain
                         If My.GarvadorApp.GetSettings AndAlso My.GarvadorApp.SetupDataClient(Nothing, 0, False, True) Then
                             If My.GarvadorApp.ServerType = DatabaseType.Access Then
                                 If New IO.FileInfo(My.GarvadorApp.AccessPath).Exists Then
-                                    ' Errors from building or running the report go to DoException
-                                    ' here. They do not reach the outer Catch.
+                                    ' RunReport catches its own errors and reports the outcome through
+                                    ' ReportFinished. An error in building the report goes to DoException
+                                    ' here. Both are logged below.
                                     Try
                                         Dim bolFinal As Boolean = False
                                         If My.GarvadorApp.State = GARVADOR.Core.Constants.States.NewYork Then
                                             bolFinal = True
                                         End If
                                         Dim rpt As New cConsumerSummaryReport(My.GarvadorApp, ReportArgs(), False, False, False, bolFinal, True)
+                                        AddHandler rpt.ReportFinished, Sub(sender As Object, e As ReportFinishedEventArgs)
+                                                                           blnReportSuccess = e.Success
+                                                                           exReport = e.Exception
+                                                                       End Sub
                                         rpt.RunReport()
                                     Catch ex As Exception
+                                        exReport = ex
                                         DoException(ex)
                                     End Try
                                 Else
