@@ -560,8 +560,7 @@ Public Class cDisabilityCode : Implements IDatabaseObject
             _SQL = _SQL.Remove(_SQL.Length - 2, 2)
 
             ' Each value is Null when it equals Nothing: zero for Integer fields, "" for strings.
-            ' IIf evaluates both branches, so Quote runs even for empty strings. An Active value
-            ' of 0 is inserted as 1.
+            ' IIf evaluates both branches, so Quote runs even for empty strings.
             _SQL = _SQL & ") " & _
                 "VALUES (" & m_iDisabilityID.ToString() & ", " & _
                         IIf(m_sDisabilityName <> Nothing, CDataClientBase.Quote(m_sDisabilityName), "Null") & ", " & _
@@ -573,7 +572,7 @@ Public Class cDisabilityCode : Implements IDatabaseObject
                         IIf(m_iStateCode <> Nothing, m_iStateCode, "Null") & ", " & _
                         IIf(m_iHUDCode <> Nothing, m_iHUDCode, "Null") & ", " & _
                         IIf(m_iBFSDisabilityID <> Nothing, m_iBFSDisabilityID, "Null") & ", " & _
-                        IIf(m_bActive <> Nothing, m_bActive, 1) & ", " & _
+                        m_bActive & ", " & _
                     ""
 
             ' Trims the trailing ", " before the closing parenthesis.
@@ -588,8 +587,6 @@ Public Class cDisabilityCode : Implements IDatabaseObject
             End If
 
             m_bIsNew = False
-            ' The object takes the Active the insert stored, so the baseline below matches the row.
-            If Not Active Then Active = True
             m_UpdateHash.Clear()
             m_OriginalHashCode = Me.ToString().GetHashCode()
             _bTmp = True
