@@ -316,8 +316,7 @@ Public Class CommunityActivityCode
 
 	Private Function GetNewID() As Integer
 		Dim iValue As Object = m_oDataClient.ExecuteScalar("select Max(ActivityID) from [Community Activity Codes]")
-		' An empty table gives 1 + 1, so the first ID issued is 2.
-		If IsDBNull(iValue) Then iValue = 1
+		If IsDBNull(iValue) Then iValue = 0
 		Return Convert.ToInt32(iValue) + 1
 	End Function
 End Class

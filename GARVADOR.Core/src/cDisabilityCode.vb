@@ -612,10 +612,9 @@ Public Class cDisabilityCode : Implements IDatabaseObject
 
     Private Function GetNewID() As Integer
 
-        ' Max(DisabilityID) + 1; for example, 17 gives 18. On an empty table Max is null, it
-        ' becomes 1, and the result is 2.
+        ' Max(DisabilityID) + 1; for example, 17 gives 18. On an empty table the result is 1.
         Dim ob As Object = m_oDataClient.ExecuteScalar("select Max(DisabilityID) from [Disability Codes]")
-        If (IsDBNull(ob)) Then ob = 1
+        If (IsDBNull(ob)) Then ob = 0
 
         Return Convert.ToInt32(ob) + 1
 
