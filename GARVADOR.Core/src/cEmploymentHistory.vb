@@ -1100,14 +1100,14 @@ Public Class cEmploymentHistory
                 IIf(m_sCompanyZip <> Nothing, CDataClientBase.Quote(m_sCompanyZip), "Null") & ", " & _
                 IIf(m_sEmail <> Nothing, CDataClientBase.Quote(m_sEmail), "Null") & ", " & _
                 IIf(m_bJobCoaching <> Nothing, m_bJobCoaching, "0") & ", " & _
-                IIf(m_dWeeklySalary <> Nothing, m_dWeeklySalary, "Null") & ", " & _
-                IIf(m_dHourlyRate <> Nothing, m_dHourlyRate, "Null") & ", " & _
+                IIf(m_dWeeklySalary <> Nothing, Convert.ToString(m_dWeeklySalary, System.Globalization.CultureInfo.InvariantCulture), "Null") & ", " & _
+                IIf(m_dHourlyRate <> Nothing, Convert.ToString(m_dHourlyRate, System.Globalization.CultureInfo.InvariantCulture), "Null") & ", " & _
                 IIf(m_sDOT_Code <> Nothing, CDataClientBase.Quote(m_sDOT_Code), "Null") & ", " & _
                 IIf(m_iAvgHoursWkd <> Nothing, m_iAvgHoursWkd, "Null") & ", " & _
                 IIf(m_iGrantId <> Nothing, m_iGrantId, "Null") & ", " & _
                 IIf(m_iDOLCodeID <> Nothing, m_iDOLCodeID, "Null") & ", " & _
                 IIf(m_bSixMos <> Nothing, m_bSixMos, "0") & ", " & _
-                IIf(m_dAvgWagePrior <> Nothing, m_dAvgWagePrior, "Null") & ", " & _
+                IIf(m_dAvgWagePrior <> Nothing, Convert.ToString(m_dAvgWagePrior, System.Globalization.CultureInfo.InvariantCulture), "Null") & ", " & _
                 IIf(m_bDislocated <> Nothing, m_bDislocated, "0") & ", " & _
                 IIf(m_iStatusID <> Nothing, m_iStatusID, "Null") & ", " & _
                 IIf(m_bTicketToWork <> Nothing, m_bTicketToWork, "0") & ", " & _
@@ -1127,10 +1127,12 @@ Public Class cEmploymentHistory
 
             m_bIsNew = False
 
-            ' A successful insert leaves no pending changes and a fresh snapshot, so an Update
-            ' that follows compares against the inserted values.
+            ' A successful insert leaves no pending changes and a fresh snapshot, taken from the stored
+            ' row as Load presents it, so an Update that follows compares against the inserted values.
+            Dim oSaved As New cEmploymentHistory(m_oDataClient, m_bIsReplica)
+            oSaved.Load(m_iHID)
             m_UpdateHash.Clear()
-            m_OriginalHashCode = Me.ToString.GetHashCode
+            m_OriginalHashCode = oSaved.GetHashCode
 
             Add = True
         Catch exc As Exception
