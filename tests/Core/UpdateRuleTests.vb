@@ -1,0 +1,71 @@
+' The rules of Add and Update that the record classes rest on: text is stored as typed, Add
+' stores what it is given, an Update that finds no row keeps its changes, and a saved record can
+' be saved again.
+Public Class UpdateRuleTests
+
+    Private ReadOnly m_oDc As CDataClientBase = StandIn.NewClient()
+
+    <SqlFact>
+    Public Sub TextThatLooksLikeANumberOrADateIsStoredAsTyped()
+        Dim user As New cDatabaseUser(m_oDc) With {.FirstName = "Ada", .LastName = Database.Unique("Byron")}
+        user.Add()
+        user.EmployeeID = "0042"
+        user.Title = "3/4"
+        Assert.True(user.Update())
+
+        Dim stored As New cDatabaseUser(m_oDc)
+        stored.Load(user.UserID)
+        Assert.Equal("0042", stored.EmployeeID)
+        Assert.Equal("3/4", stored.Title)
+    End Sub
+
+    <SqlFact>
+    Public Sub AddStoresAnInactiveRowAndTheScreenReaderFlag()
+        Dim user As New cDatabaseUser(m_oDc) With {.FirstName = "Ada", .LastName = Database.Unique("Byron"), .Active = False, .ScreenReaderUser = True}
+        Dim standard As New cConsumerGoalStandards(m_oDc) With {.GoalType = Database.Unique("Housing")}
+        Assert.True(user.Add())
+        Assert.True(standard.Add())
+
+        Dim storedUser As New cDatabaseUser(m_oDc), storedStandard As New cConsumerGoalStandards(m_oDc)
+        storedUser.Load(user.UserID)
+        storedStandard.Load(standard.StandardGoalID)
+        Assert.False(storedUser.Active)
+        Assert.True(storedUser.ScreenReaderUser)
+        Assert.False(storedStandard.Active)
+    End Sub
+
+    <SqlFact>
+    Public Sub UpdateThatFindsNoRowKeepsItsChanges()
+        Dim code As New cDisabilityCode(m_oDc) With {.DisabilityName = Database.Unique("Vision")}
+        code.Add()
+        m_oDc.ExecuteNonQuery("DELETE FROM [Disability Codes] WHERE DisabilityID = " & code.DisabilityID)
+        code.DisabilityName = "Hearing"
+        Assert.False(code.Update(False))
+        Assert.True(code.HasChanges)
+
+        Dim job As New cEmploymentHistory(m_oDc, False, 1, 1)
+        job.Add()
+        m_oDc.ExecuteNonQuery("DELETE FROM [Employment History] WHERE HID = " & job.HID)
+        job.JobTitle = "Clerk"
+        Assert.False(job.Update(False))
+        Assert.True(job.HasChanges)
+    End Sub
+
+    <SqlFact>
+    Public Sub PhoneTypedWithPunctuationIsSavedAgain()
+        ' Load keeps only the digits of a stored phone, so the copy taken after Add or Update must too.
+        Dim attendant As New cAttendantHistory(m_oDc, False) With {.PersonID = 1, .ProviderPhone = "(518) 555-0142"}
+        Dim job As New cEmploymentHistory(m_oDc, False, 1, 1) With {.CompanyPhone = "(518) 555-0143"}
+        attendant.Add()
+        job.Add()
+        attendant.ProviderPhone = "(518) 555-0144"
+        job.CompanyPhone = "(518) 555-0145"
+        Assert.True(attendant.Update())
+        Assert.True(job.Update())
+        attendant.Notes = "weekends"
+        job.JobTitle = "Clerk"
+        Assert.True(attendant.Update())
+        Assert.True(job.Update())
+    End Sub
+
+End Class
