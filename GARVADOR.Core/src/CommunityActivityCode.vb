@@ -232,7 +232,7 @@ Public Class CommunityActivityCode
 						End If
 					ElseIf TypeOf en.Value Is Boolean Then
 						sSQL += en.Key.ToString & " = " & CStr(IIf(Boolean.Parse(en.Value.ToString), "1", "0"))
-					ElseIf CDataClientBase.IsNumeric(en.Value) Then
+					ElseIf CDataClientBase.IsNumeric(en.Value) AndAlso Not TypeOf en.Value Is String Then
 						sSQL += en.Key.ToString & " = " & Convert.ToString(en.Value)
 					ElseIf (en.Key.ToString = "Notes" AndAlso en.Value.ToString = "") OrElse Convert.ToString(en.Value) = String.Empty Then
 						sSQL += en.Key.ToString & " = null"

@@ -286,7 +286,7 @@ Public Class CommunityIssueCode
                         End If
                     ElseIf TypeOf (userfields.Value) Is Boolean Then
                         UpdateQuery &= userfields.Key.ToString & " = " & IIf(Boolean.Parse(userfields.Value.ToString), "1", "0")
-                    ElseIf CDataClientBase.IsNumeric(userfields.Value) Then
+                    ElseIf CDataClientBase.IsNumeric(userfields.Value) AndAlso Not TypeOf userfields.Value Is String Then
                         UpdateQuery &= userfields.Key.ToString & " = " & IIf(userfields.Value Is Nothing, "Null", Convert.ToString(userfields.Value))
                     Else
                         ' Empty strings are stored as null rather than as ''.

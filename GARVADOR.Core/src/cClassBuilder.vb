@@ -294,7 +294,7 @@ Public Class cClassBuilder
         tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + vbTab + vbTab + "SQL = SQL & myEnumerator.Key & " & Chr(34) & " = " & Chr(34) & " & IIf(CBool(myEnumerator.Value), " & Chr(34) & "1" & Chr(34) & ", " & Chr(34) & "0" & Chr(34) & ") & " & Chr(34) & ", " & Chr(34))
         tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + vbTab + "ElseIf IsNumeric(myEnumerator.Value) AndAlso Not TypeOf myEnumerator.Value Is String Then")
         tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + vbTab + vbTab + "SQL = SQL & myEnumerator.Key & " & Chr(34) & " = " & Chr(34) & " & myEnumerator.Value & " & Chr(34) & ", " & Chr(34))
-        tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + vbTab + "ElseIf IsDate(myEnumerator.Value) Then")
+        tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + vbTab + "ElseIf TypeOf myEnumerator.Value Is Date Then")
         tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + vbTab + vbTab + "If myEnumerator.Value = Nothing OrElse myEnumerator.Value = Date.MinValue Then")
         tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + vbTab + vbTab + vbTab + "SQL = SQL & myEnumerator.Key & " & Chr(34) & " = null, " & Chr(34))
         tw.WriteLine("" & vbTab + vbTab + vbTab + vbTab + vbTab + vbTab + "Else")

@@ -586,9 +586,9 @@ Public Class cHousingHistory
             DataString = "UPDATE [Housing History] SET "
             While (enumerator.MoveNext)
                 'If the data type is numeric, add the value directly.
-                If IsNumeric(enumerator.Value) Then
+                If Not TypeOf enumerator.Value Is String AndAlso IsNumeric(enumerator.Value) Then
                     DataString = DataString & enumerator.Key & " = " & enumerator.Value & ", "
-                ElseIf IsDate(enumerator.Value) Then
+                ElseIf TypeOf enumerator.Value Is Date Then
                     'If the data is a date and the value is a minimum date value,
                     'then set the value to null.
                     If enumerator.Value = Nothing OrElse enumerator.Value = DateTime.MinValue Then
