@@ -290,8 +290,8 @@ Public Class cConsumerGoalStandards
 				' Finish the SQL Statement
 				SQL &= " WHERE StandardGoalID=" & m_iStandardGoalID
 
-				'Execute the SQL Statement
-				m_oDataClient.ExecuteNonQuery(SQL)
+				'Execute the SQL Statement; a row no longer there keeps the changes
+				If m_oDataClient.ExecuteNonQuery(SQL) <> 1 Then Return False
 
 				'Reset the Hash Table and get the new Hash Code
 				m_UpdateHash.Clear()

@@ -823,7 +823,8 @@ Public Class cDatabaseUser
 
 				sSQL = sSQL & " WHERE UserID=" & m_iUserID
 
-				m_oDataClient.ExecuteNonQuery(sSQL)
+				' A row no longer there keeps the changes.
+				If m_oDataClient.ExecuteNonQuery(sSQL) <> 1 Then Return False
 
 				m_UpdateHash.Clear()
 				' The next Update compares against the state just written.
