@@ -68,4 +68,37 @@ Public Class UpdateRuleTests
         Assert.True(job.Update())
     End Sub
 
+    <SqlFact>
+    Public Sub ProjectLinksFollowTheRecordLoaded()
+        Dim oMax As Object = m_oDc.ExecuteScalar("SELECT MAX(ProjectID) FROM Projects")
+        Dim iProject As Integer = If(IsDBNull(oMax), 0, CInt(oMax)) + 1
+        m_oDc.ExecuteNonQuery("INSERT INTO Projects (ProjectID, ProjectName) VALUES (" & iProject & ", 'Ramps')")
+        m_oDc.ExecuteNonQuery("INSERT INTO Projects (ProjectID, ProjectName) VALUES (" & iProject + 1 & ", 'Buses')")
+        Dim linked As New cCommunityGoalHistory(m_oDc, False, 1) With {.GoalName = Database.Unique("Ramps")}
+        Dim other As New cCommunityGoalHistory(m_oDc, False, 1) With {.GoalName = Database.Unique("Buses")}
+        linked.Add()
+        other.Add()
+        AddLink(linked.Projects, iProject)
+        linked.Update()
+
+        ' One object shows another record's links, then this one's, as the Community Activities
+        ' grid does; a link added there after a reload is saved beside the stored one.
+        Dim shown As New cCommunityGoalHistory(m_oDc, False)
+        shown.Load(other.HID)
+        Assert.Equal(0, shown.Projects.Rows.Count)
+        shown.Load(linked.HID)
+        Dim grid As DataTable = shown.Projects
+        shown.ReLoad()
+        AddLink(grid, iProject + 1)
+        shown.Notes = "wide doors"
+        Assert.True(shown.Update())
+        Assert.Equal(2, CInt(m_oDc.ExecuteScalar("SELECT COUNT(GoalID) FROM [Goals-Projects] WHERE GoalID = " & linked.HID)))
+    End Sub
+
+    Private Sub AddLink(projects As DataTable, projectID As Integer)
+        Dim link As DataRow = projects.NewRow()
+        link("ProjectID") = projectID
+        projects.Rows.Add(link)
+    End Sub
+
 End Class
