@@ -543,9 +543,7 @@ Public Class cService
             ' In VB an empty string equals Nothing, so "" is inserted as Null.
             sSQL &= CStr(IIf(m_sService <> Nothing, CDataClientBase.Quote(m_sService), "Null")) & ", "
             sSQL &= CStr(IIf(m_sDescription <> Nothing, CDataClientBase.Quote(m_sDescription), "Null")) & ", "
-            ' A zero flag is inserted as 1. A new record with Active False is therefore stored
-            ' active, and -1 is stored as -1.
-            sSQL &= CStr(IIf(m_bActive <> 0, m_bActive, 1)) & ", "
+            sSQL &= CStr(m_bActive) & ", "
             sSQL &= CStr(IIf(m_iPriorityAreaID <> 0, m_iPriorityAreaID, "Null")) & ", "
             sSQL = sSQL.Remove(sSQL.Length - 2, 2) & ")"
 
@@ -555,8 +553,6 @@ Public Class cService
                 m_iServiceIDOriginal = m_iServiceID
             End If
             m_bIsNew = False
-            ' The object takes the Active the insert stored, so the baseline below matches the row.
-            If Not Active Then Active = True
             m_UpdateHash.Clear()
             m_OriginalHashCode = ToString.GetHashCode
             Add = True
