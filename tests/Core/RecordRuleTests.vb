@@ -1,0 +1,123 @@
+Imports System.Globalization
+Imports System.Threading
+
+' The rules the record classes rest on when a row is saved again, stored inactive, saved under
+' another culture or deleted with its links.
+Public Class RecordRuleTests
+
+    Private ReadOnly m_oDc As CDataClientBase = StandIn.NewClient()
+
+    <SqlFact>
+    Public Sub SavedRecordsAreSavedAgainWithTheCheckOn()
+        ' An income amount, which money columns read back to four places.
+        Dim income As New cIncomeHistory(m_oDc, False, 1, 1)
+        income.Amount = 1.5D
+        Assert.True(income.Add())
+        income.Notes = "pension"
+        Assert.True(income.Update())
+
+        ' A counselor phone typed with dashes, which Load reads back as digits, saved twice.
+        Dim status As New cVRStatusHistory(m_oDc, False, 1, New Date(2024, 5, 2), 1)
+        Assert.True(status.Add())
+        For Each sNote As String In {"referred", "closed"}
+            status.CounselorPhone = "555-123-4567"
+            status.Notes = sNote
+            Assert.True(status.Update())
+        Next
+
+        ' A transport whose provider phone is typed with dashes, which Load reads back as digits.
+        Dim transport As New cTransportationHistory(m_oDc, False, 1, New Date(2024, 5, 2), 1)
+        transport.TransportProviderPhone = "555-123-4567"
+        Assert.True(transport.Add())
+        transport.Notes = "bus pass"
+        Assert.True(transport.Update())
+    End Sub
+
+    <SqlFact>
+    Public Sub NewCodesAddedInactiveAreStoredInactive()
+        Dim list As New cMailingListCodes(m_oDc)
+        list.MailingListName = Database.Unique("List ")
+        Dim service As New cService(m_oDc)
+        service.Service = Database.Unique("Service ")
+        Assert.True(list.Add())
+        Assert.True(service.Add())
+
+        Dim storedList As New cMailingListCodes(m_oDc)
+        storedList.Load(list.MailingListID)
+        Dim storedService As New cService(m_oDc)
+        storedService.Load(service.ServiceID)
+        Assert.False(storedList.Active)
+        Assert.False(storedService.Active)
+    End Sub
+
+    <SqlFact>
+    Public Sub ReferralHoursAreSavedUnderACommaCulture()
+        Dim culture As CultureInfo = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
+        Try
+            Dim ir As New cServiceReferral(m_oDc, False, 1)
+            ir.PersonID = 1
+            ir.ServiceID = 1
+            ir.RequestDate = New Date(2024, 5, 2)
+            ir.Hours = 0.25D
+            Assert.True(ir.Add())
+            ir.Hours = 1.5D
+            Assert.True(ir.Update())
+
+            Dim loaded As New cServiceReferral(m_oDc, False)
+            loaded.Load(ir.HID)
+            Assert.Equal(1.5D, loaded.Hours)
+        Finally
+            Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    <SqlFact>
+    Public Sub DeletedOrganizationLeavesNoMailingListLinks()
+        Dim org As New cOrganization(m_oDc, False)
+        org.OrgName = Database.Unique("Agency ")
+        org.Add()
+        Dim sLinks As String = "SELECT COUNT(*) FROM [Organization-Mailing Junction] WHERE OrganizationID = " & org.OrganizationID
+        m_oDc.ExecuteNonQuery("INSERT INTO [Organization-Mailing Junction] (OrganizationID, MailingListID) VALUES (" & org.OrganizationID & ", 1)")
+
+        Assert.True(org.Delete())
+        Assert.Equal(0, CInt(m_oDc.ExecuteScalar(sLinks)))
+    End Sub
+
+    <SqlFact>
+    Public Sub PersonWithOtherATServicesInHistoryIsNotATIROnly()
+        ' The I&R log holds one AT I&R referral and one other AT referral; the consumer history
+        ' holds one other AT service and no AT I&R.
+        Dim person As New cPerson(m_oDc, False)
+        person.LastName = Database.Unique("Consumer")
+        person.ContactID = Constants.ContactTypes.Consumer
+        person.UserID = 1
+        person.Add()
+        Dim iIR As Integer = AddService(8), iOther As Integer = AddService(1)
+        Dim day As New Date(2024, 5, 2)
+        For Each iService As Integer In {iIR, iOther}
+            Dim ir As New cServiceReferral(m_oDc, False, 1)
+            ir.PersonID = person.PersonID
+            ir.ServiceID = iService
+            ir.RequestDate = day
+            ir.Add()
+        Next
+        Dim history As New cConsumerHistory(m_oDc, False, person.PersonID, 1)
+        history.Date = day
+        history.ServiceID = iOther
+        history.Add()
+
+        Assert.False(person.IsATIROnly(New Date(2024, 1, 1), New Date(2025, 1, 1)))
+    End Sub
+
+    Private Function AddService(isCode As Integer) As Integer
+        Dim service As New cService(m_oDc)
+        service.ServiceID = New Random().Next(1000, Integer.MaxValue)
+        service.Service = Database.Unique("AT ")
+        service.StateServiceCode = 1
+        service.ISServiceCode = isCode
+        service.Add()
+        Return service.ServiceID
+    End Function
+
+End Class
