@@ -665,7 +665,10 @@ Public Class cInsuranceHistory
             ' retried.
             m_UpdateHash.Clear()
 
-            ' A following Update now checks the database against the values just written.
+            ' A following Update now checks the database against the values just written, with
+            ' the phones in the digits-only form that Load gives them.
+            m_sProviderPhone = StringFormatting.MakeNumeric(m_sProviderPhone)
+            m_sDoctorPhone = StringFormatting.MakeNumeric(m_sDoctorPhone)
             m_OriginalHashCode = Me.ToString.GetHashCode()
 
             bReturn = True
@@ -781,7 +784,9 @@ Public Class cInsuranceHistory
             m_UpdateHash.Clear()
 
             ' The baseline now includes the new HID, so a later Update checks against this
-            ' inserted row.
+            ' inserted row, with the phones in the digits-only form that Load gives them.
+            m_sProviderPhone = StringFormatting.MakeNumeric(m_sProviderPhone)
+            m_sDoctorPhone = StringFormatting.MakeNumeric(m_sDoctorPhone)
             m_OriginalHashCode = Me.ToString.GetHashCode()
 
             bReturn = True

@@ -854,7 +854,11 @@ Public Class cOrganization
                 ' Clear the updateHash - this gets called in case we had an existing record loaded and want to create a new one.
                 m_UpdateHash.Clear()
 
-                ' Rebuild the OriginalHashCode
+                ' Rebuild the OriginalHashCode, with the phones in the digits-only form that Load gives them
+                m_sPhone = StringFormatting.MakeNumeric(m_sPhone)
+                m_sExtension = StringFormatting.MakeNumeric(m_sExtension)
+                m_sFax = StringFormatting.MakeNumeric(m_sFax)
+                m_sTTY = StringFormatting.MakeNumeric(m_sTTY)
                 m_OriginalHashCode = Me.ToString.GetHashCode()
 
                 ' Record is no longer new.
@@ -1198,7 +1202,11 @@ Public Class cOrganization
             ' Clear the updateHash - this gets called in case we had an existing record loaded and want to create a new one.
             m_UpdateHash.Clear()
 
-            ' Rebuild the OriginalHashCode
+            ' Rebuild the OriginalHashCode, with the phones in the digits-only form that Load gives them
+            m_sPhone = StringFormatting.MakeNumeric(m_sPhone)
+            m_sExtension = StringFormatting.MakeNumeric(m_sExtension)
+            m_sFax = StringFormatting.MakeNumeric(m_sFax)
+            m_sTTY = StringFormatting.MakeNumeric(m_sTTY)
             m_OriginalHashCode = Me.ToString.GetHashCode()
 
             ' Update keywords after the record is created.

@@ -120,9 +120,17 @@ Partial Public Class cPerson
 
             CheckHousingHistory()
 
-            ' The object takes the defaults the insert stored, so the baseline below matches the row.
+            ' The object takes the defaults the insert stored, and the phones and SSN in the
+            ' digits-only form that Load gives them, so the baseline below matches the row.
             If ContactID = 0 Then ContactID = Constants.ContactTypes.IandR
             If CommFormatID = 0 Then CommFormatID = 1
+            m_sWorkPhone = StringFormatting.MakeNumeric(m_sWorkPhone)
+            m_sExtension = StringFormatting.MakeNumeric(m_sExtension)
+            m_sTTY = StringFormatting.MakeNumeric(m_sTTY)
+            m_sFax = StringFormatting.MakeNumeric(m_sFax)
+            m_sCellPhone = StringFormatting.MakeNumeric(m_sCellPhone)
+            m_sHomePhone = StringFormatting.MakeNumeric(m_sHomePhone)
+            m_sSSN = StringFormatting.MakeNumeric(m_sSSN)
             m_UpdateHash.Clear()
 
             ' This is the baseline for spotting later edits. It is taken from the text form after

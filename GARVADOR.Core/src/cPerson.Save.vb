@@ -205,7 +205,14 @@ Partial Public Class cPerson
 			' sync throws, the People row stays saved and a retry will not resend these fields.
 			m_UpdateHash.Clear()
 			' From now on the baseline is the state just written, so the next Update compares
-			' against it.
+			' against it, with the phones and SSN in the digits-only form that Load gives them.
+			m_sWorkPhone = StringFormatting.MakeNumeric(m_sWorkPhone)
+			m_sExtension = StringFormatting.MakeNumeric(m_sExtension)
+			m_sTTY = StringFormatting.MakeNumeric(m_sTTY)
+			m_sFax = StringFormatting.MakeNumeric(m_sFax)
+			m_sCellPhone = StringFormatting.MakeNumeric(m_sCellPhone)
+			m_sHomePhone = StringFormatting.MakeNumeric(m_sHomePhone)
+			m_sSSN = StringFormatting.MakeNumeric(m_sSSN)
 			m_OriginalHashCode = ToString.GetHashCode
 
 			' Each sync commits in its own transaction, apart from the People update above.

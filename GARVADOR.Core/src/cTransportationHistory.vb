@@ -466,6 +466,7 @@ Private m_oDataClient As fenvibex.DataTools.CDataClientBase
                 strSql &= " WHERE HID=" & m_iHID
                 m_oDataClient.ExecuteNonQuery(strSql)
                 m_UpdateHash.Clear()
+                m_sTransportProviderPhone = StringFormatting.MakeNumeric(m_sTransportProviderPhone)
                 m_OriginalHashCode = ToString().GetHashCode
                 m_bIsNew = False
                 Update = True
