@@ -481,7 +481,7 @@ Public Class cIncomeHistory
 				While oUpdateEnum.MoveNext
 					If oUpdateEnum.Key <> "Notes" AndAlso IsNumeric(oUpdateEnum.Value) Then
 						'Numbers
-						sSQL = sSQL & oUpdateEnum.Key & " = " & oUpdateEnum.Value & ", "
+						sSQL = sSQL & oUpdateEnum.Key & " = " & Convert.ToString(oUpdateEnum.Value, System.Globalization.CultureInfo.InvariantCulture) & ", "
 					ElseIf oUpdateEnum.Key <> "Notes" AndAlso IsDate(oUpdateEnum.Value) Then
 						'Dates
 						If oUpdateEnum.Value = Nothing OrElse oUpdateEnum.Value = Date.MinValue Then
@@ -565,7 +565,7 @@ Public Class cIncomeHistory
 			sSQL = sSQL & ") VALUES (" _
 				& IIf(Not m_iPersonID = 0, m_iPersonID, "Null") & ", " _
 				& IIf(Not m_iIncomeID = 0, m_iIncomeID, "Null") & ", " _
-				& IIf(Not m_dAmount = Decimal.Zero, m_dAmount, "Null") & ", " _
+				& IIf(Not m_dAmount = Decimal.Zero, m_dAmount.ToString(System.Globalization.CultureInfo.InvariantCulture), "Null") & ", " _
 				& IIf(Not m_dStartDate = CType(Nothing, Date), m_oDataClient.FormatDate(m_dStartDate), "Null") & ", " _
 				& IIf(Not m_dEndDate = CType(Nothing, Date), m_oDataClient.FormatDate(m_dEndDate), "Null") & ", " _
 				& IIf(Not m_sNotes = Nothing, CDataClientBase.Quote(m_sNotes), "Null") & ", " _

@@ -402,7 +402,7 @@ Public Class cInventory
             sSQL &= oEnum.Key & " = " & oEnum.Value & ", "
 
           ElseIf IsNumeric(oEnum.Value) AndAlso oEnum.Key = "Value" Then
-            sSQL &= "[VALUE] = " & oEnum.Value & ", "
+            sSQL &= "[VALUE] = " & Convert.ToString(oEnum.Value, System.Globalization.CultureInfo.InvariantCulture) & ", "
           ElseIf IsDate(oEnum.Value) Then
             ' A default or minimum date is written as null rather than as a date.
             If oEnum.Value = Nothing OrElse oEnum.Value = DateTime.MinValue Then
@@ -489,7 +489,7 @@ Public Class cInventory
       sSQL &= IIf(m_iQuantity, m_iQuantity, "Null") & ", "
       ' A Value of 0 is stored as Null. The same goes for an empty InventoryID or Description,
       ' and a Date left at its default.
-      sSQL &= IIf(Not m_dValue = Nothing, m_dValue, "Null") & ", "
+      sSQL &= IIf(Not m_dValue = Nothing, m_dValue.ToString(System.Globalization.CultureInfo.InvariantCulture), "Null") & ", "
       sSQL &= IIf(m_iSiteID, m_iSiteID, "Null") & ", "
       sSQL &= IIf(m_iGrantID, m_iGrantID, "Null") & ", "
       sSQL &= IIf(Not m_dDate = Nothing, m_oDataClient.FormatDate(m_dDate, False), "Null") & ", "

@@ -1481,7 +1481,7 @@ Public Class cOutreach
                         If IDE.Key = "SystemsAdvocacy" Then
                             strSQL &= "[Systems Advocacy] = " & IDE.Value & ", "
                         Else
-                            strSQL &= IDE.Key & " = " & IDE.Value & ", "
+                            strSQL &= IDE.Key & " = " & Convert.ToString(IDE.Value, System.Globalization.CultureInfo.InvariantCulture) & ", "
                         End If
                     ElseIf TypeOf IDE.Value Is DateTime Then
                         ' The default DateTime stands for "no date". Both columns are cleared
@@ -1608,7 +1608,7 @@ Public Class cOutreach
             strSQL &= IIf(m_iUserID <> Nothing, m_iUserID, "Null") & ", "
             strSQL &= IIf(m_iCommunityServiceID <> Nothing, m_iCommunityServiceID, "Null") & ", "
             strSQL &= IIf(m_iATOutreachID <> Nothing, m_iATOutreachID, "Null") & ", "
-            strSQL &= IIf(m_dHours <> Nothing, m_dHours, "Null") & ", "
+            strSQL &= IIf(m_dHours <> Nothing, m_dHours.ToString(System.Globalization.CultureInfo.InvariantCulture), "Null") & ", "
             ' In Visual Basic an empty string compares equal to Nothing, so an empty name is
             ' stored as Null, as in Update.
             strSQL &= IIf(m_sOutreachName <> Nothing, CDataClientBase.Quote(m_sOutreachName), "Null") & ", "

@@ -614,7 +614,7 @@ Public Class cReferral
 					' Text is never treated as a number or a date, so a String value is
 					' always written quoted.
 					If IsNumeric(oUpdateEnum.Value) AndAlso Not TypeOf oUpdateEnum.Value Is String Then
-						sSQL &= oUpdateEnum.Key & " = " & oUpdateEnum.Value & ", "
+						sSQL &= oUpdateEnum.Key & " = " & Convert.ToString(oUpdateEnum.Value, System.Globalization.CultureInfo.InvariantCulture) & ", "
 					ElseIf IsDate(oUpdateEnum.Value) AndAlso Not TypeOf oUpdateEnum.Value Is String Then
 						' A Date never set, or left blank by Load because the column was
 						' DBNull, holds the default 1/1/0001 midnight. It is written back as
@@ -706,7 +706,7 @@ Public Class cReferral
 			sSQL &= IIf(m_sReferralName <> Nothing, CDataClientBase.Quote(m_sReferralName), "Null") & ", "
 			sSQL &= IIf(m_dRequestDate <> Nothing, m_oDataClient.FormatDate(m_dRequestDate), "Null") & ", "
 			sSQL &= IIf(m_dEndDate <> Nothing, m_oDataClient.FormatDate(m_dEndDate), "Null") & ", "
-			sSQL &= IIf(m_dHours <> Nothing, m_dHours, "Null") & ", "
+			sSQL &= IIf(m_dHours <> Nothing, m_dHours.ToString(System.Globalization.CultureInfo.InvariantCulture), "Null") & ", "
 			sSQL &= IIf(m_sNotes <> Nothing, CDataClientBase.Quote(m_sNotes), "Null") & ", "
 			sSQL &= IIf(m_iUserID <> 0, m_iUserID, "Null") & ", "
 			sSQL &= IIf(m_iOrganizationID <> 0, m_iOrganizationID, "Null") & ", "

@@ -1207,7 +1207,7 @@ Public Class cWorkLog
             ' Hashtable enumeration order is unspecified, so the SET columns appear in any order.
             Do While de.MoveNext
                 If Not TypeOf de.Value Is String AndAlso IsNumeric(de.Value) Then
-                    sSQL &= de.Key & " = " & de.Value & ", "
+                    sSQL &= de.Key & " = " & Convert.ToString(de.Value, System.Globalization.CultureInfo.InvariantCulture) & ", "
                 ElseIf Not TypeOf de.Value Is String AndAlso IsDate(de.Value) Then
                     ' A Date field set to Nothing holds Date.MinValue, so a cleared date is
                     ' written as null rather than as the minimum date.
@@ -1333,7 +1333,7 @@ Public Class cWorkLog
             sSQL &= IIf(m_iCommunityGoalHID <> 0, m_iCommunityGoalHID, "Null") & ", "
             ' Zero hours are inserted as Null. For example, Hours = 0 is stored as Null and
             ' reloads as 0.
-            sSQL &= IIf(m_dHours <> 0, m_dHours, "Null") & ", "
+            sSQL &= IIf(m_dHours <> 0, m_dHours.ToString(System.Globalization.CultureInfo.InvariantCulture), "Null") & ", "
             sSQL &= IIf(m_iMileage <> 0, m_iMileage, "Null") & ", "
             ' In Visual Basic, "" compares equal to Nothing, so empty notes are inserted as Null.
             sSQL &= IIf(m_sNotes <> Nothing, CDataClientBase.Quote(m_sNotes), "Null") & ", "
