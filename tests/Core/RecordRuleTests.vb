@@ -67,6 +67,16 @@ Public Class RecordRuleTests
             Dim loaded As New cServiceReferral(m_oDc, False)
             loaded.Load(ir.HID)
             Assert.Equal(1.5D, loaded.Hours)
+
+            Dim entry As New cWorkLog(m_oDc, False, 1)
+            entry.Date = New Date(2024, 5, 2)
+            entry.Hours = 0.25D
+            Assert.True(entry.Add())
+            entry.Hours = 1.5D
+            Assert.True(entry.Update())
+            Dim stored As New cWorkLog(m_oDc, False)
+            stored.Load(entry.HID)
+            Assert.Equal(1.5D, stored.Hours)
         Finally
             Thread.CurrentThread.CurrentCulture = culture
         End Try
