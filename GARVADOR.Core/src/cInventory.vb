@@ -403,7 +403,7 @@ Public Class cInventory
 
           ElseIf IsNumeric(oEnum.Value) AndAlso oEnum.Key = "Value" Then
             sSQL &= "[VALUE] = " & Convert.ToString(oEnum.Value, System.Globalization.CultureInfo.InvariantCulture) & ", "
-          ElseIf IsDate(oEnum.Value) Then
+          ElseIf IsDate(oEnum.Value) AndAlso Not TypeOf oEnum.Value Is String Then
             ' A default or minimum date is written as null rather than as a date.
             If oEnum.Value = Nothing OrElse oEnum.Value = DateTime.MinValue Then
               sSQL &= oEnum.Key & " = null, "

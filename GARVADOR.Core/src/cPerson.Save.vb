@@ -171,11 +171,11 @@ Partial Public Class cPerson
 			Dim enu As IDictionaryEnumerator = Me.m_UpdateHash.GetEnumerator
 			sSQL = "UPDATE [People] SET "
 			While enu.MoveNext
-				' The numeric test runs first, so a text value that parses as a number, such as a
-				' zip code, is written without quotes.
-				If IsNumeric(enu.Value) Then
+				' Text is never taken for a number or a date, so a zip code that parses as a
+				' number is written quoted.
+				If IsNumeric(enu.Value) AndAlso Not TypeOf enu.Value Is String Then
 					sSQL = sSQL & enu.Key & "=" & enu.Value & ", "
-				ElseIf IsDate(enu.Value) Then
+				ElseIf IsDate(enu.Value) AndAlso Not TypeOf enu.Value Is String Then
 					' An unset date (Nothing or DateTime.MinValue) is stored as NULL, not as a
 					' date.
 					If (enu.Value = Nothing) OrElse (enu.Value = DateTime.MinValue) Then

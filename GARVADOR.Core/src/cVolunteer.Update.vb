@@ -221,7 +221,7 @@ Partial Public Class cVolunteer
 
                         cmdString = cmdString & e.Key & " = " & e.Value & ", "
 
-                    ElseIf IsDate(e.Value) Then
+                    ElseIf Not TypeOf e.Value Is String AndAlso IsDate(e.Value) Then
 
                         ' Nothing or Date.MinValue is stored as SQL null rather than as a date
                         ' literal.
