@@ -813,17 +813,17 @@ Public Class cGrantCode
                 Dim count As Integer = m_oDataClient.ExecuteNonQuery(s_DBQuery)
 
                 ' Only when exactly one row was changed does the stored key move to the new
-                ' GrantID. With 0 rows affected the pending changes are still discarded and True
-                ' is returned.
+                ' GrantID. With 0 rows affected the pending changes are kept and False is
+                ' returned.
                 If count = 1 Then
                     m_iGrantIDOriginal = m_iGrantID
-                End If
 
-                m_UpdateHash.Clear()
-                ' New baseline for the next concurrency check.
-                m_OriginalHashCode = ToString().GetHashCode()
-                m_bIsNew = False
-                b_ReturnValue = True
+                    m_UpdateHash.Clear()
+                    ' New baseline for the next concurrency check.
+                    m_OriginalHashCode = ToString().GetHashCode()
+                    m_bIsNew = False
+                    b_ReturnValue = True
+                End If
 
             Catch Exception As Exception
                 'Throw the exception to any one interested
