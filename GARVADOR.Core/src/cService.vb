@@ -295,9 +295,8 @@ Public Class cService
         m_bIsNew = True
         'Get next key
         m_iServiceID = GetNewID()
-        ' A new instance already holds a candidate key, and UniqueIdentifier reports it before any
-        ' insert.
-        m_iServiceIDOriginal = m_iServiceID
+        ' The candidate key is stored only by Add, so a new instance has no stored key to reload.
+        m_iServiceIDOriginal = 0
     End Sub
 
 #End Region
