@@ -510,10 +510,12 @@ Public Class cIncomeHistory
 				' Execute The Query
 				m_oDataClient.ExecuteNonQuery(sSQL)
 
-				' After a save the current values become the new baseline for the next concurrency
+				' After a save the row as stored becomes the new baseline for the next concurrency
 				' check.
 				m_UpdateHash.Clear()
-				m_OriginalHashCode = Me.ToString.GetHashCode
+				Dim oStored As New cIncomeHistory(m_oDataClient, m_bIsReplica)
+				oStored.Load(m_iHID)
+				m_OriginalHashCode = oStored.GetHashCode
 				m_bIsNew = False
 				bRetVal = True
 
