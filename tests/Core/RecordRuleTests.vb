@@ -58,7 +58,6 @@ Public Class RecordRuleTests
             Dim ir As New cServiceReferral(m_oDc, False, 1)
             ir.PersonID = 1
             ir.ServiceID = 1
-            ir.RequestDate = New Date(2024, 5, 2)
             ir.Hours = 0.25D
             Assert.True(ir.Add())
             ir.Hours = 1.5D
@@ -68,8 +67,7 @@ Public Class RecordRuleTests
             loaded.Load(ir.HID)
             Assert.Equal(1.5D, loaded.Hours)
 
-            Dim entry As New cWorkLog(m_oDc, False, 1)
-            entry.Date = New Date(2024, 5, 2)
+            Dim entry As New cWorkLog(m_oDc, False)
             entry.Hours = 0.25D
             Assert.True(entry.Add())
             entry.Hours = 1.5D
