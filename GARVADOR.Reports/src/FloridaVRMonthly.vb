@@ -295,11 +295,11 @@ Partial Public Class FloridaVRMonthly
                                     "LEFT JOIN [Florida Hours Allocation] ON [Database Users].UserID = [Florida Hours Allocation].UserID) ON People.PersonID = " & _
                                     "[Consumer History].PersonID"
                     ' In grant mode, a person is counted only when they have an intake for this
-                    ' grant that was either open (started before stop, no end date) or ended
-                    ' within the month.
+                    ' grant that was either open (started before stop, no end date) or
+                    ' overlapped the month.
                     sGrant = String.Format("([Intake History].GrantId={0:#0} And " & _
                             "(([Intake History].StartDate < {2} And [Intake History].EndDate is Null) OR " & _
-                            "([Intake History].EndDate >= {1} And [Intake History].EndDate < {2}))) AND ", _
+                            "([Intake History].EndDate >= {1} And [Intake History].StartDate < {2}))) AND ", _
                             Me.m_iGrantID, Me.m_oApp.DataClient.FormatDate(Me.StartDate, False), Me.m_oApp.DataClient.FormatDate(Me.StopDate, False))
                 End If
                 sCounty = ""
