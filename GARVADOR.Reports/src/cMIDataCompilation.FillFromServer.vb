@@ -144,7 +144,7 @@ Partial Public Class cMIDataCompilation
             dr("Education_Aquired") = clsData.Education_Aquired
             dr("Education_CompletedTraining") = clsData.Education_CompletedTraining
             dr("Education_EnrolledTraining") = clsData.Education_EnrolledTraining
-            dr("Education_IncreasedILSkills") = clsData.Education_Other
+            dr("Education_IncreasedILSkills") = clsData.Education_IncreasedILSkills
             dr("Education_Other") = clsData.Education_Other
             dr("Employment_ImprovedJobStatus") = clsData.Employment_ImprovedJobStatus
             dr("Employment_IncreasedKnowledge") = clsData.Employment_IncreasedKnowledge
