@@ -131,7 +131,7 @@ Partial Public Class cP2PSummaryReport
                 End If
 
                 If Not IsDBNull(drQueryResults.Item("CountyID")) AndAlso IsNumeric(drQueryResults.Item("Countyid")) Then
-                    drNew.Item("County") = m_oApp.DataClient.ExecuteScalar("Select County from Counties where CountyID = " & CType(drQueryResults.Item("CountyID"), Integer)).ToString
+                    drNew.Item("County") = Convert.ToString(m_oApp.DataClient.ExecuteScalar("Select County from Counties where CountyID = " & CType(drQueryResults.Item("CountyID"), Integer)))
                 Else
                     drNew.Item("County") = ""
                 End If
@@ -181,7 +181,7 @@ Partial Public Class cP2PSummaryReport
                 End If
 
                 If Not IsDBNull(drQueryResults.Item("CountyID")) AndAlso IsNumeric(drQueryResults.Item("Countyid")) Then
-                    drNew.Item("County") = m_oApp.DataClient.ExecuteScalar("Select County from Counties where CountyID = " & CType(drQueryResults.Item("CountyID"), Integer)).ToString
+                    drNew.Item("County") = Convert.ToString(m_oApp.DataClient.ExecuteScalar("Select County from Counties where CountyID = " & CType(drQueryResults.Item("CountyID"), Integer)))
                 Else
                     drNew.Item("County") = ""
                 End If

@@ -123,7 +123,7 @@ Public Class cParentMatches
 
                 'Get the County
                 If Not IsDBNull(drMatch("CountyID")) AndAlso IsNumeric(drMatch("Countyid")) Then
-                    drThisRow("County") = m_oApp.DataClient.ExecuteScalar("Select County from Counties where CountyID = " & CInt(drMatch("CountyID"))).ToString
+                    drThisRow("County") = Convert.ToString(m_oApp.DataClient.ExecuteScalar("Select County from Counties where CountyID = " & CInt(drMatch("CountyID"))))
                 Else
                     drThisRow("County") = ""
                 End If
