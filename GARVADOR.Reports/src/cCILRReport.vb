@@ -662,6 +662,8 @@ Public Class cCILRReport
                     ' Removes the trailing comma left by the loop above, e.g. "3,8,15,"
                     ' becomes "3,8,15".
                     personList = personList.Remove(personList.Length - 1, 1)
+                Else
+                    personList = "Null"
                 End If
 
                 ' Each fragment ends in "AND" so it can sit in front of the next condition in
