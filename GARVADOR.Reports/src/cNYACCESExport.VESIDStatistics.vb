@@ -157,7 +157,7 @@ Partial Public Class cNYACCESExport
 
 
                                 'PEOPLE SERVED : Consumers with a disability
-                                If IsDBNull(p.DisabilityID) = False AndAlso p.DisabilityID > Integer.MinValue Then
+                                If IsDBNull(p.DisabilityID) = False AndAlso p.DisabilityID > Integer.MinValue AndAlso p.BecameConsumerDuringPeriod(m_dThisStopDate, Date.MaxValue) = False Then
                                     If ReportingFunctions.NYReceivedIRService(m_oApp.DataClient, p.PersonID, m_dThisStartDate, m_dThisStopDate) = True Then
                                         rPeopleServed("PeopleServed_WDisabilities") += 1
                                         rPeopleServed("PeopleServed_WDisabilitiesIRTot") += 1
