@@ -1,0 +1,102 @@
+Imports ClosedXML.Excel
+
+' Figures the reports print: the age a person has at the report date, the band of the NY
+' ACCES-VR form that age falls in, a walk-in counted once, people counted under a shared service
+' line, referrals still open at the period's end, each case note of the period, and a code that
+' has no row.
+Public Class FigureTests
+
+    Private Shared Function Period(month As Date) As NameValueCollection
+        Return Args(month, month.AddMonths(1).AddDays(-1))
+    End Function
+
+    <Fact>
+    Public Sub APersonBornInALeapYearIsAYearOlderOnTheirBirthday()
+        Assert.Equal(24, ReportingFunctions.PersonsAgebyReportDate(Nothing, New Date(2000, 3, 1), New Date(2025, 2, 28)))
+        Assert.Equal(25, ReportingFunctions.PersonsAgebyReportDate(Nothing, New Date(2000, 3, 1), New Date(2025, 3, 1)))
+    End Sub
+
+    <SqlFact>
+    Public Sub NyAccesPartIICountsANineteenYearOldIn18To22()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"), stateCode:=Constants.NYServiceCodes.ILSkills)
+        Dim p As cPerson = Seed.Person(Unique("Ny"), details:=Sub(x) x.DOB = month.AddYears(-19))
+        Seed.History(p, month.AddDays(8), svc.ServiceID)
+
+        Dim report As New cVESIDReport(App.Value, "NY ACCES-VR Part 2.docx", Period(month))
+        Run(report)
+
+        Assert.Equal("0", Bookmark(report, "SecA2"))
+        Assert.Equal("1", Bookmark(report, "SecA3"))
+    End Sub
+
+    <SqlFact>
+    Public Sub NyAccesPartIICountsAWalkInWhoBecomesAConsumerAfterThePeriodOnce()
+        Dim month As Date = FreshMonth()
+        Dim ir As cService = Seed.Service(Unique("Ir"), stateCode:=Constants.NYServiceCodes.IandR)
+        Dim p As cPerson = Seed.Person(Unique("Ny"), Constants.ContactTypes.Inactive, Sub(x) x.DisabilityID = 1)
+        Seed.History(p, month.AddDays(8), ir.ServiceID)
+        Seed.History(p, month.AddMonths(1).AddDays(5), code:=Constants.HistoryCodes.PersonBecomesConsumer, hours:=0D)
+
+        Dim report As New cVESIDReport(App.Value, "NY ACCES-VR Part 2.docx", Period(month))
+        Run(report)
+
+        Assert.Equal("1", Bookmark(report, "SecIIIA2Tot"))
+    End Sub
+
+    <SqlFact>
+    Public Sub RsaTitleVIIChapter2CountsPeopleServedUnderBfsServices12And13Together()
+        Dim month As Date = FreshMonth()
+        Dim grant As Integer = Seed.BfsGrant()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        For Each bfsService In {12, 13}
+            Dim h As cConsumerHistory = Seed.History(Seed.Person(Unique("Bfs")), month.AddDays(4), svc.ServiceID, grantID:=grant)
+            Seed.Execute("UPDATE [Consumer History] SET BFSServiceID = @p0 WHERE HID = @p1", bfsService, h.HID)
+        Next
+
+        Dim report As New c752Report(App.Value, "RSA Title VII Ch 2.docx", Period(month))
+        Run(report)
+
+        Assert.Equal("2", Bookmark(report, "PartIVC10"))
+    End Sub
+
+    <SqlFact>
+    Public Sub P2PSummaryListsAReferralEndingTheDayAfterThePeriodAsIncomplete()
+        Dim month As Date = FreshMonth()
+        Seed.Referral(Seed.Person(Unique("P2p")), 1, month.AddMonths(1), New Dictionary(Of String, Object) From {{"Age", 93}})
+
+        Dim report As New cP2PSummaryReport(App.Value, "P2P Summary.docx", Period(month))
+        Run(report)
+
+        Assert.Single(report.dsP2PSummary.Tables("SectionBIncompleteMatches").Select("Age = 93"))
+    End Sub
+
+    <SqlFact>
+    Public Sub ConsumerSummaryNotesHoldEveryEntryOfThePeriod()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim last As String = Unique("Note")
+        Dim p As cPerson = Seed.Person(last)
+        Seed.History(p, month.AddDays(1), svc.ServiceID)
+        Seed.History(p, month.AddDays(6), svc.ServiceID)
+
+        Dim report As New cConsumerSummaryReport(App.Value, Period(month), False, False, True, False, False)
+        Run(report)
+
+        Dim ws As IXLWorksheet = Workbook(report).Worksheet("Notes")
+        Assert.Equal(2, ws.RowsUsed().Count(Function(r) r.Cell(2).GetString() = last & ", Ada"))
+    End Sub
+
+    <SqlFact>
+    Public Sub ACountyWithoutACodeRowIsLeftBlank()
+        Dim month As Date = FreshMonth()
+        Dim parent As cPerson = Seed.Person(Unique("Nsp"), details:=Sub(x) x.CountyID = 987654)
+        Seed.Referral(parent, 18, month.AddDays(3), New Dictionary(Of String, Object) From {{"Age", 9}})
+
+        Dim report As New cP2PNewSupportParent(App.Value, Period(month))
+        Run(report)
+
+        Dim row = Workbook(report).Worksheet("New Support Parents").RowsUsed().Single(Function(r) r.Cell(3).GetString() = "9")
+        Assert.Equal("", row.Cell(1).GetString())
+    End Sub
+End Class
