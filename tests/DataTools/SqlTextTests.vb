@@ -31,8 +31,8 @@ Public Class SqlTextTests
     Public Sub SqlServerAndOdbcClientsWriteDatesAndNullChecksInTheirDialect()
         Dim d As New DateTime(2024, 3, 5, 14, 7, 0)
         For Each client As CDataClientBase In New CDataClientBase() {New CDataClient("127.0.0.1", "GARVADOR", "sa", "sa", Nothing), New CODBCDataClient("GARVADOR", "sa", "sa")}
-            Assert.Equal("'" & d.ToString() & "'", client.FormatDate(d))
-            Assert.Equal("'" & d.ToShortDateString() & "'", client.FormatDate(d, True))
+            Assert.Equal("'2024-03-05T14:07:00'", client.FormatDate(d))
+            Assert.Equal("'2024-03-05T00:00:00'", client.FormatDate(d, True))
             Assert.Equal("IsNull(LastName, '')", client.IsNullCheck("LastName", "''"))
         Next
     End Sub
