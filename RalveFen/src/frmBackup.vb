@@ -296,8 +296,8 @@ Public Class frmBackup
             ' replaced, and the runtime re-raises the abort at the end of this Catch, so the steps
             ' below do not run.
             If TypeOf ex Is System.Threading.ThreadAbortException Then
-                If (fiTemp IsNot Nothing) AndAlso fiTemp.Exists Then
-                    fiTemp.Delete()
+                If File.Exists(oTempFile) Then
+                    File.Delete(oTempFile)
                 End If
                 copyResults = "Data transfer cancelled."
             End If
