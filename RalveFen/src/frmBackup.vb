@@ -211,11 +211,11 @@ Public Class frmBackup
             Dim fileNameOnly = Path.GetFileNameWithoutExtension(oTempFile)
             Dim filesOnFtp As New List(Of fenvibex.DataTools.Ftp.FtpItem)
             Using ftp As New fenvibex.DEncrypt.Core.FtpClient("", oSettings.FtpSite.Server, oSettings.FtpSite.UserName, oSettings.FtpSite.Password, True, oSettings.FtpSite.SshKey)
-                filesOnFtp = ftp.GetListing(oSettings.FtpFolder).Where(Function(i) Regex.IsMatch(i.Name, "^" & fileNameOnly & ".*$")).ToList
+                filesOnFtp = ftp.GetListing(oSettings.FtpFolder).Where(Function(i) Regex.IsMatch(i.Name, "^" & Regex.Escape(fileNameOnly) & ".*$")).ToList
 
                 ' The monthly copy is removed from the list so that it does not count toward the
                 ' five numbered slots.
-                Dim mostRecentMonthly = filesOnFtp.FirstOrDefault(Function(i) Regex.IsMatch(i.Name, "^" & fileNameOnly & "_Monthly.*$"))
+                Dim mostRecentMonthly = filesOnFtp.FirstOrDefault(Function(i) Regex.IsMatch(i.Name, "^" & Regex.Escape(fileNameOnly) & "_Monthly.*$"))
 
                 If mostRecentMonthly IsNot Nothing Then
                     filesOnFtp.Remove(mostRecentMonthly)
