@@ -71,7 +71,7 @@ Public Class cColConsumerGoalHistory
             If grantIDList.Count = 0 Then grantIDList.Add("NULL")
             buildSQL.AddItem("[Intake History].GrantId in (" & String.Join(",", grantIDList) & ")")
             buildSQL.AddItem("([Intake History].StartDate < " & m_oDataClient.FormatDate(_dEndDate, False) & " And [Intake History].EndDate is Null) OR " & _
-                                "([Intake History].EndDate >= " & m_oDataClient.FormatDate(_dStartDate, False) & " And [Intake History].EndDate < " & m_oDataClient.FormatDate(_dEndDate, False) & ")")
+                                "([Intake History].EndDate >= " & m_oDataClient.FormatDate(_dStartDate, False) & " And [Intake History].StartDate < " & m_oDataClient.FormatDate(_dEndDate, False) & ")")
             buildSQL.SQL = "SELECT [Consumer Goal History].HID FROM [Consumer Goal History] LEFT JOIN [Intake History] ON [Consumer Goal History].PersonID = [Intake History].PersonID"
         Else
             buildSQL.SQL = "SELECT [Consumer Goal History].HID FROM [Consumer Goal History]"
