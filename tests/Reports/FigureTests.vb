@@ -2,8 +2,8 @@ Imports ClosedXML.Excel
 
 ' Figures the reports print: the age a person has at the report date, the band of the NY
 ' ACCES-VR form that age falls in, a walk-in counted once, people counted under a shared service
-' line, referrals still open at the period's end, each case note of the period, and a code that
-' has no row.
+' line, referrals still open at the period's end, each case note of the period, a code that has
+' no row, and the goals of an intake that runs past the period.
 Public Class FigureTests
 
     Private Shared Function Period(month As Date) As NameValueCollection
@@ -42,6 +42,27 @@ Public Class FigureTests
         Run(report)
 
         Assert.Equal("1", Bookmark(report, "SecIIIA2Tot"))
+    End Sub
+
+    <SqlFact>
+    Public Sub A704ForOneGrantCountsTheGoalsOfAnIntakeThatRunsPastThePeriod()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim grant As New cGrantCode(App.Value.DataClient)
+        grant.GrantCode = Unique("G")
+        grant.GrantName = grant.GrantCode
+        Assert.True(grant.Add())
+        Dim p As cPerson = Seed.Person(Unique("Goal"))
+        Seed.History(p, month.AddDays(3), svc.ServiceID)
+        Seed.Execute("INSERT INTO [Intake History] (PersonID, GrantID, StartDate, EndDate) VALUES (@p0, @p1, @p2, @p3)", p.PersonID, grant.GrantID, month.AddMonths(-2), month.AddMonths(2))
+        Seed.Goal(p, 1, month.AddMonths(-1), month.AddDays(10))
+
+        Dim args As NameValueCollection = Period(month)
+        args.Set("GrantIDs", CStr(grant.GrantID))
+        Dim report As New c704Report(App.Value, "704 Report.docx", args)
+        Run(report)
+
+        Assert.Equal("1", Bookmark(report, "Sub3SecBGSA"))
     End Sub
 
     <SqlFact>
