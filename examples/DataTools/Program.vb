@@ -17,7 +17,6 @@ Module Program
         Dim readBack As New CDelimitedFile(Path.Combine(dir, "people.csv"))
         readBack.ReadFile(Environment.NewLine) ' lines end as WriteFile wrote them
         For Each row As DataRow In readBack.CopyTable().Rows
-            If IsDBNull(row(0)) Then Continue For ' the empty piece after the last line ending
             Console.WriteLine("delimited: {0} -> {1}", FormatName(row(0), row(1), True), PhoneNumber(CStr(row(2))))
         Next
 
