@@ -20,9 +20,9 @@ Public Class DataGridViewNumberTextColumn
         End Get
         Set(value As DataGridViewCell)
 
-            ' A null template passes this check. A value whose type cannot take a
+            ' A null template passes this check. A value that is not a
             ' DataGridViewNumberTextCell throws InvalidCastException.
-            If value IsNot Nothing AndAlso Not value.[GetType]( ).IsAssignableFrom(GetType(DataGridViewNumberTextCell)) Then
+            If value IsNot Nothing AndAlso Not GetType(DataGridViewNumberTextCell).IsAssignableFrom(value.[GetType]( )) Then
 
                 Throw New InvalidCastException("Must be a DataGridViewNumberTextCell")
 
