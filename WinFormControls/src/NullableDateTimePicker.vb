@@ -258,7 +258,9 @@ Partial Public Class NullableDateTimePicker
 
     Private Function GetCheckBoxExtent() As Integer
         ' The height of "X" in the current font serves as the width of the check box area.
-        Return Convert.ToInt32(Me.CreateGraphics().MeasureString("X", Me.Font).Height)
+        Using g As Graphics = Me.CreateGraphics()
+            Return Convert.ToInt32(g.MeasureString("X", Me.Font).Height)
+        End Using
     End Function
 
 #Region "Helper Methods"
@@ -365,7 +367,7 @@ Partial Public Class NullableDateTimePicker
     Private Sub Parent_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
         ' The handler removes itself, so the focus routine runs only on the first paint of the
         ' parent.
-        RemoveHandler Me.Parent.Paint, AddressOf Parent_Paint
+        RemoveHandler CType(sender, Control).Paint, AddressOf Parent_Paint
         KlugeFocusBug()
     End Sub
 
@@ -445,6 +447,7 @@ Partial Public Class NullableDateTimePicker
 
                 ' Now draw a rectangle over the client area
                 desktopGraphics.DrawRectangle(pen, New Rectangle(2, 2, Me.Width - 3, Me.Height - 3))
+                pen.Dispose()
 
                 ' Paint over the Drop Down button
 
@@ -481,9 +484,9 @@ Partial Public Class NullableDateTimePicker
                 Dim xPos As Integer = m.LParam.ToInt32() << 16 >> 16 'Lo 16-bits of LParam
                 Dim yPos As Integer = m.LParam.ToInt32() >> 16 'Hi 16-bits of LParam
 
-                ' Clicks at or left of the check box extent toggle the state, and other clicks go
-                ' to the base for the calendar.
-                If xPos <= Me.GetCheckBoxExtent() Then
+                ' With a check box shown, clicks at or left of its extent toggle the state, and
+                ' other clicks go to the base for the calendar.
+                If Me.ShowCheckBox AndAlso xPos <= Me.GetCheckBoxExtent() Then
 
                     Me.OnMouseDown(New MouseEventArgs(MouseButtons.Left, 1, _
                xPos, yPos, 0))
@@ -637,7 +640,7 @@ Partial Public Class NullableDateTimePicker
 
             'Create instance and get it's internal handle
 
-            Dim temp As New DateTimePicker
+            Dim temp As New ComboBox
 
             ' Reading Handle creates the native window so its combo info can be queried.
             Dim width As Integer = ComboInfoHelper.GetComboDropDownWidth(temp.Handle)
