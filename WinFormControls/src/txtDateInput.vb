@@ -69,14 +69,16 @@ Public Class txtDateInput
         End Get
         Set(ByVal NewVal As String)
             m_sToolTipText = NewVal
-            ' An empty or Nothing value creates no ToolTip and leaves any existing one showing its
-            ' earlier text. The ToolTip is created once and reused.
+            ' An empty or Nothing value creates no ToolTip and clears any existing one. The ToolTip
+            ' is created once and reused.
             If (NewVal <> Nothing AndAlso NewVal.Length > 0) Then
                 If (m_ToolTip Is Nothing) Then
                     m_ToolTip = New ToolTip
                     m_ToolTip.ShowAlways = True
                 End If
                 m_ToolTip.SetToolTip(Me, m_sToolTipText)
+            ElseIf (m_ToolTip IsNot Nothing) Then
+                m_ToolTip.SetToolTip(Me, String.Empty)
             End If
         End Set
     End Property
