@@ -616,7 +616,7 @@ Public Class cAttendantHistory
                     If enumerator.Key <> "AttendantHoursNeeded" And enumerator.Key <> "AttendantHoursUsed" Then
                         bUpdateAttendantHist = True
                         If IsNumeric(enumerator.Value) AndAlso Not TypeOf enumerator.Value Is String Then
-                            sSQL &= enumerator.Key & " = " & enumerator.Value & ", "
+                            sSQL &= enumerator.Key & " = " & Convert.ToString(enumerator.Value, System.Globalization.CultureInfo.InvariantCulture) & ", "
                         ElseIf IsDate(enumerator.Value) AndAlso Not TypeOf enumerator.Value Is String Then
                             'fix for null dates
                             If enumerator.Value = Nothing OrElse enumerator.Value = CDate(Nothing) Then
@@ -715,8 +715,8 @@ Public Class cAttendantHistory
                            IIf(m_dEndDate <> CDate(Nothing), m_oDataClient.FormatDate(m_dEndDate), "Null") & ", " & _
                            IIf(m_sProvider <> CType(Nothing, String), CDataClientBase.Quote(m_sProvider), "Null") & ", " & _
                            IIf(m_sProviderPhone <> CType(Nothing, String), CDataClientBase.Quote(m_sProviderPhone), "Null") & ", " & _
-                           IIf(m_dHours <> CDec(Nothing), m_dHours, "Null") & ", " & _
-                           IIf(m_dCost <> CDec(Nothing), m_dCost, "Null") & ", " & _
+                           IIf(m_dHours <> CDec(Nothing), m_dHours.ToString(System.Globalization.CultureInfo.InvariantCulture), "Null") & ", " & _
+                           IIf(m_dCost <> CDec(Nothing), m_dCost.ToString(System.Globalization.CultureInfo.InvariantCulture), "Null") & ", " & _
                            IIf(m_sNotes <> CType(Nothing, String), CDataClientBase.Quote(m_sNotes), "Null") & ", " & _
                            IIf(m_iUserID <> 0, m_iUserID, "Null") & ", " & _
                            IIf(m_iSiteID <> 0, m_iSiteID, "Null") & ", " & _

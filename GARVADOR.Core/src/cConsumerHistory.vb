@@ -651,7 +651,7 @@ Public Class cConsumerHistory
                     ' Numbers are written unquoted, except in Notes. Dates equal to DateTime.MinValue
                     ' and empty strings become null, and other values are quoted.
                     If oEnumerator.Key <> "Notes" AndAlso IsNumeric(oChangeValue) Then
-                        sSQL &= oEnumerator.Key & " = " & oChangeValue & ", "
+                        sSQL &= oEnumerator.Key & " = " & Convert.ToString(oChangeValue, System.Globalization.CultureInfo.InvariantCulture) & ", "
                     ElseIf oEnumerator.Key <> "Notes" AndAlso IsDate(oChangeValue) Then
                         If oChangeValue = Nothing OrElse oChangeValue = Date.MinValue Then
                             sSQL &= oEnumerator.Key & " = null, "
@@ -738,7 +738,7 @@ Public Class cConsumerHistory
             sSQL &= IIf(m_iPersonID <> 0, m_iPersonID, "Null") & ", " &
                    IIf(m_iHistoryCodeID <> 0, m_iHistoryCodeID, "Null") & ", " &
                    IIf(m_iContactTypeID <> 0, m_iContactTypeID, "Null") & ", " &
-                   IIf(m_dHours <> 0, m_dHours, "Null") & ", " &
+                   IIf(m_dHours <> 0, m_dHours.ToString(System.Globalization.CultureInfo.InvariantCulture), "Null") & ", " &
                    IIf(m_dDate <> DateTime.MinValue, m_oDataClient.FormatDate(m_dDate, False), "Null") & ", " &
                    IIf(m_sNotes <> Nothing, CDataClientBase.Quote(m_sNotes), "Null") & ", " &
                    IIf(m_iUserID <> 0, m_iUserID, "Null") & ", " &
@@ -751,7 +751,7 @@ Public Class cConsumerHistory
                    IIf(m_iGoalHID <> 0, m_iGoalHID, "Null") & ", " &
                    IIf(m_brNew, m_brNew, "0") & ", " &
                    IIf(m_brChange, m_brChange, "0") & ", " &
-                   IIf(m_dFundingAmt <> 0, m_dFundingAmt, "Null") & ", " &
+                   IIf(m_dFundingAmt <> 0, m_dFundingAmt.ToString(System.Globalization.CultureInfo.InvariantCulture), "Null") & ", " &
                    IIf(m_iFundingID <> 0, m_iFundingID, "Null") & ", " &
                    IIf(m_iWorkLogHID <> 0, m_iWorkLogHID, "Null") & ", " &
                    ""
