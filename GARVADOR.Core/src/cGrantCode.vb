@@ -949,10 +949,10 @@ Public Class cGrantCode
     ''' Gets the new ID.
     ''' </summary>
     Private Function GetNewID() As Integer
-        ' On an empty table Max is null and is replaced by 1, so the first id is 2. With ids up to
+        ' On an empty table Max is null and is replaced by 0, so the first id is 1. With ids up to
         ' 41 the next is 42.
         Dim o_ReturnValue As Object = m_oDataClient.ExecuteScalar("select Max(GrantID) from [Grant Codes]")
-        If IsDBNull(o_ReturnValue) Then o_ReturnValue = 1
+        If IsDBNull(o_ReturnValue) Then o_ReturnValue = 0
         Return Convert.ToInt32(o_ReturnValue) + 1
     End Function
 

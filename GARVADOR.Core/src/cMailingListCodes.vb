@@ -421,9 +421,9 @@ Public Class cMailingListCodes
     ''' ----------------------------------------------------------------------
     Private Function GetNewID() As Integer
         Dim oResult As Object = m_oDataClient.ExecuteScalar("select Max(MailingListID) from [Mailing List Codes]")
-        If IsDBNull(oResult) Then oResult = 1
-        ' For example, a maximum of 41 gives 42. An empty table returns DBNull, which becomes 1
-        ' and then 2. Objects created before either is added get the same ID.
+        If IsDBNull(oResult) Then oResult = 0
+        ' For example, a maximum of 41 gives 42. An empty table returns DBNull, which becomes 0
+        ' and then 1. Objects created before either is added get the same ID.
         Return Convert.ToInt32(oResult) + 1
     End Function
 

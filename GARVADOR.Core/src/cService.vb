@@ -573,9 +573,9 @@ Public Class cService
     Private Function GetNewID() As Integer
 
         Dim lResult = m_oDataClient.ExecuteScalar("select Max(ServiceID) from Services")
-        ' An empty table yields 1 + 1 = 2. When the maximum is 41, the result is 42. The ID is not
+        ' An empty table yields 0 + 1 = 1. When the maximum is 41, the result is 42. The ID is not
         ' reserved until a row is inserted.
-        If IsDBNull(lResult) Then lResult = 1
+        If IsDBNull(lResult) Then lResult = 0
         Return Convert.ToInt32(lResult) + 1
 
     End Function
