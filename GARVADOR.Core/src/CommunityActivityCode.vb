@@ -232,7 +232,7 @@ Public Class CommunityActivityCode
 						End If
 					ElseIf TypeOf en.Value Is Boolean Then
 						sSQL += en.Key.ToString & " = " & CStr(IIf(Boolean.Parse(en.Value.ToString), "1", "0"))
-					ElseIf CDataClientBase.IsNumeric(en.Value) Then
+					ElseIf CDataClientBase.IsNumeric(en.Value) AndAlso Not TypeOf en.Value Is String Then
 						sSQL += en.Key.ToString & " = " & Convert.ToString(en.Value)
 					ElseIf (en.Key.ToString = "Notes" AndAlso en.Value.ToString = "") OrElse Convert.ToString(en.Value) = String.Empty Then
 						sSQL += en.Key.ToString & " = null"
@@ -316,8 +316,7 @@ Public Class CommunityActivityCode
 
 	Private Function GetNewID() As Integer
 		Dim iValue As Object = m_oDataClient.ExecuteScalar("select Max(ActivityID) from [Community Activity Codes]")
-		' An empty table gives 1 + 1, so the first ID issued is 2.
-		If IsDBNull(iValue) Then iValue = 1
+		If IsDBNull(iValue) Then iValue = 0
 		Return Convert.ToInt32(iValue) + 1
 	End Function
 End Class

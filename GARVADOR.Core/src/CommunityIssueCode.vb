@@ -286,7 +286,7 @@ Public Class CommunityIssueCode
                         End If
                     ElseIf TypeOf (userfields.Value) Is Boolean Then
                         UpdateQuery &= userfields.Key.ToString & " = " & IIf(Boolean.Parse(userfields.Value.ToString), "1", "0")
-                    ElseIf CDataClientBase.IsNumeric(userfields.Value) Then
+                    ElseIf CDataClientBase.IsNumeric(userfields.Value) AndAlso Not TypeOf userfields.Value Is String Then
                         UpdateQuery &= userfields.Key.ToString & " = " & IIf(userfields.Value Is Nothing, "Null", Convert.ToString(userfields.Value))
                     Else
                         ' Empty strings are stored as null rather than as ''.
@@ -397,7 +397,7 @@ Public Class CommunityIssueCode
     Private Function GetNewID() As Integer
         Dim oResult As Object = m_oDataClient.ExecuteScalar("select Max(IssueID) from [Community Issue Codes]")
         If (IsDBNull(oResult)) Then
-            oResult = 1
+            oResult = 0
         End If
         ' The next key is one past the current maximum. For example, a highest IssueID of 41 gives
         ' 42.

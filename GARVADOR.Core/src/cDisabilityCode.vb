@@ -470,12 +470,12 @@ Public Class cDisabilityCode : Implements IDatabaseObject
                 While _IDCT.MoveNext()
 
 
-                    ' Order matters. Any value that IsNumeric accepts is written unquoted,
-                    ' including a numeric string such as NCDSCode "12". Dates come next. Other
-                    ' values are quoted with Quote.
-                    If (IsNumeric(_IDCT.Value)) Then
+                    ' Order matters. A non-string value that IsNumeric accepts is written
+                    ' unquoted; a numeric string such as NCDSCode "12" is not. Non-string dates
+                    ' come next. Other values are quoted with Quote.
+                    If (Not TypeOf _IDCT.Value Is String AndAlso IsNumeric(_IDCT.Value)) Then
                         _SQL = _SQL & _IDCT.Key & " = " & _IDCT.Value & ", "
-                    ElseIf (IsDate(_IDCT.Value)) Then
+                    ElseIf (Not TypeOf _IDCT.Value Is String AndAlso IsDate(_IDCT.Value)) Then
                         If (_IDCT.Value = Nothing OrElse _IDCT.Value = Date.MinValue) Then
                             _SQL = _SQL & _IDCT.Key & " = null, "
                         Else
@@ -500,13 +500,13 @@ Public Class cDisabilityCode : Implements IDatabaseObject
                 If m_oDataClient.ExecuteNonQuery(_SQL) = 1 Then
                     ' The stored key moves to the new ID only when exactly one row was updated.
                     m_iDisabilityIDOriginal = m_iDisabilityID
-                End If
 
-                ' The change list is cleared and the hash retaken even when no row matched.
-                m_UpdateHash.Clear()
-                m_OriginalHashCode = Me.ToString().GetHashCode()
-                m_bIsNew = False
-                _bTmp = True
+                    ' The change list is cleared and the hash retaken only when a row matched.
+                    m_UpdateHash.Clear()
+                    m_OriginalHashCode = Me.ToString().GetHashCode()
+                    m_bIsNew = False
+                    _bTmp = True
+                End If
 
             Catch ex As Exception
                 Throw ex
@@ -560,8 +560,7 @@ Public Class cDisabilityCode : Implements IDatabaseObject
             _SQL = _SQL.Remove(_SQL.Length - 2, 2)
 
             ' Each value is Null when it equals Nothing: zero for Integer fields, "" for strings.
-            ' IIf evaluates both branches, so Quote runs even for empty strings. An Active value
-            ' of 0 is inserted as 1.
+            ' IIf evaluates both branches, so Quote runs even for empty strings.
             _SQL = _SQL & ") " & _
                 "VALUES (" & m_iDisabilityID.ToString() & ", " & _
                         IIf(m_sDisabilityName <> Nothing, CDataClientBase.Quote(m_sDisabilityName), "Null") & ", " & _
@@ -573,7 +572,7 @@ Public Class cDisabilityCode : Implements IDatabaseObject
                         IIf(m_iStateCode <> Nothing, m_iStateCode, "Null") & ", " & _
                         IIf(m_iHUDCode <> Nothing, m_iHUDCode, "Null") & ", " & _
                         IIf(m_iBFSDisabilityID <> Nothing, m_iBFSDisabilityID, "Null") & ", " & _
-                        IIf(m_bActive <> Nothing, m_bActive, 1) & ", " & _
+                        m_bActive & ", " & _
                     ""
 
             ' Trims the trailing ", " before the closing parenthesis.
@@ -588,8 +587,6 @@ Public Class cDisabilityCode : Implements IDatabaseObject
             End If
 
             m_bIsNew = False
-            ' The object takes the Active the insert stored, so the baseline below matches the row.
-            If Not Active Then Active = True
             m_UpdateHash.Clear()
             m_OriginalHashCode = Me.ToString().GetHashCode()
             _bTmp = True
@@ -615,10 +612,9 @@ Public Class cDisabilityCode : Implements IDatabaseObject
 
     Private Function GetNewID() As Integer
 
-        ' Max(DisabilityID) + 1; for example, 17 gives 18. On an empty table Max is null, it
-        ' becomes 1, and the result is 2.
+        ' Max(DisabilityID) + 1; for example, 17 gives 18. On an empty table the result is 1.
         Dim ob As Object = m_oDataClient.ExecuteScalar("select Max(DisabilityID) from [Disability Codes]")
-        If (IsDBNull(ob)) Then ob = 1
+        If (IsDBNull(ob)) Then ob = 0
 
         Return Convert.ToInt32(ob) + 1
 

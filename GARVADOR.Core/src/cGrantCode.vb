@@ -607,7 +607,7 @@ Public Class cGrantCode
         ' Provisional id, Max(GrantID) + 1 at the time of construction. Add checks it again
         ' because another record may take it before this one is saved.
         m_iGrantID = GetNewID()
-        m_iGrantIDOriginal = m_iGrantID
+        m_iGrantIDOriginal = 0
     End Sub
 
 #End Region
@@ -789,7 +789,7 @@ Public Class cGrantCode
 
                     ' Numbers go in unquoted, Nothing or Date.MinValue dates and empty strings
                     ' become null, and other values are quoted by Quote.
-                    If IsNumeric(iterator.Value) Then
+                    If IsNumeric(iterator.Value) AndAlso Not TypeOf iterator.Value Is String Then
                         s_DBQuery &= iterator.Key & " = " & iterator.Value & ", "
                     ElseIf IsDate(iterator.Value) Then
                         If iterator.Value = Nothing OrElse iterator.Value = Date.MinValue Then
@@ -813,17 +813,17 @@ Public Class cGrantCode
                 Dim count As Integer = m_oDataClient.ExecuteNonQuery(s_DBQuery)
 
                 ' Only when exactly one row was changed does the stored key move to the new
-                ' GrantID. With 0 rows affected the pending changes are still discarded and True
-                ' is returned.
+                ' GrantID. With 0 rows affected the pending changes are kept and False is
+                ' returned.
                 If count = 1 Then
                     m_iGrantIDOriginal = m_iGrantID
-                End If
 
-                m_UpdateHash.Clear()
-                ' New baseline for the next concurrency check.
-                m_OriginalHashCode = ToString().GetHashCode()
-                m_bIsNew = False
-                b_ReturnValue = True
+                    m_UpdateHash.Clear()
+                    ' New baseline for the next concurrency check.
+                    m_OriginalHashCode = ToString().GetHashCode()
+                    m_bIsNew = False
+                    b_ReturnValue = True
+                End If
 
             Catch Exception As Exception
                 'Throw the exception to any one interested
@@ -949,10 +949,10 @@ Public Class cGrantCode
     ''' Gets the new ID.
     ''' </summary>
     Private Function GetNewID() As Integer
-        ' On an empty table Max is null and is replaced by 1, so the first id is 2. With ids up to
+        ' On an empty table Max is null and is replaced by 0, so the first id is 1. With ids up to
         ' 41 the next is 42.
         Dim o_ReturnValue As Object = m_oDataClient.ExecuteScalar("select Max(GrantID) from [Grant Codes]")
-        If IsDBNull(o_ReturnValue) Then o_ReturnValue = 1
+        If IsDBNull(o_ReturnValue) Then o_ReturnValue = 0
         Return Convert.ToInt32(o_ReturnValue) + 1
     End Function
 

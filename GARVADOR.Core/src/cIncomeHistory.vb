@@ -479,10 +479,10 @@ Public Class cIncomeHistory
 
 				'Iterate through the hash adding them to the SQL
 				While oUpdateEnum.MoveNext
-					If IsNumeric(oUpdateEnum.Value) Then
+					If oUpdateEnum.Key <> "Notes" AndAlso IsNumeric(oUpdateEnum.Value) Then
 						'Numbers
-						sSQL = sSQL & oUpdateEnum.Key & " = " & oUpdateEnum.Value & ", "
-					ElseIf IsDate(oUpdateEnum.Value) Then
+						sSQL = sSQL & oUpdateEnum.Key & " = " & Convert.ToString(oUpdateEnum.Value, System.Globalization.CultureInfo.InvariantCulture) & ", "
+					ElseIf oUpdateEnum.Key <> "Notes" AndAlso IsDate(oUpdateEnum.Value) Then
 						'Dates
 						If oUpdateEnum.Value = Nothing OrElse oUpdateEnum.Value = Date.MinValue Then
 							' An unset date (Nothing, which equals Date.MinValue) is stored as
@@ -510,10 +510,12 @@ Public Class cIncomeHistory
 				' Execute The Query
 				m_oDataClient.ExecuteNonQuery(sSQL)
 
-				' After a save the current values become the new baseline for the next concurrency
+				' After a save the row as stored becomes the new baseline for the next concurrency
 				' check.
 				m_UpdateHash.Clear()
-				m_OriginalHashCode = Me.ToString.GetHashCode
+				Dim oStored As New cIncomeHistory(m_oDataClient, m_bIsReplica)
+				oStored.Load(m_iHID)
+				m_OriginalHashCode = oStored.GetHashCode
 				m_bIsNew = False
 				bRetVal = True
 
@@ -565,7 +567,7 @@ Public Class cIncomeHistory
 			sSQL = sSQL & ") VALUES (" _
 				& IIf(Not m_iPersonID = 0, m_iPersonID, "Null") & ", " _
 				& IIf(Not m_iIncomeID = 0, m_iIncomeID, "Null") & ", " _
-				& IIf(Not m_dAmount = Decimal.Zero, m_dAmount, "Null") & ", " _
+				& IIf(Not m_dAmount = Decimal.Zero, m_dAmount.ToString(System.Globalization.CultureInfo.InvariantCulture), "Null") & ", " _
 				& IIf(Not m_dStartDate = CType(Nothing, Date), m_oDataClient.FormatDate(m_dStartDate), "Null") & ", " _
 				& IIf(Not m_dEndDate = CType(Nothing, Date), m_oDataClient.FormatDate(m_dEndDate), "Null") & ", " _
 				& IIf(Not m_sNotes = Nothing, CDataClientBase.Quote(m_sNotes), "Null") & ", " _
@@ -591,7 +593,9 @@ Public Class cIncomeHistory
 
 			m_bIsNew = False
 			Me.m_UpdateHash.Clear()
-			m_OriginalHashCode = Me.ToString.GetHashCode
+			Dim oStored As New cIncomeHistory(m_oDataClient, m_bIsReplica)
+			oStored.Load(m_iHID)
+			m_OriginalHashCode = oStored.GetHashCode
 			bRetVal = True
 
 		Catch ex As Exception

@@ -625,11 +625,11 @@ Public Class cInsuranceHistory
 
                 ' Numeric values don't need any special formatting;
                 ' so we'll just put the original value in
-                If IsNumeric(myenumerator.Value) = True Then
+                If IsNumeric(myenumerator.Value) = True AndAlso Not TypeOf myenumerator.Value Is String Then
 
                     sSQL &= myenumerator.Key & " = " & myenumerator.Value & ", "
 
-                ElseIf IsDate(myenumerator.Value) = True Then
+                ElseIf TypeOf myenumerator.Value Is Date Then
 
                     ' An unset Date holds Date.MinValue, the same value as Nothing, and is
                     ' stored as NULL.
@@ -665,7 +665,10 @@ Public Class cInsuranceHistory
             ' retried.
             m_UpdateHash.Clear()
 
-            ' A following Update now checks the database against the values just written.
+            ' A following Update now checks the database against the values just written, with
+            ' the phones in the digits-only form that Load gives them.
+            m_sProviderPhone = StringFormatting.MakeNumeric(m_sProviderPhone)
+            m_sDoctorPhone = StringFormatting.MakeNumeric(m_sDoctorPhone)
             m_OriginalHashCode = Me.ToString.GetHashCode()
 
             bReturn = True
@@ -781,7 +784,9 @@ Public Class cInsuranceHistory
             m_UpdateHash.Clear()
 
             ' The baseline now includes the new HID, so a later Update checks against this
-            ' inserted row.
+            ' inserted row, with the phones in the digits-only form that Load gives them.
+            m_sProviderPhone = StringFormatting.MakeNumeric(m_sProviderPhone)
+            m_sDoctorPhone = StringFormatting.MakeNumeric(m_sDoctorPhone)
             m_OriginalHashCode = Me.ToString.GetHashCode()
 
             bReturn = True

@@ -398,12 +398,12 @@ Public Class cInventory
         While oEnum.MoveNext
           ' Numeric values are written unquoted. The Value column is written bracketed in the
           ' next branch.
-          If IsNumeric(oEnum.Value) AndAlso oEnum.Key <> "Value" Then
+          If IsNumeric(oEnum.Value) AndAlso Not TypeOf oEnum.Value Is String AndAlso oEnum.Key <> "Value" Then
             sSQL &= oEnum.Key & " = " & oEnum.Value & ", "
 
           ElseIf IsNumeric(oEnum.Value) AndAlso oEnum.Key = "Value" Then
-            sSQL &= "[VALUE] = " & oEnum.Value & ", "
-          ElseIf IsDate(oEnum.Value) Then
+            sSQL &= "[VALUE] = " & Convert.ToString(oEnum.Value, System.Globalization.CultureInfo.InvariantCulture) & ", "
+          ElseIf IsDate(oEnum.Value) AndAlso Not TypeOf oEnum.Value Is String Then
             ' A default or minimum date is written as null rather than as a date.
             If oEnum.Value = Nothing OrElse oEnum.Value = DateTime.MinValue Then
               sSQL &= oEnum.Key & " = null, "
@@ -425,8 +425,10 @@ Public Class cInventory
         sSQL &= " WHERE InventoryNumber=" & m_iInventoryNumber
         m_oDataClient.ExecuteNonQuery(sSQL)
         m_UpdateHash.Clear()
-        ' Taken again so the next Update checks against the state just written.
-        m_OriginalHashCode = Me.ToString.GetHashCode
+        ' Taken again from a fresh read so the next Update checks against the state as stored.
+        oCurrent = New cInventory(m_oDataClient)
+        oCurrent.Load(m_iInventoryNumber)
+        m_OriginalHashCode = oCurrent.GetHashCode
         m_bIsNew = False
 
         bOK = True
@@ -467,6 +469,7 @@ Public Class cInventory
     Dim sSQL As String
     Dim bOK As Boolean = False
     Dim oInventoryNumber As Object
+    Dim oCurrent As cInventory
 
     Try
 
@@ -486,7 +489,7 @@ Public Class cInventory
       sSQL &= IIf(m_iQuantity, m_iQuantity, "Null") & ", "
       ' A Value of 0 is stored as Null. The same goes for an empty InventoryID or Description,
       ' and a Date left at its default.
-      sSQL &= IIf(Not m_dValue = Nothing, m_dValue, "Null") & ", "
+      sSQL &= IIf(Not m_dValue = Nothing, m_dValue.ToString(System.Globalization.CultureInfo.InvariantCulture), "Null") & ", "
       sSQL &= IIf(m_iSiteID, m_iSiteID, "Null") & ", "
       sSQL &= IIf(m_iGrantID, m_iGrantID, "Null") & ", "
       sSQL &= IIf(Not m_dDate = Nothing, m_oDataClient.FormatDate(m_dDate, False), "Null") & ", "
@@ -504,7 +507,9 @@ Public Class cInventory
       m_bIsNew = False
       m_UpdateHash.Clear()
 
-      m_OriginalHashCode = Me.ToString.GetHashCode
+      oCurrent = New cInventory(m_oDataClient)
+      oCurrent.Load(m_iInventoryNumber)
+      m_OriginalHashCode = oCurrent.GetHashCode
 
       bOK = True
 

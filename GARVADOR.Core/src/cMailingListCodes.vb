@@ -377,12 +377,10 @@ Public Class cMailingListCodes
                 m_iMailingListID.ToString & ", " & _
                 IIf(m_sMailingListName <> Nothing, CDataClientBase.Quote(m_sMailingListName), "Null") & ", " & _
                 IIf(m_sMailingListDescription <> Nothing, CDataClientBase.Quote(m_sMailingListDescription), "Null") & ", " & _
-                IIf(m_bActive <> Nothing, Me.m_bActive, 1) & ")"
+                Me.m_bActive.ToString & ")"
 
             If Me.m_oDataClient.ExecuteNonQuery(sSQL) = 1 Then
                 Me.m_bIsNew = False
-                ' The object takes the Active the insert stored, so the baseline below matches the row.
-                If Not Me.Active Then Me.Active = True
                 Me.m_UpdateHash.Clear()
                 Me.m_OriginalHashCode = Me.ToString.GetHashCode
                 bResult = True
@@ -423,9 +421,9 @@ Public Class cMailingListCodes
     ''' ----------------------------------------------------------------------
     Private Function GetNewID() As Integer
         Dim oResult As Object = m_oDataClient.ExecuteScalar("select Max(MailingListID) from [Mailing List Codes]")
-        If IsDBNull(oResult) Then oResult = 1
-        ' For example, a maximum of 41 gives 42. An empty table returns DBNull, which becomes 1
-        ' and then 2. Objects created before either is added get the same ID.
+        If IsDBNull(oResult) Then oResult = 0
+        ' For example, a maximum of 41 gives 42. An empty table returns DBNull, which becomes 0
+        ' and then 1. Objects created before either is added get the same ID.
         Return Convert.ToInt32(oResult) + 1
     End Function
 

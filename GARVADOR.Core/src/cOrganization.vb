@@ -829,7 +829,7 @@ Public Class cOrganization
                     ' string becomes null (OrgName "" gives "OrgName = null").
                     If IsNumeric(de.Value) AndAlso Not TypeOf de.Value Is String Then
                         sUpdate &= de.Key & " = " & de.Value & ", "
-                    ElseIf IsDate(de.Value) Then
+                    ElseIf IsDate(de.Value) AndAlso Not TypeOf de.Value Is String Then
                         ' A date equal to Date.MinValue or Nothing is written as null, not as
                         ' that date.
                         If de.Value = Nothing OrElse de.Value = Date.MinValue Then
@@ -854,7 +854,11 @@ Public Class cOrganization
                 ' Clear the updateHash - this gets called in case we had an existing record loaded and want to create a new one.
                 m_UpdateHash.Clear()
 
-                ' Rebuild the OriginalHashCode
+                ' Rebuild the OriginalHashCode, with the phones in the digits-only form that Load gives them
+                m_sPhone = StringFormatting.MakeNumeric(m_sPhone)
+                m_sExtension = StringFormatting.MakeNumeric(m_sExtension)
+                m_sFax = StringFormatting.MakeNumeric(m_sFax)
+                m_sTTY = StringFormatting.MakeNumeric(m_sTTY)
                 m_OriginalHashCode = Me.ToString.GetHashCode()
 
                 ' Record is no longer new.
@@ -1121,6 +1125,8 @@ Public Class cOrganization
             m_oDataClient.ExecuteNonQuery(sSQL)
             sSQL = "DELETE FROM [People-Referrals-Orgs Junction] WHERE OrganizationID = " & Me.OrganizationID.ToString
             m_oDataClient.ExecuteNonQuery(sSQL)
+            sSQL = "DELETE FROM [Organization-Mailing Junction] WHERE OrganizationID = " & Me.OrganizationID.ToString
+            m_oDataClient.ExecuteNonQuery(sSQL)
             sSQL = "DELETE FROM [Organizations] WHERE OrganizationID = " & Me.OrganizationID.ToString
             m_oDataClient.ExecuteNonQuery(sSQL)
 
@@ -1196,7 +1202,11 @@ Public Class cOrganization
             ' Clear the updateHash - this gets called in case we had an existing record loaded and want to create a new one.
             m_UpdateHash.Clear()
 
-            ' Rebuild the OriginalHashCode
+            ' Rebuild the OriginalHashCode, with the phones in the digits-only form that Load gives them
+            m_sPhone = StringFormatting.MakeNumeric(m_sPhone)
+            m_sExtension = StringFormatting.MakeNumeric(m_sExtension)
+            m_sFax = StringFormatting.MakeNumeric(m_sFax)
+            m_sTTY = StringFormatting.MakeNumeric(m_sTTY)
             m_OriginalHashCode = Me.ToString.GetHashCode()
 
             ' Update keywords after the record is created.

@@ -171,11 +171,11 @@ Partial Public Class cPerson
 			Dim enu As IDictionaryEnumerator = Me.m_UpdateHash.GetEnumerator
 			sSQL = "UPDATE [People] SET "
 			While enu.MoveNext
-				' The numeric test runs first, so a text value that parses as a number, such as a
-				' zip code, is written without quotes.
-				If IsNumeric(enu.Value) Then
+				' Text is never taken for a number or a date, so a zip code that parses as a
+				' number is written quoted.
+				If IsNumeric(enu.Value) AndAlso Not TypeOf enu.Value Is String Then
 					sSQL = sSQL & enu.Key & "=" & enu.Value & ", "
-				ElseIf IsDate(enu.Value) Then
+				ElseIf IsDate(enu.Value) AndAlso Not TypeOf enu.Value Is String Then
 					' An unset date (Nothing or DateTime.MinValue) is stored as NULL, not as a
 					' date.
 					If (enu.Value = Nothing) OrElse (enu.Value = DateTime.MinValue) Then
@@ -205,7 +205,14 @@ Partial Public Class cPerson
 			' sync throws, the People row stays saved and a retry will not resend these fields.
 			m_UpdateHash.Clear()
 			' From now on the baseline is the state just written, so the next Update compares
-			' against it.
+			' against it, with the phones and SSN in the digits-only form that Load gives them.
+			m_sWorkPhone = StringFormatting.MakeNumeric(m_sWorkPhone)
+			m_sExtension = StringFormatting.MakeNumeric(m_sExtension)
+			m_sTTY = StringFormatting.MakeNumeric(m_sTTY)
+			m_sFax = StringFormatting.MakeNumeric(m_sFax)
+			m_sCellPhone = StringFormatting.MakeNumeric(m_sCellPhone)
+			m_sHomePhone = StringFormatting.MakeNumeric(m_sHomePhone)
+			m_sSSN = StringFormatting.MakeNumeric(m_sSSN)
 			m_OriginalHashCode = ToString.GetHashCode
 
 			' Each sync commits in its own transaction, apart from the People update above.

@@ -295,9 +295,8 @@ Public Class cService
         m_bIsNew = True
         'Get next key
         m_iServiceID = GetNewID()
-        ' A new instance already holds a candidate key, and UniqueIdentifier reports it before any
-        ' insert.
-        m_iServiceIDOriginal = m_iServiceID
+        ' The candidate key is stored only by Add, so a new instance has no stored key to reload.
+        m_iServiceIDOriginal = 0
     End Sub
 
 #End Region
@@ -457,10 +456,10 @@ Public Class cService
 
                     ' Integer fields, Active included, go in unquoted. For example, PriorityAreaID
                     ' 7 becomes "PriorityAreaID = 7".
-                    If IsNumeric(myEnumerator.Value) Then
+                    If IsNumeric(myEnumerator.Value) AndAlso Not TypeOf myEnumerator.Value Is String Then
                         sSQL &= CStr(myEnumerator.Key & " = " & myEnumerator.Value & FIELDS_APPEND)
 
-                    ElseIf IsDate(myEnumerator.Value) Then
+                    ElseIf IsDate(myEnumerator.Value) AndAlso Not TypeOf myEnumerator.Value Is String Then
                         If myEnumerator.Value = Nothing OrElse myEnumerator.Value = Date.MinValue Then
                             sSQL &= CStr(myEnumerator.Key & " = null" & FIELDS_APPEND)
                         Else
@@ -482,16 +481,16 @@ Public Class cService
                 sSQL += " WHERE ServiceID = " & m_iServiceIDOriginal
 
                 ' The original ID moves to the new key only when exactly one row changed. When no
-                ' row matched, the changes are still cleared below and True is returned.
+                ' row matched, the changes are kept and False is returned.
                 If m_oDataClient.ExecuteNonQuery(sSQL) = 1 Then
                     m_iServiceIDOriginal = m_iServiceID
+
+                    m_UpdateHash.Clear()
+                    m_OriginalHashCode = ToString.GetHashCode
+                    m_bIsNew = False
+
+                    Update = True
                 End If
-
-                m_UpdateHash.Clear()
-                m_OriginalHashCode = ToString.GetHashCode
-                m_bIsNew = False
-
-                Update = True
 
             Catch ex As Exception
                 Throw ex
@@ -543,9 +542,7 @@ Public Class cService
             ' In VB an empty string equals Nothing, so "" is inserted as Null.
             sSQL &= CStr(IIf(m_sService <> Nothing, CDataClientBase.Quote(m_sService), "Null")) & ", "
             sSQL &= CStr(IIf(m_sDescription <> Nothing, CDataClientBase.Quote(m_sDescription), "Null")) & ", "
-            ' A zero flag is inserted as 1. A new record with Active False is therefore stored
-            ' active, and -1 is stored as -1.
-            sSQL &= CStr(IIf(m_bActive <> 0, m_bActive, 1)) & ", "
+            sSQL &= CStr(m_bActive) & ", "
             sSQL &= CStr(IIf(m_iPriorityAreaID <> 0, m_iPriorityAreaID, "Null")) & ", "
             sSQL = sSQL.Remove(sSQL.Length - 2, 2) & ")"
 
@@ -555,8 +552,6 @@ Public Class cService
                 m_iServiceIDOriginal = m_iServiceID
             End If
             m_bIsNew = False
-            ' The object takes the Active the insert stored, so the baseline below matches the row.
-            If Not Active Then Active = True
             m_UpdateHash.Clear()
             m_OriginalHashCode = ToString.GetHashCode
             Add = True
@@ -578,9 +573,9 @@ Public Class cService
     Private Function GetNewID() As Integer
 
         Dim lResult = m_oDataClient.ExecuteScalar("select Max(ServiceID) from Services")
-        ' An empty table yields 1 + 1 = 2. When the maximum is 41, the result is 42. The ID is not
+        ' An empty table yields 0 + 1 = 1. When the maximum is 41, the result is 42. The ID is not
         ' reserved until a row is inserted.
-        If IsDBNull(lResult) Then lResult = 1
+        If IsDBNull(lResult) Then lResult = 0
         Return Convert.ToInt32(lResult) + 1
 
     End Function

@@ -295,11 +295,11 @@ Partial Public Class FloridaVRMonthly
                                     "LEFT JOIN [Florida Hours Allocation] ON [Database Users].UserID = [Florida Hours Allocation].UserID) ON People.PersonID = " & _
                                     "[Consumer History].PersonID"
                     ' In grant mode, a person is counted only when they have an intake for this
-                    ' grant that was either open (started before stop, no end date) or ended
-                    ' within the month.
+                    ' grant that was either open (started before stop, no end date) or
+                    ' overlapped the month.
                     sGrant = String.Format("([Intake History].GrantId={0:#0} And " & _
                             "(([Intake History].StartDate < {2} And [Intake History].EndDate is Null) OR " & _
-                            "([Intake History].EndDate >= {1} And [Intake History].EndDate < {2}))) AND ", _
+                            "([Intake History].EndDate >= {1} And [Intake History].StartDate < {2}))) AND ", _
                             Me.m_iGrantID, Me.m_oApp.DataClient.FormatDate(Me.StartDate, False), Me.m_oApp.DataClient.FormatDate(Me.StopDate, False))
                 End If
                 sCounty = ""
@@ -333,12 +333,12 @@ Partial Public Class FloridaVRMonthly
                                     "LEFT JOIN [Florida Hours Allocation] ON [Database Users].UserID = [Florida Hours Allocation].UserID) ON People.PersonID = " & _
                                     "[People-Services-Referrals Junction].PersonID"
                 End If
-                ' UNION rather than UNION ALL drops rows that match exactly across both halves. A
-                ' staff member with the same summed hours and the same shares in history and in
-                ' referrals is therefore counted once. Referrals are kept when they overlap the
+                ' UNION ALL keeps rows that match exactly across both halves. A staff member
+                ' with the same summed hours and the same shares in history and in referrals is
+                ' therefore counted in both. Referrals are kept when they overlap the
                 ' month (end on or after start, requested before stop); a null EndDate fails the
                 ' comparison, so those referrals never match.
-                sWhat &= " UNION " & String.Format("SELECT Sum({7}) AS SumHours, [Database Users].UserID, [Florida Hours Allocation].SSA, " & _
+                sWhat &= " UNION ALL " & String.Format("SELECT Sum({7}) AS SumHours, [Database Users].UserID, [Florida Hours Allocation].SSA, " & _
                         "[Florida Hours Allocation].PartB, [Florida Hours Allocation].GenRev, [Florida Hours Allocation].Other {6} " & _
                         "WHERE ({3}{4}{5}Services.ISServiceCode = {0:#0} AND [People-Services-Referrals Junction].EndDate >= {1} AND [People-Services-Referrals Junction].RequestDate < {2}) " & _
                         "GROUP BY [Database Users].UserID, [Florida Hours Allocation].SSA, [Florida Hours Allocation].PartB, " & _

@@ -157,7 +157,7 @@ Partial Public Class cNYACCESExport
 
 
                                 'PEOPLE SERVED : Consumers with a disability
-                                If IsDBNull(p.DisabilityID) = False AndAlso p.DisabilityID > Integer.MinValue Then
+                                If IsDBNull(p.DisabilityID) = False AndAlso p.DisabilityID > Integer.MinValue AndAlso p.BecameConsumerDuringPeriod(m_dThisStopDate, Date.MaxValue) = False Then
                                     If ReportingFunctions.NYReceivedIRService(m_oApp.DataClient, p.PersonID, m_dThisStartDate, m_dThisStopDate) = True Then
                                         rPeopleServed("PeopleServed_WDisabilities") += 1
                                         rPeopleServed("PeopleServed_WDisabilitiesIRTot") += 1
@@ -543,15 +543,15 @@ Partial Public Class cNYACCESExport
                     ' A negative age from the helper also counts as unknown.
                     If AgeThisStopDate < 0 Then
                         rDemo("Age_Unknown") += 1
-                    ElseIf AgeThisStopDate < 5 Then
+                    ElseIf AgeThisStopDate < 6 Then
                         rDemo("Age_Under6") += 1
-                    ElseIf AgeThisStopDate < 20 Then
+                    ElseIf AgeThisStopDate < 18 Then
                         rDemo("Age_6to17") += 1
-                    ElseIf AgeThisStopDate < 25 Then
+                    ElseIf AgeThisStopDate < 23 Then
                         rDemo("Age_18to22") += 1
-                    ElseIf AgeThisStopDate < 60 Then
+                    ElseIf AgeThisStopDate < 55 Then
                         rDemo("Age_23to54") += 1
-                    ElseIf AgeThisStopDate >= 60 Then
+                    ElseIf AgeThisStopDate >= 55 Then
                         rDemo("Age_55andUp") += 1
                     End If
                 Else

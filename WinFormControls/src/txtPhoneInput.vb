@@ -81,14 +81,16 @@ Public Class txtPhoneInput
         End Get
         Set(ByVal NewVal As String)
             m_sToolTipText = NewVal
-            ' An empty or Nothing value creates no ToolTip and leaves any existing one showing its
-            ' earlier text. The ToolTip is created once and reused.
+            ' An empty or Nothing value creates no ToolTip and clears any existing one. The ToolTip
+            ' is created once and reused.
             If (NewVal <> Nothing AndAlso NewVal.Length > 0) Then
                 If (m_ToolTip Is Nothing) Then
                     m_ToolTip = New ToolTip
                     m_ToolTip.ShowAlways = True
                 End If
                 m_ToolTip.SetToolTip(Me, m_sToolTipText)
+            ElseIf (m_ToolTip IsNot Nothing) Then
+                m_ToolTip.SetToolTip(Me, String.Empty)
             End If
         End Set
     End Property
@@ -286,9 +288,9 @@ Public Class txtPhoneInput
     End Sub
 
     Private Sub txtPhoneInput_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.TextChanged
-        ' Text.Length > 0 stops an empty box, which also counts as valid, from moving focus. The
-        ' box must have a Parent.
-        If SendTabAfterValid AndAlso Text.Length > 0 AndAlso IsValid Then
+        ' Text.Length > 0 stops an empty box, which also counts as valid, from moving focus. Focus
+        ' moves only while the box itself has focus and has a Parent.
+        If SendTabAfterValid AndAlso Text.Length > 0 AndAlso IsValid AndAlso Focused AndAlso Me.Parent IsNot Nothing Then
             ' The arguments are forward, tab stops only, nested controls, and wrap around.
             Me.Parent.SelectNextControl(Me, True, True, True, True)
         End If
