@@ -77,7 +77,7 @@ namespace fenvibex.DEncrypt.Core
                 // TimeSpan.MaxValue as "unknown".
                 try
                 {
-                    elapsed = speed == 0 ? TimeSpan.MaxValue : TimeSpan.FromSeconds(((double)_transferFileLength - (double)sofar) / speed);
+                    elapsed = speed == 0 ? TimeSpan.MaxValue : TimeSpan.FromSeconds(((double)_transferFileLength - sofar) / speed);
                 }
                 catch (OverflowException)
                 {
