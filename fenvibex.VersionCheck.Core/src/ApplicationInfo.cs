@@ -78,9 +78,9 @@ namespace fenvibex.VersionCheck.Core
 
             // A platform with no current version yields null and is left out, so the list can be
             // empty and holds at most one entry per platform.
-            foreach (Platform osType in Enum.GetValues(typeof(Platform)))
+            foreach (Platform platform in Enum.GetValues(typeof(Platform)))
             {
-                VersionInfo vi = VersionInfo.GetCurrentVersion(m_DataClient, this.AppGuid, this.Name, osType);
+                VersionInfo vi = VersionInfo.GetCurrentVersion(m_DataClient, this.AppGuid, this.Name, platform);
                 if (vi != null)
                 {
                     vList.Add(vi);
