@@ -768,15 +768,15 @@ Public Class cApp
             Dim oTemp As Object
 
             If defaultForIandROnly Then
-                sSql = "SELECT TOP 1 Services.ServiceID FROM Services WHERE (((Services.ISServiceCode) = " & 8 & ") AND ((Services.StateServiceCode)<>1) AND Service like '%info%') ORDER BY Services.ServiceID ASC"
+                sSql = "SELECT TOP 1 Services.ServiceID FROM Services WHERE (((Services.ISServiceCode) = " & GARVADOR.Core.Constants.ISServiceCodes.IandR & ") AND ((Services.StateServiceCode)<>1) AND Service like '%info%') ORDER BY Services.ServiceID ASC"
             Else
-                sSql = "SELECT TOP 1 Services.ServiceID FROM Services WHERE (((Services.ISServiceCode) = " & 8 & ") AND ((Services.StateServiceCode)<>1)) ORDER BY Services.ServiceID ASC"
+                sSql = "SELECT TOP 1 Services.ServiceID FROM Services WHERE (((Services.ISServiceCode) = " & GARVADOR.Core.Constants.ISServiceCodes.IandR & ") AND ((Services.StateServiceCode)<>1)) ORDER BY Services.ServiceID ASC"
             End If
 
             oTemp = m_oDataclient.ExecuteScalar(sSql)
 
             If IsDBNull(oTemp) OrElse oTemp = Nothing Then
-                sSql = "SELECT TOP 1 Services.ServiceID FROM Services WHERE (((Services.ISServiceCode) = " & 8 & ")) ORDER BY Services.ServiceID ASC"
+                sSql = "SELECT TOP 1 Services.ServiceID FROM Services WHERE (((Services.ISServiceCode) = " & GARVADOR.Core.Constants.ISServiceCodes.IandR & ")) ORDER BY Services.ServiceID ASC"
 
                 m_iIandRServiceID = m_oDataclient.ExecuteScalar(sSql)
             Else

@@ -302,7 +302,7 @@ Partial Public Class frmIRDetail
 
         ' contact type dropdown always filled new person shouldn't have Unknown contact type.
         If m_iPersonID = -1 Then
-            m_oPerson.ContactID = 10
+            m_oPerson.ContactID = ContactTypes.IandR
         End If
 
         newBinding = acContactType.DataBindings.Add("SelectedValue", m_oPerson, "ContactID")
