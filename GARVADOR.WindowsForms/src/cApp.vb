@@ -967,7 +967,6 @@ Public Class cApp
             For Each tempCtrl As Object In ctrl
                 If tempCtrl IsNot Nothing AndAlso TypeOf tempCtrl Is Windows.Forms.Control Then
                     Dim tSpellCheckedText As String
-                    Dim c As Windows.Forms.Control = DirectCast(tempCtrl, Windows.Forms.Control)
 
                     tSpellCheckedText = Me.SpellCheck(tempCtrl.Text)
 
