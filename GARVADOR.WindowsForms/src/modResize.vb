@@ -218,7 +218,7 @@ Public Module modResize
         Dim newFont As System.Drawing.Font = Nothing
         Dim newSize As Single
         If oldFont IsNot Nothing AndAlso factor <> 0 Then
-            newSize = CSng(oldFont.SizeInPoints * factor)
+            newSize = oldFont.SizeInPoints * factor
             If newSize >= 6 Then
                 ' With weight modification, sizes under 9 pt become Regular and larger ones Bold,
                 ' replacing any italic or underline. For example, 10 pt × 1.2 = 12 pt gives Bold.

@@ -511,7 +511,7 @@ Partial Public Class frmIRDetail
                     If MessageBox.Show(Me, "A person with this first and last name already exists in the database. PersonID: " & id & System.Environment.NewLine & System.Environment.NewLine & "Do you want to store this record anyway?" & System.Environment.NewLine & System.Environment.NewLine & "(If you select NO the record for the existing person will load)", "Warning: Possible Duplicate Entry", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = DialogResult.No Then
                         ' m_iLogID is left unchanged, so the request stays new and is attached to
                         ' the person who is loaded.
-                        m_iPersonID = Integer.Parse(id)
+                        m_iPersonID = id
                         BindForm()
                     End If
                 End If
