@@ -21,7 +21,7 @@ Public Class cApp
     Private m_sSQLUser As String = Nothing
     Private m_sSQLPassword As String = Nothing
     Private m_sAccessPath As String = Nothing
-    Private m_sServerType As DatabaseType = Nothing
+    Private m_ServerType As DatabaseType = Nothing
     Private m_bSQLWindowsAuth As Boolean = False
     Private m_sInstallationDirectory As String = Nothing
     Private m_sFtpUsername As String = Nothing
@@ -101,10 +101,10 @@ Public Class cApp
 
     Public Property ServerType() As DatabaseType Implements IApplication.ServerType
         Get
-            Return m_sServerType
+            Return m_ServerType
         End Get
         Set(ByVal Value As DatabaseType)
-            m_sServerType = Value
+            m_ServerType = Value
         End Set
     End Property
 

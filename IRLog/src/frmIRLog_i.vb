@@ -528,15 +528,15 @@ GarvadorApp.DataClient.IsNullCheck("[HomePhone]", Chr(34) & Chr(34)) & ")) AS Se
             Dim dt As DataTable = Me.dgSummary.DataSource
             If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
                 Dim saveFilename As String = String.Empty
-                Using result As New SaveFileDialog
-                    result.CheckPathExists = True
-                    result.FileName = "IRLogSummary.xls"
-                    result.OverwritePrompt = True
-                    result.SupportMultiDottedExtensions = True
-                    result.Title = "Select location to save exported Excel file:"
+                Using saveDialog As New SaveFileDialog
+                    saveDialog.CheckPathExists = True
+                    saveDialog.FileName = "IRLogSummary.xls"
+                    saveDialog.OverwritePrompt = True
+                    saveDialog.SupportMultiDottedExtensions = True
+                    saveDialog.Title = "Select location to save exported Excel file:"
 
-                    If result.ShowDialog(Me) = DialogResult.OK Then
-                        saveFilename = result.FileName
+                    If saveDialog.ShowDialog(Me) = DialogResult.OK Then
+                        saveFilename = saveDialog.FileName
                     Else
                         saveFilename = String.Empty
                     End If
