@@ -21,7 +21,7 @@ Public Class cApp
     Private m_sSQLUser As String = Nothing
     Private m_sSQLPassword As String = Nothing
     Private m_sAccessPath As String = Nothing
-    Private m_sServerType As DatabaseType = Nothing
+    Private m_ServerType As DatabaseType = Nothing
     Private m_bSQLWindowsAuth As Boolean = False
     Private m_sInstallationDirectory As String = Nothing
     Private m_sFtpUsername As String = Nothing
@@ -101,10 +101,10 @@ Public Class cApp
 
     Public Property ServerType() As DatabaseType Implements IApplication.ServerType
         Get
-            Return m_sServerType
+            Return m_ServerType
         End Get
         Set(ByVal Value As DatabaseType)
-            m_sServerType = Value
+            m_ServerType = Value
         End Set
     End Property
 
@@ -768,15 +768,15 @@ Public Class cApp
             Dim oTemp As Object
 
             If defaultForIandROnly Then
-                sSql = "SELECT TOP 1 Services.ServiceID FROM Services WHERE (((Services.ISServiceCode) = " & 8 & ") AND ((Services.StateServiceCode)<>1) AND Service like '%info%') ORDER BY Services.ServiceID ASC"
+                sSql = "SELECT TOP 1 Services.ServiceID FROM Services WHERE (((Services.ISServiceCode) = " & GARVADOR.Core.Constants.ISServiceCodes.IandR & ") AND ((Services.StateServiceCode)<>1) AND Service like '%info%') ORDER BY Services.ServiceID ASC"
             Else
-                sSql = "SELECT TOP 1 Services.ServiceID FROM Services WHERE (((Services.ISServiceCode) = " & 8 & ") AND ((Services.StateServiceCode)<>1)) ORDER BY Services.ServiceID ASC"
+                sSql = "SELECT TOP 1 Services.ServiceID FROM Services WHERE (((Services.ISServiceCode) = " & GARVADOR.Core.Constants.ISServiceCodes.IandR & ") AND ((Services.StateServiceCode)<>1)) ORDER BY Services.ServiceID ASC"
             End If
 
             oTemp = m_oDataclient.ExecuteScalar(sSql)
 
             If IsDBNull(oTemp) OrElse oTemp = Nothing Then
-                sSql = "SELECT TOP 1 Services.ServiceID FROM Services WHERE (((Services.ISServiceCode) = " & 8 & ")) ORDER BY Services.ServiceID ASC"
+                sSql = "SELECT TOP 1 Services.ServiceID FROM Services WHERE (((Services.ISServiceCode) = " & GARVADOR.Core.Constants.ISServiceCodes.IandR & ")) ORDER BY Services.ServiceID ASC"
 
                 m_iIandRServiceID = m_oDataclient.ExecuteScalar(sSql)
             Else
@@ -967,7 +967,6 @@ Public Class cApp
             For Each tempCtrl As Object In ctrl
                 If tempCtrl IsNot Nothing AndAlso TypeOf tempCtrl Is Windows.Forms.Control Then
                     Dim tSpellCheckedText As String
-                    Dim c As Windows.Forms.Control = DirectCast(tempCtrl, Windows.Forms.Control)
 
                     tSpellCheckedText = Me.SpellCheck(tempCtrl.Text)
 
