@@ -542,7 +542,7 @@ Public Class cService
             ' In VB an empty string equals Nothing, so "" is inserted as Null.
             sSQL &= CStr(IIf(m_sService <> Nothing, CDataClientBase.Quote(m_sService), "Null")) & ", "
             sSQL &= CStr(IIf(m_sDescription <> Nothing, CDataClientBase.Quote(m_sDescription), "Null")) & ", "
-            sSQL &= CStr(m_bActive) & ", "
+            sSQL &= m_bActive & ", "
             sSQL &= CStr(IIf(m_iPriorityAreaID <> 0, m_iPriorityAreaID, "Null")) & ", "
             sSQL = sSQL.Remove(sSQL.Length - 2, 2) & ")"
 
