@@ -34,11 +34,11 @@ Partial Public Class cVESIDReport
                    oDataReader = m_oApp.DataClient.ExecuteReader(sSQL)
 
                    Dim iState_Code As Object
-                   Dim iAddright As Integer = 0
-                   ' Each flag is a group, not a single disability. bTBIadded guards every
-                   ' Cognitive_ column, not just Cognitive_TBI. A person adds at most one count
-                   ' to each of the Physical, Cognitive, Mental and Sensory groups.
-                   Dim bTBIadded As Boolean = False
+                   Dim iGroupsAdded As Integer = 0
+                   ' Each flag is a group, not a single disability. bCognitiveAdded guards every
+                   ' Cognitive_ column. A person adds at most one count to each of the Physical,
+                   ' Cognitive, Mental and Sensory groups.
+                   Dim bCognitiveAdded As Boolean = False
                    Dim bPhysicalAdded As Boolean = False
                    Dim bMentalAdded As Boolean = False
                    Dim bSensoryAdded As Boolean = False
@@ -60,182 +60,182 @@ Partial Public Class cVESIDReport
                                Case 1
                                    If bPhysicalAdded = False Then
                                        oRow("Physical_Amputation") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bPhysicalAdded = True
                                    End If
                                Case 2
-                                   If bTBIadded = False Then
+                                   If bCognitiveAdded = False Then
                                        oRow("Cognitive_Autism") += 1
-                                       iAddright += 1
-                                       bTBIadded = True
+                                       iGroupsAdded += 1
+                                       bCognitiveAdded = True
                                    End If
                                Case 3
                                    If bPhysicalAdded = False Then
                                        oRow("Physical_BackInjury") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bPhysicalAdded = True
                                    End If
                                Case 4
                                    If bSensoryAdded = False Then
                                        oRow("Sensory_Blindness") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bSensoryAdded = True
                                    End If
                                Case 5
                                    If bPhysicalAdded = False Then
                                        oRow("Physical_CerebralPalsy") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bPhysicalAdded = True
                                    End If
                                Case 6
                                    If bSensoryAdded = False Then
                                        oRow("Sensory_Deafness") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bSensoryAdded = True
                                    End If
                                Case 7
                                    If bSensoryAdded = False Then
                                        oRow("Sensory_DeafBlind") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bSensoryAdded = True
                                    End If
                                Case 8
                                    If bMentalAdded = False Then
                                        oRow("Mental_EmotionalBehavioral") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bMentalAdded = True
                                    End If
                                Case 9
                                    If bPhysicalAdded = False Then
                                        oRow("Physical_Environmental") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bPhysicalAdded = True
                                    End If
                                Case 10
                                    If bPhysicalAdded = False Then
                                        oRow("Physical_Epilepsy") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bPhysicalAdded = True
                                    End If
                                Case 11
                                    If bSensoryAdded = False Then
                                        oRow("Sensory_HardofHearing") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bSensoryAdded = True
                                    End If
                                Case 12
                                    If bPhysicalAdded = False Then
                                        oRow("Physical_HIVAIDS") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bPhysicalAdded = True
                                    End If
                                Case 13
-                                   If bTBIadded = False Then
+                                   If bCognitiveAdded = False Then
                                        oRow("Cognitive_LearningDisability") += 1
-                                       iAddright += 1
-                                       bTBIadded = True
+                                       iGroupsAdded += 1
+                                       bCognitiveAdded = True
                                    End If
                                Case 14
                                    If bSensoryAdded = False Then
                                        oRow("Sensory_LowVision") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bSensoryAdded = True
                                    End If
                                Case 15
                                    If bMentalAdded = False Then
                                        oRow("Mental_MentalIllness") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bMentalAdded = True
                                    End If
                                Case 16
-                                   If bTBIadded = False Then
+                                   If bCognitiveAdded = False Then
                                        oRow("Cognitive_MentalRetardation") += 1
-                                       iAddright += 1
-                                       bTBIadded = True
+                                       iGroupsAdded += 1
+                                       bCognitiveAdded = True
                                    End If
                                Case 17
                                    If bPhysicalAdded = False Then
                                        oRow("Physical_SpinalCordInjury") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bPhysicalAdded = True
                                    End If
                                Case 18
                                    If bPhysicalAdded = False Then
                                        oRow("Physical_Neuromuscular") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bPhysicalAdded = True
                                    End If
                                Case 19
-                                   If bTBIadded = False Then
+                                   If bCognitiveAdded = False Then
                                        oRow("Cognitive_Other") += 1
-                                       iAddright += 1
-                                       bTBIadded = True
+                                       iGroupsAdded += 1
+                                       bCognitiveAdded = True
                                    End If
                                Case 20
                                    If bPhysicalAdded = False Then
                                        oRow("Physical_OtherBirthAnom") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bPhysicalAdded = True
                                    End If
                                Case 21
                                    If bMentalAdded = False Then
                                        oRow("Mental_Other") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bMentalAdded = True
                                    End If
                                Case 22
                                    If bPhysicalAdded = False Then
                                        oRow("Physical_Other") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bPhysicalAdded = True
                                    End If
                                Case 23
                                    If bSensoryAdded = False Then
                                        oRow("Sensory_Other") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bSensoryAdded = True
                                    End If
                                Case 24
                                    If bPhysicalAdded = False Then
                                        oRow("Physical_Orthopedic") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bPhysicalAdded = True
                                    End If
                                Case 25
                                    If bPhysicalAdded = False Then
                                        oRow("Physical_MuscularDystrophy") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bPhysicalAdded = True
                                    End If
                                Case 26
                                    If bPhysicalAdded = False Then
                                        oRow("Physical_SpinaBifida") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bPhysicalAdded = True
                                    End If
                                Case 27
                                    If bMentalAdded = False Then
                                        oRow("Mental_SubstanceAbuse") += 1
-                                       iAddright += 1
+                                       iGroupsAdded += 1
                                        bMentalAdded = True
                                    End If
                                Case 28
-                                   If bTBIadded = False Then
+                                   If bCognitiveAdded = False Then
                                        oRow("Cognitive_TBI") += 1
-                                       iAddright += 1
-                                       bTBIadded = True
+                                       iGroupsAdded += 1
+                                       bCognitiveAdded = True
                                    End If
                            End Select
 
                        End If
                    Loop
 
-                   ' iAddright counts groups hit, from 0 to 4, not disabilities listed. For codes
+                   ' iGroupsAdded counts groups hit, from 0 to 4, not disabilities listed. For codes
                    ' 1, 3 and 4 in that order, Physical_Amputation and Sensory_Blindness each get
-                   ' 1. Code 3 is skipped because Physical is already counted, iAddright is 2,
+                   ' 1. Code 3 is skipped because Physical is already counted, iGroupsAdded is 2,
                    ' and Multiple_Disabilities gets 1. Two codes in the same group never count as
                    ' multiple.
-                   If iAddright > 1 Then
+                   If iGroupsAdded > 1 Then
                        oRow("Multiple_Disabilities") += 1
                    End If
 
