@@ -283,7 +283,6 @@ Partial Public Class c704Report
 	''' </summary>
 	Public Overridable Function CollectActiveConsumers() As Boolean
 
-		Dim bReturn As Boolean
 		Dim oConsumers As New cColPerson(m_oApp.DataClient, False)
 		Dim oPerson As cPerson
 		Dim dr As DataRow
@@ -346,9 +345,7 @@ Partial Public Class c704Report
 			ReportDataSet.Tables("ConsumersServed").Rows.Add(dr)
 		End If
 
-		bReturn = True
-
-		Return bReturn
+		Return True
 
 	End Function
 
