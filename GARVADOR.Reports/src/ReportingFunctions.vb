@@ -129,9 +129,9 @@ Public Class ReportingFunctions
             Else
                 anonCountSQL = "SELECT COUNT(HID) FROM [People-Services-Referrals Junction] LEFT JOIN [Services] ON [People-Services-Referrals Junction].ServiceID = [Services].ServiceID "
                 If nServiceID > -1 Then
-                    anonCountSQL += "WHERE PersonID=" + CStr(anonymousPersonID) + " AND [People-Services-Referrals Junction].ServiceID=" + CStr(Convert.ToInt32(nServiceID))
+                    anonCountSQL += "WHERE PersonID=" + CStr(anonymousPersonID) + " AND [People-Services-Referrals Junction].ServiceID=" + CStr(nServiceID)
                 ElseIf nStateServiceID > -1 Then
-                    anonCountSQL += "WHERE PersonID=" + CStr(anonymousPersonID) + " AND StateServiceCode=" + CStr(Convert.ToInt32(nStateServiceID))
+                    anonCountSQL += "WHERE PersonID=" + CStr(anonymousPersonID) + " AND StateServiceCode=" + CStr(nStateServiceID)
                 Else
                     anonCountSQL += "WHERE PersonID=" + CStr(anonymousPersonID) + " AND ISServiceCode=" + CStr(Convert.ToInt32(serviceCode))
                 End If
@@ -255,9 +255,9 @@ Public Class ReportingFunctions
             ' still a usable filter.
             If nServiceID > -1 Then
                 ' Completed means the referral's EndDate falls in [start, stop).
-                dateStr = String.Format("Services.ServiceID={0:#0} AND [People-Services-Referrals Junction].EndDate>={1} AND [People-Services-Referrals Junction].EndDate<{2}", Convert.ToInt32(nServiceID), startPar, stopPar)
+                dateStr = String.Format("Services.ServiceID={0:#0} AND [People-Services-Referrals Junction].EndDate>={1} AND [People-Services-Referrals Junction].EndDate<{2}", nServiceID, startPar, stopPar)
             ElseIf nStateServiceID > -1 Then
-                dateStr = String.Format("Services.StateServiceCode={0:#0} AND [People-Services-Referrals Junction].EndDate>={1} AND [People-Services-Referrals Junction].EndDate<{2}", Convert.ToInt32(nStateServiceID), startPar, stopPar)
+                dateStr = String.Format("Services.StateServiceCode={0:#0} AND [People-Services-Referrals Junction].EndDate>={1} AND [People-Services-Referrals Junction].EndDate<{2}", nStateServiceID, startPar, stopPar)
             Else
                 dateStr = String.Format("Services.ISServiceCode={0:#0} AND [People-Services-Referrals Junction].EndDate>={1} AND [People-Services-Referrals Junction].EndDate<{2}", Convert.ToInt32(serviceCode), startPar, stopPar)
             End If
@@ -270,9 +270,9 @@ Public Class ReportingFunctions
                 ' counts if it was requested before the period ends and is still open or ended
                 ' on or after the start. For a March report, a referral requested Feb 10 and
                 ' still open matches. One requested Apr 2 does not.
-                dateStr = String.Format("Services.ServiceID={0:#0} AND [People-Services-Referrals Junction].RequestDate<{2} AND ([People-Services-Referrals Junction].EndDate IS NULL OR [People-Services-Referrals Junction].EndDate>={1})", Convert.ToInt32(nServiceID), startPar, stopPar)
+                dateStr = String.Format("Services.ServiceID={0:#0} AND [People-Services-Referrals Junction].RequestDate<{2} AND ([People-Services-Referrals Junction].EndDate IS NULL OR [People-Services-Referrals Junction].EndDate>={1})", nServiceID, startPar, stopPar)
             ElseIf nStateServiceID > -1 Then
-                dateStr = String.Format("Services.StateServiceCode={0:#0} AND [People-Services-Referrals Junction].RequestDate<{2} AND ([People-Services-Referrals Junction].EndDate IS NULL OR [People-Services-Referrals Junction].EndDate>={1})", Convert.ToInt32(nStateServiceID), startPar, stopPar)
+                dateStr = String.Format("Services.StateServiceCode={0:#0} AND [People-Services-Referrals Junction].RequestDate<{2} AND ([People-Services-Referrals Junction].EndDate IS NULL OR [People-Services-Referrals Junction].EndDate>={1})", nStateServiceID, startPar, stopPar)
             Else
                 dateStr = String.Format("Services.ISServiceCode={0:#0} AND [People-Services-Referrals Junction].RequestDate<{2} AND ([People-Services-Referrals Junction].EndDate IS NULL OR [People-Services-Referrals Junction].EndDate>={1})", Convert.ToInt32(serviceCode), startPar, stopPar)
             End If
@@ -281,9 +281,9 @@ Public Class ReportingFunctions
             'consumer history portion of the query.
         End If
         If nServiceID > -1 Then
-            sqlstatement = String.Format("{7} FROM (((People LEFT JOIN [People-Services-Referrals Junction] ON People.PersonID = [People-Services-Referrals Junction].PersonID) LEFT JOIN Services ON [People-Services-Referrals Junction].ServiceID = Services.ServiceID) LEFT JOIN ([Consumer History] LEFT JOIN Services AS HistoryServices ON [Consumer History].ServiceID = HistoryServices.ServiceID) ON People.PersonID = [Consumer History].PersonID) {0}WHERE {1}{2}{3}(((HistoryServices.ServiceID={4:#0} AND [Consumer History].Date>={5} AND [Consumer History].Date<{6}) OR ({8})))", grantJoin, countyStr, contactTypeStr, grantClause, Convert.ToInt32(nServiceID), startPar, stopPar, countStr, dateStr)
+            sqlstatement = String.Format("{7} FROM (((People LEFT JOIN [People-Services-Referrals Junction] ON People.PersonID = [People-Services-Referrals Junction].PersonID) LEFT JOIN Services ON [People-Services-Referrals Junction].ServiceID = Services.ServiceID) LEFT JOIN ([Consumer History] LEFT JOIN Services AS HistoryServices ON [Consumer History].ServiceID = HistoryServices.ServiceID) ON People.PersonID = [Consumer History].PersonID) {0}WHERE {1}{2}{3}(((HistoryServices.ServiceID={4:#0} AND [Consumer History].Date>={5} AND [Consumer History].Date<{6}) OR ({8})))", grantJoin, countyStr, contactTypeStr, grantClause, nServiceID, startPar, stopPar, countStr, dateStr)
         ElseIf nStateServiceID > -1 Then
-            sqlstatement = String.Format("{7} FROM (((People LEFT JOIN [People-Services-Referrals Junction] ON People.PersonID = [People-Services-Referrals Junction].PersonID) LEFT JOIN Services ON [People-Services-Referrals Junction].ServiceID = Services.ServiceID) LEFT JOIN ([Consumer History] LEFT JOIN Services AS HistoryServices ON [Consumer History].ServiceID = HistoryServices.ServiceID) ON People.PersonID = [Consumer History].PersonID) {0}WHERE {1}{2}{3}(((HistoryServices.StateServiceCode={4:#0} AND [Consumer History].Date>={5} AND [Consumer History].Date<{6}) OR ({8})))", grantJoin, countyStr, contactTypeStr, grantClause, Convert.ToInt32(nStateServiceID), startPar, stopPar, countStr, dateStr)
+            sqlstatement = String.Format("{7} FROM (((People LEFT JOIN [People-Services-Referrals Junction] ON People.PersonID = [People-Services-Referrals Junction].PersonID) LEFT JOIN Services ON [People-Services-Referrals Junction].ServiceID = Services.ServiceID) LEFT JOIN ([Consumer History] LEFT JOIN Services AS HistoryServices ON [Consumer History].ServiceID = HistoryServices.ServiceID) ON People.PersonID = [Consumer History].PersonID) {0}WHERE {1}{2}{3}(((HistoryServices.StateServiceCode={4:#0} AND [Consumer History].Date>={5} AND [Consumer History].Date<{6}) OR ({8})))", grantJoin, countyStr, contactTypeStr, grantClause, nStateServiceID, startPar, stopPar, countStr, dateStr)
         Else
             ' Each branch ends the WHERE with the same shape. A person is kept if a Consumer
             ' History row for the service falls in [StartDate, StopDate), or if the referral
