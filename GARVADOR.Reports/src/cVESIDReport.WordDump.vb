@@ -59,8 +59,8 @@ Partial Public Class cVESIDReport
             ' fields after the failing one (NameofCenter, then ReportPeriod, then
             ' VersionNumber) are skipped, while the rest of the report is still filled.
             WordApp.ActiveDocument.Bookmarks("NameofCenter").Select()
-            Dim sCenterName As String = "SELECT Top 1 [Site Profile].CenterName FROM [Site Profile]"
-            Dim oName As Object = m_oApp.DataClient.ExecuteScalar(sCenterName)
+            Dim sCenterNameSQL As String = "SELECT Top 1 [Site Profile].CenterName FROM [Site Profile]"
+            Dim oName As Object = m_oApp.DataClient.ExecuteScalar(sCenterNameSQL)
             ' Only DBNull is replaced with a space. Any other value is typed as ExecuteScalar
             ' returned it.
             If IsDBNull(oName) Then
