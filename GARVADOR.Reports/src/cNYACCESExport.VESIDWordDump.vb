@@ -277,159 +277,159 @@ Partial Public Class cNYACCESExport
             .Selection.TypeText(iGTotal.ToString)
 
             'Section IIA. Individual with above impairment
-            Dim iCognitiveRange As Integer = 0
-            ' iCognitiveRange holds the running subtotal of one disability group (IIA to IID).
-            ' iCognitiveTotal collects those subtotals for IIF.
-            Dim iCognitiveTotal As Integer = 0
+            Dim iGroupSubtotal As Integer = 0
+            ' iGroupSubtotal holds the running subtotal of one disability group (IIA to IID).
+            ' iDisabilityTotal collects those subtotals for IIF.
+            Dim iDisabilityTotal As Integer = 0
             .Selection.GoTo(-1, , , "SecIIA1")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Cognitive_MentalRetardation")))
-            iCognitiveRange = dsVesid.Tables("DisabilityData").Rows(i)("Cognitive_MentalRetardation")
+            iGroupSubtotal = dsVesid.Tables("DisabilityData").Rows(i)("Cognitive_MentalRetardation")
 
             .Selection.GoTo(-1, , , "SecIIA2")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Cognitive_TBI")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Cognitive_TBI"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Cognitive_TBI"))
 
             .Selection.GoTo(-1, , , "SecIIA3")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Cognitive_LearningDisability")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Cognitive_LearningDisability"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Cognitive_LearningDisability"))
 
             .Selection.GoTo(-1, , , "SecIIA4")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Cognitive_Autism")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Cognitive_Autism"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Cognitive_Autism"))
 
             .Selection.GoTo(-1, , , "SecIIA5")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Cognitive_Other")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Cognitive_Other"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Cognitive_Other"))
 
             .Selection.GoTo(-1, , , "SecIIATotal")
-            .Selection.TypeText(iCognitiveRange.ToString)
+            .Selection.TypeText(iGroupSubtotal.ToString)
             ' The reset below is needed only if a group's first line is changed from an assignment
-            ' to an addition. As written, each group starts by overwriting iCognitiveRange.
-            iCognitiveTotal = iCognitiveRange
-            iCognitiveRange = 0
+            ' to an addition. As written, each group starts by overwriting iGroupSubtotal.
+            iDisabilityTotal = iGroupSubtotal
+            iGroupSubtotal = 0
 
             'Section IIB. Individual with above impairment (physical)
             .Selection.GoTo(-1, , , "SecIIB1")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Physical_SpinalCordInjury")))
-            iCognitiveRange = dsVesid.Tables("DisabilityData").Rows(i)("Physical_SpinalCordInjury")
+            iGroupSubtotal = dsVesid.Tables("DisabilityData").Rows(i)("Physical_SpinalCordInjury")
 
             .Selection.GoTo(-1, , , "SecIIB2")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Physical_Neuromuscular")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_Neuromuscular"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_Neuromuscular"))
 
             .Selection.GoTo(-1, , , "SecIIB3")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Physical_Orthopedic")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_Orthopedic"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_Orthopedic"))
 
             .Selection.GoTo(-1, , , "SecIIB4")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Physical_CerebralPalsy")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_CerebralPalsy"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_CerebralPalsy"))
 
             .Selection.GoTo(-1, , , "SecIIB5")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Physical_SpinaBifida")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_SpinaBifida"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_SpinaBifida"))
 
             .Selection.GoTo(-1, , , "SecIIB6")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Physical_OtherBirthAnom")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_OtherBirthAnom"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_OtherBirthAnom"))
 
             .Selection.GoTo(-1, , , "SecIIB7")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Physical_Epilepsy")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_Epilepsy"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_Epilepsy"))
 
             .Selection.GoTo(-1, , , "SecIIB8")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Physical_MuscularDystrophy")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_MuscularDystrophy"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_MuscularDystrophy"))
 
             .Selection.GoTo(-1, , , "SecIIB9")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Physical_Amputation")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_Amputation"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_Amputation"))
 
             .Selection.GoTo(-1, , , "SecIIB10")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Physical_BackInjury")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_BackInjury"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_BackInjury"))
 
             .Selection.GoTo(-1, , , "SecIIB11")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Physical_HIVAIDS")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_HIVAIDS"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_HIVAIDS"))
 
             .Selection.GoTo(-1, , , "SecIIB12")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Physical_Environmental")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_Environmental"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_Environmental"))
 
             .Selection.GoTo(-1, , , "SecIIB13")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Physical_Other")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_Other"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Physical_Other"))
 
             .Selection.GoTo(-1, , , "SecIIBTotal")
-            .Selection.TypeText(iCognitiveRange.ToString)
-            iCognitiveTotal = iCognitiveTotal + iCognitiveRange
-            iCognitiveRange = 0
+            .Selection.TypeText(iGroupSubtotal.ToString)
+            iDisabilityTotal = iDisabilityTotal + iGroupSubtotal
+            iGroupSubtotal = 0
 
             'Section C. Individual (mental impairment) with above impairment
             .Selection.GoTo(-1, , , "SecIIC1")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Mental_MentalIllness")))
-            iCognitiveRange = dsVesid.Tables("DisabilityData").Rows(i)("Mental_MentalIllness")
+            iGroupSubtotal = dsVesid.Tables("DisabilityData").Rows(i)("Mental_MentalIllness")
 
             .Selection.GoTo(-1, , , "SecIIC2")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Mental_EmotionalBehavioral")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Mental_EmotionalBehavioral"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Mental_EmotionalBehavioral"))
 
             .Selection.GoTo(-1, , , "SecIIC3")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Mental_SubstanceAbuse")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Mental_SubstanceAbuse"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Mental_SubstanceAbuse"))
 
             .Selection.GoTo(-1, , , "SecIIC4")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Mental_Other")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Mental_Other"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Mental_Other"))
 
             .Selection.GoTo(-1, , , "SecIICTotal")
-            .Selection.TypeText(iCognitiveRange.ToString)
-            iCognitiveTotal = iCognitiveTotal + iCognitiveRange
-            iCognitiveRange = 0
+            .Selection.TypeText(iGroupSubtotal.ToString)
+            iDisabilityTotal = iDisabilityTotal + iGroupSubtotal
+            iGroupSubtotal = 0
 
             'Section D. Individual (sensory impairment) with above impairment
             .Selection.GoTo(-1, , , "SecIID1")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Sensory_Blindness")))
-            iCognitiveRange = dsVesid.Tables("DisabilityData").Rows(i)("Sensory_Blindness")
+            iGroupSubtotal = dsVesid.Tables("DisabilityData").Rows(i)("Sensory_Blindness")
 
             .Selection.GoTo(-1, , , "SecIID2")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Sensory_LowVision")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Sensory_LowVision"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Sensory_LowVision"))
 
             .Selection.GoTo(-1, , , "SecIID3")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Sensory_Deafness")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Sensory_Deafness"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Sensory_Deafness"))
 
             .Selection.GoTo(-1, , , "SecIID4")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Sensory_HardofHearing")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Sensory_HardofHearing"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Sensory_HardofHearing"))
 
             .Selection.GoTo(-1, , , "SecIID5")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Sensory_DeafBlind")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Sensory_DeafBlind"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Sensory_DeafBlind"))
 
             .Selection.GoTo(-1, , , "SecIID6")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Sensory_Other")))
-            iCognitiveRange = iCognitiveRange + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Sensory_Other"))
+            iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(i)("Sensory_Other"))
 
             .Selection.GoTo(-1, , , "SecIIDTotal")
-            .Selection.TypeText(iCognitiveRange.ToString)
-            iCognitiveTotal = iCognitiveTotal + iCognitiveRange
-            iCognitiveRange = 0
+            .Selection.TypeText(iGroupSubtotal.ToString)
+            iDisabilityTotal = iDisabilityTotal + iGroupSubtotal
+            iGroupSubtotal = 0
 
             ' And column (E) for those that have more than one of the above impairments.
             .Selection.GoTo(-1, , , "SecIIETotal")
             .Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(i)("Multiple_Disabilities")))
-            ' Multiple_Disabilities is printed in column E and is added to iCognitiveTotal.
+            ' Multiple_Disabilities is printed in column E and is added to iDisabilityTotal.
             ' IIF is the sum of the IIA to IID subtotals plus E. For example, subtotals of 5, 3, 2
             ' and 1 with E = 4 give IIF = 15.
-            iCognitiveRange = dsVesid.Tables("DisabilityData").Rows(i)("Multiple_Disabilities")
-            iCognitiveTotal = iCognitiveTotal + iCognitiveRange
+            iGroupSubtotal = dsVesid.Tables("DisabilityData").Rows(i)("Multiple_Disabilities")
+            iDisabilityTotal = iDisabilityTotal + iGroupSubtotal
 
             'Total, Section IIF
             .Selection.GoTo(-1, , , "SecIIF")
-            .Selection.TypeText(iCognitiveTotal.ToString)
+            .Selection.TypeText(iDisabilityTotal.ToString)
 
             'Section C: Services Provided
 
