@@ -232,123 +232,123 @@ Partial Public Class cVESIDReport
 
 
         'disability data - part 2
-        Dim iIIA As Integer = 0
-        ' iIIA holds the subtotal of one disability group at a time and is reset to 0 after
-        ' each group. iIIATotal collects the group subtotals for SecIIF.
-        Dim iIIATotal As Integer = 0
+        Dim iGroupSubtotal As Integer = 0
+        ' iGroupSubtotal holds the subtotal of one disability group at a time and is reset to 0 after
+        ' each group. iDisabilityTotal collects the group subtotals for SecIIF.
+        Dim iDisabilityTotal As Integer = 0
         WordApp.Selection.GoTo(-1, , , "SecIIA1")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Cognitive_MentalRetardation")))
-        iIIA = dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Cognitive_MentalRetardation")
+        iGroupSubtotal = dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Cognitive_MentalRetardation")
         WordApp.Selection.GoTo(-1, , , "SecIIA2")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Cognitive_TBI")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Cognitive_TBI"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Cognitive_TBI"))
         WordApp.Selection.GoTo(-1, , , "SecIIA3")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Cognitive_LearningDisability")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Cognitive_LearningDisability"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Cognitive_LearningDisability"))
         WordApp.Selection.GoTo(-1, , , "SecIIA4")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Cognitive_Autism")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Cognitive_Autism"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Cognitive_Autism"))
         WordApp.Selection.GoTo(-1, , , "SecIIA5")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Cognitive_Other")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Cognitive_Other"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Cognitive_Other"))
         WordApp.Selection.GoTo(-1, , , "SecIIATotal")
-        WordApp.Selection.TypeText(iIIA.ToString())
-        iIIATotal = iIIA
-        iIIA = 0
+        WordApp.Selection.TypeText(iGroupSubtotal.ToString())
+        iDisabilityTotal = iGroupSubtotal
+        iGroupSubtotal = 0
 
         WordApp.Selection.GoTo(-1, , , "SecIIB1")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_SpinalCordInjury")))
-        iIIA = dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_SpinalCordInjury")
+        iGroupSubtotal = dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_SpinalCordInjury")
         WordApp.Selection.GoTo(-1, , , "SecIIB2")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_Neuromuscular")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_Neuromuscular"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_Neuromuscular"))
         WordApp.Selection.GoTo(-1, , , "SecIIB3")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_Orthopedic")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_Orthopedic"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_Orthopedic"))
         WordApp.Selection.GoTo(-1, , , "SecIIB4")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_CerebralPalsy")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_CerebralPalsy"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_CerebralPalsy"))
         WordApp.Selection.GoTo(-1, , , "SecIIB5")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_SpinaBifida")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_SpinaBifida"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_SpinaBifida"))
         WordApp.Selection.GoTo(-1, , , "SecIIB6")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_OtherBirthAnom")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_OtherBirthAnom"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_OtherBirthAnom"))
         WordApp.Selection.GoTo(-1, , , "SecIIB7")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_Epilepsy")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_Epilepsy"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_Epilepsy"))
         WordApp.Selection.GoTo(-1, , , "SecIIB8")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_MuscularDystrophy")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_MuscularDystrophy"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_MuscularDystrophy"))
         WordApp.Selection.GoTo(-1, , , "SecIIB9")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_Amputation")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_Amputation"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_Amputation"))
         WordApp.Selection.GoTo(-1, , , "SecIIB10")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_BackInjury")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_BackInjury"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_BackInjury"))
         WordApp.Selection.GoTo(-1, , , "SecIIB11")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_HIVAIDS")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_HIVAIDS"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_HIVAIDS"))
         WordApp.Selection.GoTo(-1, , , "SecIIB12")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_Environmental")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_Environmental"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_Environmental"))
         WordApp.Selection.GoTo(-1, , , "SecIIB13")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_Other")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_Other"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Physical_Other"))
         WordApp.Selection.GoTo(-1, , , "SecIIBTotal")
-        WordApp.Selection.TypeText(iIIA.ToString())
-        iIIATotal = iIIATotal + iIIA
-        iIIA = 0
+        WordApp.Selection.TypeText(iGroupSubtotal.ToString())
+        iDisabilityTotal = iDisabilityTotal + iGroupSubtotal
+        iGroupSubtotal = 0
 
         WordApp.Selection.GoTo(-1, , , "SecIIC1")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Mental_MentalIllness")))
-        iIIA = dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Mental_MentalIllness")
+        iGroupSubtotal = dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Mental_MentalIllness")
         WordApp.Selection.GoTo(-1, , , "SecIIC2")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Mental_EmotionalBehavioral")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Mental_EmotionalBehavioral"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Mental_EmotionalBehavioral"))
         WordApp.Selection.GoTo(-1, , , "SecIIC3")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Mental_SubstanceAbuse")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Mental_SubstanceAbuse"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Mental_SubstanceAbuse"))
         WordApp.Selection.GoTo(-1, , , "SecIIC4")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Mental_Other")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Mental_Other"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Mental_Other"))
         WordApp.Selection.GoTo(-1, , , "SecIICTotal")
-        WordApp.Selection.TypeText(iIIA.ToString())
-        iIIATotal = iIIATotal + iIIA
-        iIIA = 0
+        WordApp.Selection.TypeText(iGroupSubtotal.ToString())
+        iDisabilityTotal = iDisabilityTotal + iGroupSubtotal
+        iGroupSubtotal = 0
 
         WordApp.Selection.GoTo(-1, , , "SecIID1")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Sensory_Blindness")))
-        iIIA = dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Sensory_Blindness")
+        iGroupSubtotal = dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Sensory_Blindness")
         WordApp.Selection.GoTo(-1, , , "SecIID2")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Sensory_LowVision")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Sensory_LowVision"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Sensory_LowVision"))
         WordApp.Selection.GoTo(-1, , , "SecIID3")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Sensory_Deafness")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Sensory_Deafness"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Sensory_Deafness"))
         WordApp.Selection.GoTo(-1, , , "SecIID4")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Sensory_HardofHearing")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Sensory_HardofHearing"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Sensory_HardofHearing"))
         WordApp.Selection.GoTo(-1, , , "SecIID5")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Sensory_DeafBlind")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Sensory_DeafBlind"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Sensory_DeafBlind"))
         WordApp.Selection.GoTo(-1, , , "SecIID6")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Sensory_Other")))
-        iIIA = iIIA + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Sensory_Other"))
+        iGroupSubtotal = iGroupSubtotal + CInt(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Sensory_Other"))
         WordApp.Selection.GoTo(-1, , , "SecIIDTotal")
-        WordApp.Selection.TypeText(iIIA.ToString())
-        iIIATotal = iIIATotal + iIIA
-        iIIA = 0
+        WordApp.Selection.TypeText(iGroupSubtotal.ToString())
+        iDisabilityTotal = iDisabilityTotal + iGroupSubtotal
+        iGroupSubtotal = 0
 
         WordApp.Selection.GoTo(-1, , , "SecIIETotal")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Multiple_Disabilities")))
-        iIIA = dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Multiple_Disabilities")
-        iIIATotal = iIIATotal + iIIA
+        iGroupSubtotal = dsVesid.Tables("DisabilityData").Rows(iIndex).Item("Multiple_Disabilities")
+        iDisabilityTotal = iDisabilityTotal + iGroupSubtotal
 
         ' SecIIF is the sum of the A, B, C and D subtotals plus Multiple_Disabilities. With
         ' A=5, B=3, C=2, D=1 and E=4, this field shows 15.
         WordApp.Selection.GoTo(-1, , , "SecIIF")
-        WordApp.Selection.TypeText(iIIATotal.ToString())
+        WordApp.Selection.TypeText(iDisabilityTotal.ToString())
 
         'PeopleServed modifications - part 3
         WordApp.Selection.GoTo(-1, , , "SecIIIA1VR")
