@@ -539,18 +539,18 @@ Partial Public Class cNYACCESExport
             .Selection.GoTo(-1, , , "SecIIIE")
             .Selection.TypeText(CStr(dsVesid.Tables("PeopleServed").Rows(i)("PeopleServed_TotalReceiving")))
             ' G. VR Applicants returning from prior
-            Dim iGarray As Integer = 0
+            Dim iReturningAndStarted As Integer = 0
             .Selection.GoTo(-1, , , "SecIIIG")
             .Selection.TypeText(CStr(dsVesid.Tables("PeopleServed").Rows(i)("PeopleServed_CSRReturningServerPriorYear")))
             ' IIII = IIIG + IIIH. For example, 7 returning plus 5 started prints 12.
-            iGarray = dsVesid.Tables("PeopleServed").Rows(i)("PeopleServed_CSRReturningServerPriorYear")
+            iReturningAndStarted = dsVesid.Tables("PeopleServed").Rows(i)("PeopleServed_CSRReturningServerPriorYear")
 
             .Selection.GoTo(-1, , , "SecIIIH")
             .Selection.TypeText(CStr(dsVesid.Tables("PeopleServed").Rows(i)("PeopleServed_CSRsStartedSince")))
-            iGarray = iGarray + CInt(dsVesid.Tables("PeopleServed").Rows(i)("PeopleServed_CSRsStartedSince"))
+            iReturningAndStarted = iReturningAndStarted + CInt(dsVesid.Tables("PeopleServed").Rows(i)("PeopleServed_CSRsStartedSince"))
 
             .Selection.GoTo(-1, , , "SecIIII")
-            .Selection.TypeText(iGarray.ToString)
+            .Selection.TypeText(iReturningAndStarted.ToString)
 
             'I. Businesses and agencies contacted
             .Selection.GoTo(-1, , , "SecIIIJ")

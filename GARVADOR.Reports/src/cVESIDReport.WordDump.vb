@@ -438,18 +438,18 @@ Partial Public Class cVESIDReport
         WordApp.Selection.GoTo(-1, , , "SecIIIE")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("PeopleServed").Rows(iIndex).Item("PeopleServed_TotalReceiving")))
 
-        Dim iFirstTimers As Integer = 0
+        Dim iReturningAndStarted As Integer = 0
         WordApp.Selection.GoTo(-1, , , "SecIIIG")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("PeopleServed").Rows(iIndex).Item("PeopleServed_CSRReturningServerPriorYear")))
-        iFirstTimers = dsVesid.Tables("PeopleServed").Rows(iIndex).Item("PeopleServed_CSRReturningServerPriorYear")
+        iReturningAndStarted = dsVesid.Tables("PeopleServed").Rows(iIndex).Item("PeopleServed_CSRReturningServerPriorYear")
         WordApp.Selection.GoTo(-1, , , "SecIIIH")
         WordApp.Selection.TypeText(CStr(dsVesid.Tables("PeopleServed").Rows(iIndex).Item("PeopleServed_CSRsStartedSince")))
-        iFirstTimers = iFirstTimers + CInt(dsVesid.Tables("PeopleServed").Rows(iIndex).Item("PeopleServed_CSRsStartedSince"))
+        iReturningAndStarted = iReturningAndStarted + CInt(dsVesid.Tables("PeopleServed").Rows(iIndex).Item("PeopleServed_CSRsStartedSince"))
 
         WordApp.Selection.GoTo(-1, , , "SecIIII")
         ' SecIIII is SecIIIG plus SecIIIH. For example, 7 returning plus 5 started since gives
         ' 12.
-        WordApp.Selection.TypeText(iFirstTimers.ToString())
+        WordApp.Selection.TypeText(iReturningAndStarted.ToString())
 
         'PeopleServed2 - part 3
         WordApp.Selection.GoTo(-1, , , "SecIIIJ")
