@@ -122,8 +122,8 @@ Public Class frmHoursAllocation
    
     Private Sub dgvData_CurrentDataChanged(sender As Object, RowIndex As Integer) Handles dgvData.CurrentDataChanged
 
-        Dim insertCmd As IDbCommand
-        Dim insert As Boolean
+        Dim saveCmd As IDbCommand
+        Dim recordExists As Boolean
         Dim val As Object
         Dim param As IDbDataParameter
         ' Every row is rewritten on each change, not only the edited one, with one count query per
@@ -136,55 +136,55 @@ Public Class frmHoursAllocation
             If (IsDBNull(val)) Then
                 val = 0
             End If
-            ' A count above zero means a record already exists, so insert is True for existing
-            ' rows and sends them to the update or delete branch.
-            insert = (Convert.ToInt32(val) > 0)
+            ' A count above zero means a record already exists, so recordExists is True for
+            ' existing rows and sends them to the update or delete branch.
+            recordExists = (Convert.ToInt32(val) > 0)
 
 
             ' A row whose four splits are all blank keeps no record: an existing one is deleted
             ' and a missing one is not created.
             If (row.IsNull("SSA") AndAlso row.IsNull("PartB") AndAlso row.IsNull("GenRev") AndAlso row.IsNull("Other")) Then
-                If insert Then
+                If recordExists Then
                     GarvadorApp.DataClient.ExecuteNonQuery("delete from [Florida Hours Allocation] where UserID = " & CInt(row("UserID")).ToString)
                 End If
             Else
 
                 ' Do the update
-                insertCmd = GarvadorApp.DataClient.NewCommand(Nothing)
-                insertCmd.CommandType = CommandType.Text
+                saveCmd = GarvadorApp.DataClient.NewCommand(Nothing)
+                saveCmd.CommandType = CommandType.Text
 
-                If (Not insert) Then
-                    insertCmd.CommandText = "insert into [Florida Hours Allocation] (SSA, PartB, GenRev, Other, UserID) VALUES (@SSA, @PartB, @GenRev, @Other, @UserID)"
+                If (Not recordExists) Then
+                    saveCmd.CommandText = "insert into [Florida Hours Allocation] (SSA, PartB, GenRev, Other, UserID) VALUES (@SSA, @PartB, @GenRev, @Other, @UserID)"
                 Else
-                    insertCmd.CommandText = "update [Florida Hours Allocation] set SSA = @SSA, PartB = @PartB, GenRev = @GenRev, Other = @Other where UserID = @UserID"
+                    saveCmd.CommandText = "update [Florida Hours Allocation] set SSA = @SSA, PartB = @PartB, GenRev = @GenRev, Other = @Other where UserID = @UserID"
                 End If
 
                 param = GarvadorApp.DataClient.NewParameter("@SSA", Data.DbType.Double, 0, "SSA")
                 param.Value = row("SSA")
-                insertCmd.Parameters.Add(param)
+                saveCmd.Parameters.Add(param)
 
                 param = GarvadorApp.DataClient.NewParameter("@PartB", Data.DbType.Double, 0, "PartB")
                 param.Value = row("PartB")
-                insertCmd.Parameters.Add(param)
+                saveCmd.Parameters.Add(param)
 
                 param = GarvadorApp.DataClient.NewParameter("@GenRev", Data.DbType.Double, 0, "GenRev")
                 param.Value = row("GenRev")
-                insertCmd.Parameters.Add(param)
+                saveCmd.Parameters.Add(param)
 
                 param = GarvadorApp.DataClient.NewParameter("@Other", Data.DbType.Double, 0, "Other")
                 param.Value = row("Other")
-                insertCmd.Parameters.Add(param)
+                saveCmd.Parameters.Add(param)
 
                 ' Both statements list @UserID last after the four splits, so adding parameters in
                 ' this order fits either one if the provider binds by position.
                 param = GarvadorApp.DataClient.NewParameter("@UserID", Data.DbType.Int32, 0, "UserID")
                 param.Value = row("UserID")
-                insertCmd.Parameters.Add(param)
+                saveCmd.Parameters.Add(param)
 
                 Try
-                    GarvadorApp.DataClient.ExecuteNonQuery(insertCmd)
+                    GarvadorApp.DataClient.ExecuteNonQuery(saveCmd)
                 Finally
-                    insertCmd.Dispose()
+                    saveCmd.Dispose()
                 End Try
             End If
 
