@@ -200,12 +200,12 @@ Public Class frmHoursAllocation
         ' When there is no row, IsValid is left as it was.
         If (e.Row IsNot Nothing) Then
 
-            Dim temp As Decimal = 0
+            Dim total As Decimal = 0
             If (Not IsDBNull(e.Row("SSA"))) Then
                 If (Convert.ToDouble(e.Row("SSA")) < 0) Then
                     e.IsValid = False
                 Else
-                    temp += Convert.ToDecimal(e.Row("SSA"))
+                    total += Convert.ToDecimal(e.Row("SSA"))
                 End If
             End If
 
@@ -213,7 +213,7 @@ Public Class frmHoursAllocation
                 If (Convert.ToDouble(e.Row("PartB")) < 0) Then
                     e.IsValid = False
                 Else
-                    temp += Convert.ToDecimal(e.Row("PartB"))
+                    total += Convert.ToDecimal(e.Row("PartB"))
                 End If
             End If
 
@@ -221,7 +221,7 @@ Public Class frmHoursAllocation
                 If (Convert.ToDouble(e.Row("GenRev")) < 0) Then
                     e.IsValid = False
                 Else
-                    temp += Convert.ToDecimal(e.Row("GenRev"))
+                    total += Convert.ToDecimal(e.Row("GenRev"))
                 End If
             End If
 
@@ -229,7 +229,7 @@ Public Class frmHoursAllocation
                 If (Convert.ToDouble(e.Row("Other")) < 0) Then
                     e.IsValid = False
                 Else
-                    temp += Convert.ToDecimal(e.Row("Other"))
+                    total += Convert.ToDecimal(e.Row("Other"))
                 End If
             End If
 
@@ -237,7 +237,7 @@ Public Class frmHoursAllocation
             If (Not e.IsValid) Then
                 MessageBox.Show(Me, "Values for the Hours Allocation must be positive.", "Invalid Hours Allocation", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return
-            ElseIf (temp <> 100 AndAlso temp <> 0) Then
+            ElseIf (total <> 100 AndAlso total <> 0) Then
                 e.IsValid = False
                 MessageBox.Show(Me, "The sum of the Hours Allocation for each Staff member must be 100%.", "Invalid Hours Allocation", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
