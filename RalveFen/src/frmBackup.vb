@@ -229,7 +229,7 @@ Public Class frmBackup
                 Else
                     ' With five copies, this is the entry with the earliest Modified time; the
                     ' list is non-empty here, so it is never Nothing.
-                    Dim mostRecent = filesOnFtp.OrderBy(Function(i) i.Modified).FirstOrDefault
+                    Dim oldestCopy = filesOnFtp.OrderBy(Function(i) i.Modified).FirstOrDefault
                     ' The monthly copy is replaced only when none exists or the existing one is at
                     ' least 30 days old.
                     If mostRecentMonthly Is Nothing OrElse Datetime.Now.Subtract(mostRecentMonthly.Modified).TotalDays >= 30 Then
@@ -245,16 +245,16 @@ Public Class frmBackup
                             ' Without an existing monthly copy, the name comes from swapping the
                             ' "_NN_" part of the earliest copy for "_Monthly_". If no such part is
                             ' found, deleteName stays empty and nothing is renamed.
-                            Dim m As Match = Regex.Match(mostRecent.FullName, "_\d\d_")
+                            Dim m As Match = Regex.Match(oldestCopy.FullName, "_\d\d_")
 
                             If m IsNot Nothing AndAlso m.Length > 0 Then
-                                Dim ix As Integer = mostRecent.FullName.LastIndexOf(m.Value)
-                                deleteName = mostRecent.FullName.Remove(ix, m.Length).Insert(ix, "_Monthly_")
+                                Dim ix As Integer = oldestCopy.FullName.LastIndexOf(m.Value)
+                                deleteName = oldestCopy.FullName.Remove(ix, m.Length).Insert(ix, "_Monthly_")
                             End If
                         End If
 
                         If Not String.IsNullOrEmpty(deleteName) Then
-                            ftp.Rename(mostRecent.FullName, deleteName)
+                            ftp.Rename(oldestCopy.FullName, deleteName)
                         End If
                     End If
 
@@ -262,7 +262,7 @@ Public Class frmBackup
                     ' example, "A_B_000042_db_03_mdb.zip.enc" (the name that zipping and encrypting
                     ' give "A_B_000042_db_03.mdb") becomes "A_B_000042_db_03", the slot to reuse.
                     ' The name must contain an underscore, or Substring throws.
-                    Dim originalDbName As String = Path.GetFileNameWithoutExtension(mostRecent.Name)
+                    Dim originalDbName As String = Path.GetFileNameWithoutExtension(oldestCopy.Name)
 
                     While Not String.IsNullOrEmpty(Path.GetExtension(originalDbName))
                         originalDbName = Path.GetFileNameWithoutExtension(originalDbName)
