@@ -234,27 +234,27 @@ Public Class frmBackup
                     ' least 30 days old.
                     If mostRecentMonthly Is Nothing OrElse Datetime.Now.Subtract(mostRecentMonthly.Modified).TotalDays >= 30 Then
 
-                        Dim deleteName As String = String.Empty
+                        Dim monthlyName As String = String.Empty
 
                         ' The old monthly copy is deleted first so that its name is free for the
                         ' rename below.
                         If mostRecentMonthly IsNot Nothing Then
-                            deleteName = mostRecentMonthly.FullName
-                            ftp.DeleteFile(deleteName)
+                            monthlyName = mostRecentMonthly.FullName
+                            ftp.DeleteFile(monthlyName)
                         Else
                             ' Without an existing monthly copy, the name comes from swapping the
                             ' "_NN_" part of the earliest copy for "_Monthly_". If no such part is
-                            ' found, deleteName stays empty and nothing is renamed.
+                            ' found, monthlyName stays empty and nothing is renamed.
                             Dim m As Match = Regex.Match(oldestCopy.FullName, "_\d\d_")
 
                             If m IsNot Nothing AndAlso m.Length > 0 Then
                                 Dim ix As Integer = oldestCopy.FullName.LastIndexOf(m.Value)
-                                deleteName = oldestCopy.FullName.Remove(ix, m.Length).Insert(ix, "_Monthly_")
+                                monthlyName = oldestCopy.FullName.Remove(ix, m.Length).Insert(ix, "_Monthly_")
                             End If
                         End If
 
-                        If Not String.IsNullOrEmpty(deleteName) Then
-                            ftp.Rename(oldestCopy.FullName, deleteName)
+                        If Not String.IsNullOrEmpty(monthlyName) Then
+                            ftp.Rename(oldestCopy.FullName, monthlyName)
                         End If
                     End If
 
