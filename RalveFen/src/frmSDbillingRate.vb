@@ -31,13 +31,13 @@ Public Class frmSDbillingRate
 
     Private Sub frmSDbillingRate_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim Rate As Decimal = 14.84D
-        Dim SeltRate As Object
+        Dim StoredRate As Object
 
-        SeltRate = GarvadorApp.DataClient.ExecuteScalar("Select BillRate from [Database Users] where UserID = 1")
+        StoredRate = GarvadorApp.DataClient.ExecuteScalar("Select BillRate from [Database Users] where UserID = 1")
         ' A null, zero or negative stored rate falls back to the 14.84 default.
-        If IsDBNull(SeltRate) Then SeltRate = 0
-        If SeltRate > 0 Then
-            Rate = CDec(SeltRate)
+        If IsDBNull(StoredRate) Then StoredRate = 0
+        If StoredRate > 0 Then
+            Rate = CDec(StoredRate)
         End If
         txtRate.Text = Rate
         txtRate.Focus()
