@@ -127,18 +127,18 @@ Partial Public Class frmMain
 						bOK = False
 
 						Dim sMsg As String = "An error occurred when trying to create the scheduled task."
-						Dim tryToDel As Boolean = False
+						Dim taskDeleted As Boolean = False
 						' Deletion is tried only for a denied save, so a task that cannot run
 						' under the entered password is not left behind.
 						If (ex.Message.Contains("Access is denied")) Then
 							sMsg &= Environment.NewLine & "It is likely that you have entered an incorrect Windows logon password."
-							tryToDel = st.DeleteTask(task.Name)
+							taskDeleted = st.DeleteTask(task.Name)
 
 						End If
 
 						' If the delete was not tried or returned False, the user is warned that
 						' the task may still run.
-						If (tryToDel = False) Then
+						If (taskDeleted = False) Then
 							sMsg &= Environment.NewLine & "The task may still exist and may even still execute unless you remove it using the Control Panel."
 
 						End If
