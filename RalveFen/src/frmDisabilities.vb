@@ -211,9 +211,9 @@ Public Class frmDisabilities
         Else
             ' A zero ID is always rejected on a new row. On an existing row it is rejected only
             ' when no stored record already has ID 0, so a saved row at 0 can keep it.
-            If Dis.DisabilityID = 0 AndAlso Not (Not CBool(Dis.IsNew) AndAlso cDisabilityCode.DisabilityIDExists(Me.GarvadorApp.DataClient, 0)) Then
+            If Dis.DisabilityID = 0 AndAlso Not (Not Dis.IsNew AndAlso cDisabilityCode.DisabilityIDExists(Me.GarvadorApp.DataClient, 0)) Then
                 msg = "You must specify a Disability ID number."
-            ElseIf CBool(Dis.IsNew) AndAlso cDisabilityCode.DisabilityIDExists(Me.GarvadorApp.DataClient, Dis.DisabilityID) OrElse Not CBool(Dis.IsNew) AndAlso Dis.UniqueIdentifier <> Dis.DisabilityID AndAlso cDisabilityCode.DisabilityIDExists(Me.GarvadorApp.DataClient, Dis.DisabilityID) Then
+            ElseIf Dis.IsNew AndAlso cDisabilityCode.DisabilityIDExists(Me.GarvadorApp.DataClient, Dis.DisabilityID) OrElse Not Dis.IsNew AndAlso Dis.UniqueIdentifier <> Dis.DisabilityID AndAlso cDisabilityCode.DisabilityIDExists(Me.GarvadorApp.DataClient, Dis.DisabilityID) Then
                 msg = "The Disability ID you specified already exists, you must enter a different one."
             End If
             If msg <> String.Empty Then
