@@ -74,22 +74,22 @@ Public Class frmGrantsByStaff
     Private Sub BuildGrid()
         dgvData.Columns.Clear()
 
-        Dim dvcTmp As New DataGridViewComboBoxColumn
-        dvcTmp.HeaderText = "Grants"
-        dvcTmp.DataPropertyName = "GrantID"
-        dvcTmp.Name = "GrantID"
-        dvcTmp.DisplayMember = "Display"
-        dvcTmp.ValueMember = "Value"
+        Dim dvcGrants As New DataGridViewComboBoxColumn
+        dvcGrants.HeaderText = "Grants"
+        dvcGrants.DataPropertyName = "GrantID"
+        dvcGrants.Name = "GrantID"
+        dvcGrants.DisplayMember = "Display"
+        dvcGrants.ValueMember = "Value"
         Dim sSQL As String = "SELECT GrantID, GrantName FROM [Grant Codes]" & _
                              " where GrantName is not null And Active = True ORDER BY GrantName"
-        dvcTmp.DataSource = cComboBoxItem.GetDataSource(GarvadorApp.DataClient, sSQL, "GrantID", "GrantName", True, "")
-        dvcTmp.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
+        dvcGrants.DataSource = cComboBoxItem.GetDataSource(GarvadorApp.DataClient, sSQL, "GrantID", "GrantName", True, "")
+        dvcGrants.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
         ' An emptied cell stores DBNull, so the "is not Null" filter below skips it instead of
         ' saving it.
-        dvcTmp.DefaultCellStyle.DataSourceNullValue = DBNull.Value
-        dvcTmp.DefaultCellStyle.NullValue = ""
+        dvcGrants.DefaultCellStyle.DataSourceNullValue = DBNull.Value
+        dvcGrants.DefaultCellStyle.NullValue = ""
 
-        dgvData.AddColumn(dvcTmp)
+        dgvData.AddColumn(dvcGrants)
 
     End Sub
 
