@@ -229,9 +229,9 @@ Public Class cMailingListCodes
     ''' </summary>
     ''' ----------------------------------------------------------------------
     Public Shadows Function GetHashCode() As Integer Implements IDatabaseObject.GetHashCode
-        ' Because this is Shadows rather than Overrides, only calls made through a
-        ' cMailingListCodes reference reach it. Calls through Object or an interface use
-        ' Object.GetHashCode.
+        ' Because this is Shadows rather than Overrides, calls through Object use
+        ' Object.GetHashCode. Calls through a cMailingListCodes or an IDatabaseObject reference
+        ' reach it.
         Return Me.ToString.GetHashCode
     End Function
 
