@@ -175,7 +175,7 @@ Imports System.Data.SqlClient
   ''' <returns>Returns a new, identical CDataClient object</returns>
   Public Overrides Function Clone() As CDataClientBase
     Dim oClone As New CDataClient()
-    oClone.i = Me.i
+    oClone.m_bDisposed = Me.m_bDisposed
     oClone.m_sServer = Me.m_sServer
     oClone.m_sUsername = Me.m_sUsername
     oClone.m_sPassword = Me.m_sPassword

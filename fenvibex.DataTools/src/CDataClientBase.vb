@@ -11,7 +11,7 @@ Public MustInherit Class CDataClientBase
     ''' Set to True by Dispose(Boolean) after its first run; while True, further Dispose calls do
     ''' nothing.
     ''' </summary>
-    Protected i As Boolean = False
+    Protected m_bDisposed As Boolean = False
 
     Protected m_sServer As String = ""
     Protected m_sUsername As String = ""
@@ -325,10 +325,10 @@ Public MustInherit Class CDataClientBase
     End Sub
 
     Public Overloads Sub Dispose(ByVal disposeManaged As Boolean)
-        ' Cleanup runs at most once, because i is set on the first call and later calls do
-        ' nothing. Dispose(False) only sets i and leaves the transaction and connection as they
-        ' are.
-        If Not i Then
+        ' Cleanup runs at most once, because m_bDisposed is set on the first call and later calls
+        ' do nothing. Dispose(False) only sets m_bDisposed and leaves the transaction and
+        ' connection as they are.
+        If Not m_bDisposed Then
             If disposeManaged Then
                 ' cleanup managed objects by calling their dispose method
                 If Not IsNothing(m_Transaction) Then
@@ -348,7 +348,7 @@ Public MustInherit Class CDataClientBase
             End If
 
             ' release unmanaged objects here
-            i = True
+            m_bDisposed = True
         End If
     End Sub
 #End Region
