@@ -36,10 +36,9 @@ Public MustInherit Class CDataClientBase
 
             If Not IsNothing(m_Transaction) And Not IsNothing(m_TransactionConn) Then
                 If Not IsNothing(m_Transaction.Connection) Then
-                    ' ConnectionState.Closed is 0, so this requires the connection to be neither
-                    ' closed nor broken. A transaction whose Connection is Nothing never counts as
-                    ' open.
-                    If m_Transaction.Connection.State <> 0 And m_Transaction.Connection.State <> ConnectionState.Broken Then
+                    ' The connection must be neither closed nor broken. A transaction whose
+                    ' Connection is Nothing never counts as open.
+                    If m_Transaction.Connection.State <> ConnectionState.Closed And m_Transaction.Connection.State <> ConnectionState.Broken Then
                         _bOpen = True
                     End If
                 End If
