@@ -426,7 +426,7 @@ Public Class CDelimitedFile : Inherits CTextFile
     ''' </summary>
     Public Overloads Overridable Function WriteFile(sw As StreamWriter, ByVal matchColumnName As Regex, ByVal qualifyStrings As Boolean) As Integer
 
-        Dim colWidths(1) As Object
+        Dim rowValues(1) As Object
         Dim colValue As String
         Dim row As Integer = 0
 
@@ -436,23 +436,22 @@ Public Class CDelimitedFile : Inherits CTextFile
 
         For Each oDataRow As DataRow In m_dtData.Rows
 
-            If colWidths IsNot Nothing Then
-                Array.Clear(colWidths, 0, colWidths.GetUpperBound(0))
+            If rowValues IsNot Nothing Then
+                Array.Clear(rowValues, 0, rowValues.GetUpperBound(0))
             End If
-            ' colWidths holds the current row's values, not widths.
-            colWidths = oDataRow.ItemArray
+            rowValues = oDataRow.ItemArray
             Dim wroteColumn As Boolean = False
 
-            For col As Integer = 0 To colWidths.GetUpperBound(0)
+            For col As Integer = 0 To rowValues.GetUpperBound(0)
                 If matchColumnName Is Nothing OrElse matchColumnName.IsMatch(m_dtData.Columns(col).ColumnName) Then
 
-                    If IsDBNull(colWidths(col)) Then
+                    If IsDBNull(rowValues(col)) Then
 
                         colValue = ""
 
                     Else
 
-                        colValue = CType(colWidths(col), String)
+                        colValue = CType(rowValues(col), String)
 
                     End If
 
