@@ -678,7 +678,6 @@ Public Class FtpClient
         Catch ex As WebException
             ' Every failure path stores the exception and sets the completion event. Without the
             ' Set, the thread blocked in WaitOne would never wake.
-            Dim status As WebExceptionStatus = ex.Status
             state.OperationException = ex
             state.OperationComplete.Set()
             canceled = True
