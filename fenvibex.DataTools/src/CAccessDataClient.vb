@@ -294,7 +294,7 @@ Partial Public Class CAccessDataClient
         Dim oCommand As New OleDbCommand(_sSQL)
         oCommand.CommandType = CommandType.Text
 
-        Return Me.ExecuteNonQuery(DirectCast(oCommand, IDbCommand))
+        Return Me.ExecuteNonQuery(oCommand)
     End Function
 
     Public Overrides Function ExecuteNonQuery(ByVal _oCommand As System.Data.IDbCommand) As Integer
@@ -324,7 +324,7 @@ Partial Public Class CAccessDataClient
     Public Overrides Function ExecuteReader(ByVal _sSQL As String, ByVal _nCommandType As System.Data.CommandType) As System.Data.IDataReader
         Dim oCommand As New OleDbCommand(_sSQL)
         oCommand.CommandType = _nCommandType
-        Return Me.ExecuteReader(DirectCast(oCommand, System.Data.IDbCommand))
+        Return Me.ExecuteReader(oCommand)
     End Function
 
     Public Overrides Function ExecuteReader(ByVal _sSQL As String) As System.Data.IDataReader

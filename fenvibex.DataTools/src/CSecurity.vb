@@ -262,7 +262,7 @@ Public Class CSecurity
         Dim Cryptor As ICryptoTransform = Nothing
         Dim buffer(BUFFSZ) As Byte
         Dim Success As Boolean = False
-        Dim Alg As SymmetricAlgorithm = CType(getProvider(), SymmetricAlgorithm)
+        Dim Alg As SymmetricAlgorithm = getProvider()
         Dim exFound As Exception = Nothing
         Dim HASH As SHA512Managed = CType(SHA512.Create(), SHA512Managed)
         Dim HASH_BYTES As Integer = HASH.HashSize / 8

@@ -11,7 +11,7 @@ Public Module MathExtensions
 	''' <param name="num">A number.</param>
 	Public Function RoundTen(ByVal num as Nullable(Of Decimal)) as Nullable(Of Integer)
 		' Nothing in gives Nothing out.
-		If Not num.HasValue Then Return DirectCast(Nothing,Nullable(Of Integer))
+		If Not num.HasValue Then Return Nothing
 		Return RoundTen(num.Value)
 	end Function
 
