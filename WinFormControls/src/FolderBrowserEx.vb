@@ -62,13 +62,13 @@ Public Class FolderBrowserEx : Inherits FolderBrowser
             If Not (m_treeviewHwnd = IntPtr.Zero) Then
                 ' Now that we have the TreeView handle, get the handle of the HTREEITEM
                 If m_treeviewItem = IntPtr.Zero Then
-                    m_treeviewItem = WindowsAPI.SendMessage(New HandleRef(Nothing, m_treeviewHwnd), 4362, New IntPtr(9), IntPtr.Zero)
+                    m_treeviewItem = WindowsAPI.SendMessage(New HandleRef(Nothing, m_treeviewHwnd), WindowsAPI.TVM_GETNEXTITEM, New IntPtr(WindowsAPI.TVGN_CARET), IntPtr.Zero)
                 End If
             End If
 
             If Not (m_treeviewItem = IntPtr.Zero) Then
                 ' Once we have the HTREEITEM, bring it into view
-                Dim retVal As Integer = WindowsAPI.SendMessage(New HandleRef(Nothing, m_treeviewHwnd), 4372, IntPtr.Zero, m_treeviewItem)
+                Dim retVal As Integer = WindowsAPI.SendMessage(New HandleRef(Nothing, m_treeviewHwnd), WindowsAPI.TVM_ENSUREVISIBLE, IntPtr.Zero, m_treeviewItem)
                 ' A nonzero result means the item was brought into view. Clearing the retries and
                 ' stopping the timer ends the polling.
                 If Not (retVal = 0) Then
