@@ -315,7 +315,7 @@ Public Property [ReadOnly]() As Boolean
     End Set
     Get
       If (m_BindingSource IsNot Nothing) Then
-        Return DirectCast(DirectCast(m_BindingSource.DataSource, DataTable), DataTable)
+        Return DirectCast(m_BindingSource.DataSource, DataTable)
       Else
         Return Nothing
       End If
@@ -378,7 +378,7 @@ Public Property [ReadOnly]() As Boolean
   ''' or replace it, and setting NewObject to Nothing suppresses the add.
   ''' </summary>
   Private Function NewObject() As AddingNewEventArgs
-    Dim e As New AddingNewEventArgs(CType(Me.DataSource.NewRow, DataRow))
+    Dim e As New AddingNewEventArgs(Me.DataSource.NewRow)
     RaiseEvent InitializeNewObject(Me, e)
     Return e
   End Function
@@ -510,7 +510,7 @@ Public Property [ReadOnly]() As Boolean
 
   Private Sub dgv_RowHeightInfoNeeded(ByVal sender As Object, ByVal e As DataGridViewRowHeightInfoNeededEventArgs) Handles dgv.RowHeightInfoNeeded
     ' Forces every row to the template height whenever that height is positive.
-    If Me.dgv.RowTemplate IsNot Nothing AndAlso (Not Me.dgv.RowTemplate.Height <= 0) AndAlso (e.Height <> CInt(Me.dgv.RowTemplate.Height)) Then
+    If Me.dgv.RowTemplate IsNot Nothing AndAlso (Not Me.dgv.RowTemplate.Height <= 0) AndAlso (e.Height <> Me.dgv.RowTemplate.Height) Then
       e.Height = Me.dgv.RowTemplate.Height
     End If
   End Sub
