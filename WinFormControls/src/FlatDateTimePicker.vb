@@ -540,9 +540,8 @@ Public Class FlatDateTimePicker
             Case WM_CHAR
                 Dim i As Int32 = m.WParam.ToInt32
                 Dim c As Char = Convert.ToChar(i)
-                ' 32 is the space character. Space toggles the box instead of reaching the base,
-                ' but KeyPress is still raised.
-                If i = Convert.ToInt32(32) Then
+                ' Space toggles the box instead of reaching the base, but KeyPress is still raised.
+                If i = Convert.ToInt32(Keys.Space) Then
                     'Handle the space bar by toggling
                     OnKeyPress(New System.Windows.Forms.KeyPressEventArgs(c))
                     Checked = Not Checked
