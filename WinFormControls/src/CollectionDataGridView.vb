@@ -1166,7 +1166,6 @@ Public Class CollectionDataGridView
     End Sub
     Private Sub dgv_DataError(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles dgv.DataError
         If StoreParsedValue(Me.dgv, e) Then Return
-        Dim err As Exception = e.Exception
         If e.ColumnIndex >= 0 And e.RowIndex >= 0 Then
             Dim cell As DataGridViewCell = Me.dgv(e.ColumnIndex, e.RowIndex)
             ' Only the first error on a cell shows a message box. Repeated errors on an already

@@ -440,7 +440,6 @@ Public Property [ReadOnly]() As Boolean
   ''' </summary>
   Private Sub dgv_DataError(ByVal sender As Object, ByVal e As DataGridViewDataErrorEventArgs) Handles dgv.DataError
     If StoreParsedValue(Me.dgv, e) Then Exit Sub
-    Dim er As Exception = e.Exception
     If (e.ColumnIndex >= 0) And (e.RowIndex >= 0) Then         ' if we have column and row indexes
       If (Me.dgv.Rows(e.RowIndex).DataBoundItem Is Nothing OrElse TryCast(Me.dgv.Rows(e.RowIndex).DataBoundItem.Row, DataRow).RowState <> DataRowState.Added) Then       ' and if we did not just attempt to add a row
         Dim cell As DataGridViewCell = Me.dgv(e.ColumnIndex, e.RowIndex)                                ' get the cell
