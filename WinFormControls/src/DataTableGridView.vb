@@ -653,7 +653,7 @@ Public Property [ReadOnly]() As Boolean
   ''' Hooks FormClosing on the hosting form once. The walk climbs ParentForm/Parent until it reaches
   ''' a Form or runs out.
   ''' </summary>
-  Private Sub CollectionDataGridView_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+  Private Sub DataTableGridView_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
     ' Add a save on close if dirty prompt event
     If m_Form Is Nothing Then
