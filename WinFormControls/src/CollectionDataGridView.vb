@@ -596,9 +596,9 @@ Public Class CollectionDataGridView
         ' Does nothing when no DataSource has been assigned or when the control is read-only.
         If Not Me.BindingSource Is Nothing AndAlso Not Me.ReadOnly Then
             ' Add Item to data source.
-            Dim obj As Integer = Me.BindingSource.Add(dbObj)
+            Dim index As Integer = Me.BindingSource.Add(dbObj)
             ' Set the current cell = new record.  Does not seem to set current position for some reason
-            Me.BindingSource.Position = obj
+            Me.BindingSource.Position = index
 
             ' Set the grid's current cell to a new record and begin editing
             If Not Me.dgv.CurrentCell Is Nothing Then Me.BeginEdit(True)
