@@ -289,7 +289,7 @@ Public Class ExplorerTreeView
         ' failure.
         Try
 
-            Dim fso As FileInfo
+            Dim fi As FileInfo
             Dim nd As TreeNode
             Dim di As DirectoryInfo
             ' Folders are added before files, so they appear first under each node.
@@ -322,16 +322,16 @@ Public Class ExplorerTreeView
                     Dim saFiles() As String
                     saFiles = Directory.GetFiles(_strPath, sPattern)
                     For Each strPath As String In saFiles
-                        fso = New FileInfo(strPath)
-                        nd = _rootNode.Nodes.Add(fso.Name)
+                        fi = New FileInfo(strPath)
+                        nd = _rootNode.Nodes.Add(fi.Name)
                         nd.ImageIndex = getImageIndex(strPath)
                         nd.SelectedImageIndex = nd.ImageIndex
                         nd.Tag = New Hashtable
-                        DirectCast(nd.Tag, Hashtable)(TagItem.PATH) = fso.FullName
+                        DirectCast(nd.Tag, Hashtable)(TagItem.PATH) = fi.FullName
                         DirectCast(nd.Tag, Hashtable)(TagItem.ISDIR) = Boolean.FalseString
                         If m_SelectedNodes Is Nothing Then
                             DirectCast(nd.Tag, Hashtable)(TagItem.TRAVCHK) = Boolean.TrueString
-                        ElseIf FindSelectedNode(fso.FullName) Then
+                        ElseIf FindSelectedNode(fi.FullName) Then
                             DirectCast(nd.Tag, Hashtable)(TagItem.TRAVCHK) = Boolean.FalseString
                             'Flag that we don't want
                             'to fire the checkstate change event
