@@ -596,9 +596,9 @@ Public Class CollectionDataGridView
         ' Does nothing when no DataSource has been assigned or when the control is read-only.
         If Not Me.BindingSource Is Nothing AndAlso Not Me.ReadOnly Then
             ' Add Item to data source.
-            Dim obj As Integer = Me.BindingSource.Add(dbObj)
+            Dim index As Integer = Me.BindingSource.Add(dbObj)
             ' Set the current cell = new record.  Does not seem to set current position for some reason
-            Me.BindingSource.Position = obj
+            Me.BindingSource.Position = index
 
             ' Set the grid's current cell to a new record and begin editing
             If Not Me.dgv.CurrentCell Is Nothing Then Me.BeginEdit(True)
@@ -1166,7 +1166,6 @@ Public Class CollectionDataGridView
     End Sub
     Private Sub dgv_DataError(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles dgv.DataError
         If StoreParsedValue(Me.dgv, e) Then Return
-        Dim err As Exception = e.Exception
         If e.ColumnIndex >= 0 And e.RowIndex >= 0 Then
             Dim cell As DataGridViewCell = Me.dgv(e.ColumnIndex, e.RowIndex)
             ' Only the first error on a cell shows a message box. Repeated errors on an already

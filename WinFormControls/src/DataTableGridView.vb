@@ -315,7 +315,7 @@ Public Property [ReadOnly]() As Boolean
     End Set
     Get
       If (m_BindingSource IsNot Nothing) Then
-        Return DirectCast(DirectCast(m_BindingSource.DataSource, DataTable), DataTable)
+        Return DirectCast(m_BindingSource.DataSource, DataTable)
       Else
         Return Nothing
       End If
@@ -378,7 +378,7 @@ Public Property [ReadOnly]() As Boolean
   ''' or replace it, and setting NewObject to Nothing suppresses the add.
   ''' </summary>
   Private Function NewObject() As AddingNewEventArgs
-    Dim e As New AddingNewEventArgs(CType(Me.DataSource.NewRow, DataRow))
+    Dim e As New AddingNewEventArgs(Me.DataSource.NewRow)
     RaiseEvent InitializeNewObject(Me, e)
     Return e
   End Function
@@ -440,7 +440,6 @@ Public Property [ReadOnly]() As Boolean
   ''' </summary>
   Private Sub dgv_DataError(ByVal sender As Object, ByVal e As DataGridViewDataErrorEventArgs) Handles dgv.DataError
     If StoreParsedValue(Me.dgv, e) Then Exit Sub
-    Dim er As Exception = e.Exception
     If (e.ColumnIndex >= 0) And (e.RowIndex >= 0) Then         ' if we have column and row indexes
       If (Me.dgv.Rows(e.RowIndex).DataBoundItem Is Nothing OrElse TryCast(Me.dgv.Rows(e.RowIndex).DataBoundItem.Row, DataRow).RowState <> DataRowState.Added) Then       ' and if we did not just attempt to add a row
         Dim cell As DataGridViewCell = Me.dgv(e.ColumnIndex, e.RowIndex)                                ' get the cell
@@ -510,7 +509,7 @@ Public Property [ReadOnly]() As Boolean
 
   Private Sub dgv_RowHeightInfoNeeded(ByVal sender As Object, ByVal e As DataGridViewRowHeightInfoNeededEventArgs) Handles dgv.RowHeightInfoNeeded
     ' Forces every row to the template height whenever that height is positive.
-    If Me.dgv.RowTemplate IsNot Nothing AndAlso (Not Me.dgv.RowTemplate.Height <= 0) AndAlso (e.Height <> CInt(Me.dgv.RowTemplate.Height)) Then
+    If Me.dgv.RowTemplate IsNot Nothing AndAlso (Not Me.dgv.RowTemplate.Height <= 0) AndAlso (e.Height <> Me.dgv.RowTemplate.Height) Then
       e.Height = Me.dgv.RowTemplate.Height
     End If
   End Sub
@@ -654,7 +653,7 @@ Public Property [ReadOnly]() As Boolean
   ''' Hooks FormClosing on the hosting form once. The walk climbs ParentForm/Parent until it reaches
   ''' a Form or runs out.
   ''' </summary>
-  Private Sub CollectionDataGridView_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+  Private Sub DataTableGridView_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
     ' Add a save on close if dirty prompt event
     If m_Form Is Nothing Then
