@@ -69,7 +69,7 @@ Public Class DataTableGridView
 
 #Region "Public Interface"
   ''' <summary>
-  ''' Create an instance of the collection view grid
+  ''' Create an instance of the data table grid
   ''' </summary>
   ''' <remarks></remarks>
   Public Sub New()

@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports System.ComponentModel
 
 ''' <summary>
-''' NumericTextEditingControl is the text editing control for the DataGridViewNetCell
+''' NumericTextEditingControl is the text editing control for the DataGridViewNumberTextCell
 ''' </summary>
 Public Class NumericTextEditingControl
     Inherits txtNumericInput
