@@ -2,7 +2,8 @@ Imports System.Net.Sockets
 Imports fenvibex.DataTools.Ftp
 
 ' The FTP client that the Manager's Receive Data and Transmit Data screens use, against Debian's
-' pyftpdlib server started on 127.0.0.1 for the test.
+' pyftpdlib server started on 127.0.0.1 for the test; Transmit Data also sends into a folder that
+' already exists and holds many folders.
 Public Class FtpClientTests
     Implements IDisposable
 
@@ -63,6 +64,21 @@ Public Class FtpClientTests
             Assert.False(File.Exists(Path.Combine(m_root, "upload", "site1", local.Name)))
             copy.Delete()
         End Using
+        local.Delete()
+    End Sub
+
+    <Fact>
+    Public Sub SendsIntoAnExistingFolderThatHoldsTenFolders()
+        ' Ten subfolders give the site folder a link count of 12 in the Unix listing of its parent.
+        For i As Integer = 1 To 10
+            Directory.CreateDirectory(Path.Combine(m_root, "upload", "site1", "month" & i))
+        Next
+        Dim local As New FileInfo(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".zip"))
+        File.WriteAllText(local.FullName, "report")
+        Using ftp As New FtpClient("127.0.0.1:" & m_port, "tester", "secret")
+            Assert.True(ftp.SendFile("//upload/site1", local, True))
+        End Using
+        Assert.True(File.Exists(Path.Combine(m_root, "upload", "site1", local.Name)))
         local.Delete()
     End Sub
 
