@@ -53,59 +53,6 @@ Public Class ControlFaultTests
         End Using
     End Sub
 
-    Private Class KeyedPasswordTextBox
-        Inherits PasswordTextBox
-        ''' <summary>
-        ''' The character as the message loop hands it on (WM_CHAR).
-        ''' </summary>
-        Public Sub Press(ByVal c As Char)
-            WndProc(Message.Create(Handle, &H102, New IntPtr(AscW(c)), IntPtr.Zero))
-        End Sub
-    End Class
-
-    ''' <summary>
-    ''' A form with the password box focused and a button to move the focus to.
-    ''' </summary>
-    Private Shared Function Host(ByVal box As PasswordTextBox) As Form
-        Dim f As New Form
-        f.Controls.Add(box)
-        f.Controls.Add(New Button With {.Top = 40})
-        f.Show()
-        box.Focus()
-        Return f
-    End Function
-
-    <Fact>
-    Public Sub A_password_is_confirmed_again_after_backspace_and_a_cancel_is_reported()
-        Dim results As New List(Of DialogResult)
-        Using box As New PasswordTextBox, f As Form = Host(box)
-            AddHandler box.PasswordConfirmResult, Sub(s, r) results.Add(r)
-            box.Text = "old"
-            box.Text = "typo"
-            Dialogs.AnswerNext(Of PasswordConfirm)(Sub(dlg) Dialogs.Find(Of Button)(dlg, Function(b) b.Text = "Cancel").PerformClick())
-            Dialogs.Find(Of Button)(f).Focus()
-            Assert.Equal({DialogResult.Cancel}, results.ToArray())
-            Assert.Equal("old", box.Text)
-        End Using
-
-        Using box As New KeyedPasswordTextBox, f As Form = Host(box)
-            box.Text = "old"
-            box.Text = "n3w"
-            Dialogs.AnswerNext(Of PasswordConfirm)(Sub(dlg)
-                                                       Dialogs.Find(Of PasswordTextBox)(dlg).Text = "n3w"
-                                                       Dialogs.Find(Of Button)(dlg, Function(b) b.Text = "OK").PerformClick()
-                                                   End Sub)
-            Dialogs.Find(Of Button)(f).Focus()
-            Assert.True(box.PasswordConfirmed)
-            box.Select(box.TextLength, 0)
-            box.Press(ChrW(8))
-            Assert.Equal("n3", box.Text)
-            Assert.False(box.PasswordConfirmed)
-            ' Put back, so that closing the form asks nothing.
-            box.Text = "n3w"
-        End Using
-    End Sub
-
     <Fact>
     Public Sub ProgressBarEx_shows_a_value_past_the_Integer_range()
         ' A transfer of a 3 GB file, two thirds done.

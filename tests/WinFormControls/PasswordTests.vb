@@ -65,4 +65,42 @@ Public Class PasswordTests
         End Using
         Assert.Equal({DialogResult.None, DialogResult.OK}, answers.ToArray())
     End Sub
+
+    Private Class KeyedPasswordTextBox
+        Inherits PasswordTextBox
+        ''' <summary>
+        ''' The character as the message loop hands it on (WM_CHAR).
+        ''' </summary>
+        Public Sub Press(ByVal c As Char)
+            WndProc(Message.Create(Handle, &H102, New IntPtr(AscW(c)), IntPtr.Zero))
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub A_password_is_confirmed_again_after_backspace_and_a_cancel_is_reported()
+        Dim results As New List(Of DialogResult)
+        Using box As New PasswordTextBox, f As Form = Host(box)
+            AddHandler box.PasswordConfirmResult, Sub(s, r) results.Add(r)
+            box.Text = "old"
+            box.Text = "typo"
+            ConfirmWith("typo", False)
+            Dialogs.Find(Of Button)(f).Focus()
+            Assert.Equal({DialogResult.Cancel}, results.ToArray())
+            Assert.Equal("old", box.Text)
+        End Using
+
+        Using box As New KeyedPasswordTextBox, f As Form = Host(box)
+            box.Text = "old"
+            box.Text = "n3w"
+            ConfirmWith("n3w", True)
+            Dialogs.Find(Of Button)(f).Focus()
+            Assert.True(box.PasswordConfirmed)
+            box.Select(box.TextLength, 0)
+            box.Press(ChrW(8))
+            Assert.Equal("n3", box.Text)
+            Assert.False(box.PasswordConfirmed)
+            ' Put back, so that closing the form asks nothing.
+            box.Text = "n3w"
+        End Using
+    End Sub
 End Class
