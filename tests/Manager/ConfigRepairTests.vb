@@ -25,18 +25,7 @@ Public Class ConfigRepairTests
         Dim dc As fenvibex.DataTools.CDataClient = StandIn.NewClient()
         dc.ExecuteNonQuery("UPDATE [History Codes] SET Description = NULL WHERE HistoryCodeID = 3")
         dc.ExecuteNonQuery("UPDATE [Contact Codes] SET Description = NULL WHERE ContactID = 1")
-        Dim output As String = ""
-        WithWindows(Sub()
-                        Using frm As New RalveFen.frmMain(app)
-                            frm.Show()
-                            Application.DoEvents()
-                            Dim config As ToolStripMenuItem = CType(Find(Of MenuStrip)(frm, "MainMenu").Items("ConfigToolStripMenuItem"), ToolStripMenuItem)
-                            config.DropDownItems("QCReportToolStripMenuItem").PerformClick()
-                            Dim txt As TextBox = Find(Of TextBox)(frm, "txtOutput")
-                            WaitFor(Function() txt.Text.Contains("Report Generated") OrElse txt.Text.Contains("Report Error"), 120)
-                            output = txt.Text
-                        End Using
-                    End Sub, AddressOf SayYes)
+        Dim output As String = RunQCReport(app)
         Assert.True(output.Contains("Finished!"), output)
         Assert.Equal("Consumer Profile Change", CStr(dc.ExecuteScalar("SELECT Description FROM [History Codes] WHERE HistoryCodeID = 3")))
         Assert.Equal("Consumer", CStr(dc.ExecuteScalar("SELECT Description FROM [Contact Codes] WHERE ContactID = 1")))

@@ -73,19 +73,7 @@ Public Class ConfigScreenTests
     <SqlFact>
     Public Sub QcReportChecksAndRepairsTheReportConfigurationBeforeItStarts()
         Dim app As GARVADOR.WindowsForms.cApp = NewApp()
-        Dim output As String = ""
-        WithWindows(Sub()
-                        Using frm As New RalveFen.frmMain(app)
-                            frm.Show()
-                            Application.DoEvents()
-                            Dim menu As MenuStrip = Find(Of MenuStrip)(frm, "MainMenu")
-                            Dim qc As ToolStripItem = CType(menu.Items("ConfigToolStripMenuItem"), ToolStripMenuItem).DropDownItems("QCReportToolStripMenuItem")
-                            qc.PerformClick()
-                            Dim txt As TextBox = Find(Of TextBox)(frm, "txtOutput")
-                            WaitFor(Function() txt.Text.Contains("Report Generated") OrElse txt.Text.Contains("Report Error"), 120)
-                            output = txt.Text
-                        End Using
-                    End Sub, AddressOf SayYes)
+        Dim output As String = RunQCReport(app)
         ' The check ends either having corrected the tables ("Finished!") or finding them right.
         Dim checked As Integer = Math.Max(output.IndexOf("Finished!"), output.IndexOf("Finished Checking Data"))
         Assert.True(checked >= 0 AndAlso checked < output.IndexOf("QC Report"), output)

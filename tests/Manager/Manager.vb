@@ -121,6 +121,33 @@ Public Module Manager
         End While
         Return done()
     End Function
+
+    ''' <summary>
+    ''' Shows the main window, does there what the test asks with its questions answered Yes, and
+    ''' returns the output box's text once a report is done.
+    ''' </summary>
+    Public Function MainWindowOutput(ByVal app As GARVADOR.WindowsForms.cApp, ByVal act As Action(Of RalveFen.frmMain)) As String
+        Dim output As String = ""
+        WithWindows(Sub()
+                        Using frm As New RalveFen.frmMain(app)
+                            frm.Show()
+                            Application.DoEvents()
+                            act(frm)
+                            Dim txt As TextBox = Find(Of TextBox)(frm, "txtOutput")
+                            WaitFor(Function() txt.Text.Contains("Report Generated") OrElse txt.Text.Contains("Report Error"), 120)
+                            output = txt.Text
+                        End Using
+                    End Sub, AddressOf SayYes)
+        Return output
+    End Function
+
+    ''' <summary>Config, Run QC Report on the main window; returns the output box's text once the report is done.</summary>
+    Public Function RunQCReport(ByVal app As GARVADOR.WindowsForms.cApp) As String
+        Return MainWindowOutput(app, Sub(frm)
+                                         Dim config As ToolStripMenuItem = CType(Find(Of MenuStrip)(frm, "MainMenu").Items("ConfigToolStripMenuItem"), ToolStripMenuItem)
+                                         config.DropDownItems("QCReportToolStripMenuItem").PerformClick()
+                                     End Sub)
+    End Function
 End Module
 
 ''' <summary>A theory that needs the SQL Server stand-in, skipped as SqlFact is skipped.</summary>

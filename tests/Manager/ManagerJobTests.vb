@@ -84,26 +84,18 @@ Public Class ManagerJobTests
     ''' questions answered Yes; returns the window's output text.
     ''' </summary>
     Private Function GenerateReport(ByVal app As GARVADOR.WindowsForms.cApp, ByVal code As Integer, ByVal stopDate As Date?) As String
-        Dim output As String = ""
-        WithWindows(Sub()
-                        Using frm As New RalveFen.frmMain(app)
-                            frm.Show()
-                            Dim list As ComboBox = Find(Of ComboBox)(frm, "acReports")
-                            Dim item As Object = list.Items.Cast(Of WinFormControls.cComboBoxItem)().FirstOrDefault(Function(i) CInt(i.Value) = code)
-                            ' A report of another state or kind of centre: listed as BuildReportList lists it there.
-                            If item Is Nothing Then
-                                item = New WinFormControls.cComboBoxItem(code, "Report " & code)
-                                list.Items.Add(item)
-                            End If
-                            list.SelectedItem = item
-                            If stopDate.HasValue Then Find(Of DateTimePicker)(frm, "dtStop").Value = stopDate.Value
-                            Find(Of Button)(frm, "btnDoReport").PerformClick()
-                            Dim txt As TextBox = Find(Of TextBox)(frm, "txtOutput")
-                            WaitFor(Function() txt.Text.Contains("Report Generated") OrElse txt.Text.Contains("Report Error"), 120)
-                            output = txt.Text
-                        End Using
-                    End Sub, AddressOf SayYes)
-        Return output
+        Return MainWindowOutput(app, Sub(frm)
+                                         Dim list As ComboBox = Find(Of ComboBox)(frm, "acReports")
+                                         Dim item As Object = list.Items.Cast(Of WinFormControls.cComboBoxItem)().FirstOrDefault(Function(i) CInt(i.Value) = code)
+                                         ' A report of another state or kind of centre: listed as BuildReportList lists it there.
+                                         If item Is Nothing Then
+                                             item = New WinFormControls.cComboBoxItem(code, "Report " & code)
+                                             list.Items.Add(item)
+                                         End If
+                                         list.SelectedItem = item
+                                         If stopDate.HasValue Then Find(Of DateTimePicker)(frm, "dtStop").Value = stopDate.Value
+                                         Find(Of Button)(frm, "btnDoReport").PerformClick()
+                                     End Sub)
     End Function
 
     ''' <summary>
@@ -165,17 +157,7 @@ Public Class ManagerJobTests
     <SqlFact>
     Public Sub QCReportMenuRunsTheQCReport()
         Dim app As GARVADOR.WindowsForms.cApp = NewApp()
-        Dim output As String = ""
-        WithWindows(Sub()
-                        Using frm As New RalveFen.frmMain(app)
-                            frm.Show()
-                            Dim config As ToolStripMenuItem = CType(Find(Of MenuStrip)(frm, "MainMenu").Items("ConfigToolStripMenuItem"), ToolStripMenuItem)
-                            config.DropDownItems("QCReportToolStripMenuItem").PerformClick()
-                            Dim txt As TextBox = Find(Of TextBox)(frm, "txtOutput")
-                            WaitFor(Function() txt.Text.Contains("Report Generated") OrElse txt.Text.Contains("Report Error"), 120)
-                            output = txt.Text
-                        End Using
-                    End Sub, AddressOf SayYes)
+        Dim output As String = RunQCReport(app)
         Assert.True(output.Contains("Report Generated Successfully"), output)
     End Sub
 
