@@ -48,10 +48,7 @@ Public Class FigureTests
     Public Sub A704ForOneGrantCountsTheGoalsOfAnIntakeThatRunsPastThePeriod()
         Dim month As Date = FreshMonth()
         Dim svc As cService = Seed.Service(Unique("Svc"))
-        Dim grant As New cGrantCode(App.Value.DataClient)
-        grant.GrantCode = Unique("G")
-        grant.GrantName = grant.GrantCode
-        Assert.True(grant.Add())
+        Dim grant As cGrantCode = Seed.Grant(Unique("G"))
         Dim p As cPerson = Seed.Person(Unique("Goal"))
         Seed.History(p, month.AddDays(3), svc.ServiceID)
         Seed.Execute("INSERT INTO [Intake History] (PersonID, GrantID, StartDate, EndDate) VALUES (@p0, @p1, @p2, @p3)", p.PersonID, grant.GrantID, month.AddMonths(-2), month.AddMonths(2))

@@ -44,10 +44,7 @@ Public Class RuleTests
     <SqlFact>
     Public Sub ChosenGrantsLimitTheReportToPeopleWithAnIntakeUnderTheFirst()
         Dim month As Date = FreshMonth()
-        Dim grant As New cGrantCode(App.Value.DataClient)
-        grant.GrantCode = Unique("G")
-        grant.GrantName = grant.GrantCode
-        Assert.True(grant.Add())
+        Dim grant As cGrantCode = Seed.Grant(Unique("G"))
         Dim svc As cService = Seed.Service(Unique("Svc"))
         Dim inGrant As cPerson = Seed.Person(Unique("In"))
         Seed.History(inGrant, month.AddDays(3), svc.ServiceID)
@@ -70,10 +67,7 @@ Public Class RuleTests
         ' A consumer under each of two grants: one met a Self-Advocacy goal in the period, the
         ' other has a Mobility goal in progress.
         For Each aim In {Tuple.Create(1, month.AddDays(10)), Tuple.Create(3, Date.MinValue)}
-            Dim grant As New cGrantCode(App.Value.DataClient)
-            grant.GrantCode = Unique("G")
-            grant.GrantName = grant.GrantCode
-            Assert.True(grant.Add())
+            Dim grant As cGrantCode = Seed.Grant(Unique("G"))
             grantIDs.Add(grant.GrantID)
             Dim p As cPerson = Seed.Person(Unique("Goal"))
             Seed.History(p, month.AddDays(3), svc.ServiceID)

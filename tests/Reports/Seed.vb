@@ -58,14 +58,17 @@ Public Module Seed
     ''' <summary>The grant coded BFS that the RSA Title VII Chapter 2 and BFS reports count under.</summary>
     Public Function BfsGrant() As Integer
         Dim id As Integer = ReportingFunctions.getBFSGrantID(Dc)
-        If id = 0 Then
-            Dim g As New cGrantCode(Dc)
-            g.GrantCode = "BFS"
-            g.GrantName = "BFS"
-            Assert.True(g.Add())
-            id = g.GrantID
-        End If
+        If id = 0 Then id = Grant("BFS").GrantID
         Return id
+    End Function
+
+    ''' <summary>A new grant, named by its code.</summary>
+    Public Function Grant(code As String) As cGrantCode
+        Dim g As New cGrantCode(Dc)
+        g.GrantCode = code
+        g.GrantName = code
+        Assert.True(g.Add())
+        Return g
     End Function
 
     Private Function Connection() As SqlClient.SqlConnection
