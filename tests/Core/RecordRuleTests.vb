@@ -1,8 +1,8 @@
 Imports System.Globalization
 Imports System.Threading
 
-' The rules the record classes rest on when a row is saved again, stored inactive, saved under
-' another culture or deleted with its links.
+' The rules the record classes rest on when a row is saved again, saved under another culture
+' or deleted with its links.
 Public Class RecordRuleTests
 
     Private ReadOnly m_oDc As CDataClientBase = StandIn.NewClient()
@@ -31,23 +31,20 @@ Public Class RecordRuleTests
         Assert.True(transport.Add())
         transport.Notes = "bus pass"
         Assert.True(transport.Update())
-    End Sub
 
-    <SqlFact>
-    Public Sub NewCodesAddedInactiveAreStoredInactive()
-        Dim list As New cMailingListCodes(m_oDc)
-        list.MailingListName = Database.Unique("List ")
-        Dim service As New cService(m_oDc)
-        service.Service = Database.Unique("Service ")
-        Assert.True(list.Add())
-        Assert.True(service.Add())
-
-        Dim storedList As New cMailingListCodes(m_oDc)
-        storedList.Load(list.MailingListID)
-        Dim storedService As New cService(m_oDc)
-        storedService.Load(service.ServiceID)
-        Assert.False(storedList.Active)
-        Assert.False(storedService.Active)
+        ' Load keeps only the digits of a stored phone, so the copy taken after Add or Update must too.
+        Dim attendant As New cAttendantHistory(m_oDc, False) With {.PersonID = 1, .ProviderPhone = "(518) 555-0142"}
+        Dim job As New cEmploymentHistory(m_oDc, False, 1, 1) With {.CompanyPhone = "(518) 555-0143"}
+        attendant.Add()
+        job.Add()
+        attendant.ProviderPhone = "(518) 555-0144"
+        job.CompanyPhone = "(518) 555-0145"
+        Assert.True(attendant.Update())
+        Assert.True(job.Update())
+        attendant.Notes = "weekends"
+        job.JobTitle = "Clerk"
+        Assert.True(attendant.Update())
+        Assert.True(job.Update())
     End Sub
 
     <SqlFact>

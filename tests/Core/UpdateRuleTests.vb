@@ -1,6 +1,6 @@
 ' The rules of Add and Update that the record classes rest on: text is stored as typed, Add
-' stores what it is given, an Update that finds no row keeps its changes, and a saved record can
-' be saved again.
+' stores what it is given, an Update that finds no row keeps its changes, and the links shown
+' follow the record loaded.
 Public Class UpdateRuleTests
 
     Private ReadOnly m_oDc As CDataClientBase = StandIn.NewClient()
@@ -32,6 +32,21 @@ Public Class UpdateRuleTests
         Assert.False(storedUser.Active)
         Assert.True(storedUser.ScreenReaderUser)
         Assert.False(storedStandard.Active)
+
+        ' A mailing list and a service whose Active box is never ticked.
+        Dim list As New cMailingListCodes(m_oDc)
+        list.MailingListName = Database.Unique("List ")
+        Dim service As New cService(m_oDc)
+        service.Service = Database.Unique("Service ")
+        Assert.True(list.Add())
+        Assert.True(service.Add())
+
+        Dim storedList As New cMailingListCodes(m_oDc)
+        storedList.Load(list.MailingListID)
+        Dim storedService As New cService(m_oDc)
+        storedService.Load(service.ServiceID)
+        Assert.False(storedList.Active)
+        Assert.False(storedService.Active)
     End Sub
 
     <SqlFact>
@@ -49,23 +64,6 @@ Public Class UpdateRuleTests
         job.JobTitle = "Clerk"
         Assert.False(job.Update(False))
         Assert.True(job.HasChanges)
-    End Sub
-
-    <SqlFact>
-    Public Sub PhoneTypedWithPunctuationIsSavedAgain()
-        ' Load keeps only the digits of a stored phone, so the copy taken after Add or Update must too.
-        Dim attendant As New cAttendantHistory(m_oDc, False) With {.PersonID = 1, .ProviderPhone = "(518) 555-0142"}
-        Dim job As New cEmploymentHistory(m_oDc, False, 1, 1) With {.CompanyPhone = "(518) 555-0143"}
-        attendant.Add()
-        job.Add()
-        attendant.ProviderPhone = "(518) 555-0144"
-        job.CompanyPhone = "(518) 555-0145"
-        Assert.True(attendant.Update())
-        Assert.True(job.Update())
-        attendant.Notes = "weekends"
-        job.JobTitle = "Clerk"
-        Assert.True(attendant.Update())
-        Assert.True(job.Update())
     End Sub
 
     <SqlFact>
