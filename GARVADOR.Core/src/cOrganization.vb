@@ -855,10 +855,7 @@ Public Class cOrganization
                 m_UpdateHash.Clear()
 
                 ' Rebuild the OriginalHashCode, with the phones in the digits-only form that Load gives them
-                m_sPhone = StringFormatting.MakeNumeric(m_sPhone)
-                m_sExtension = StringFormatting.MakeNumeric(m_sExtension)
-                m_sFax = StringFormatting.MakeNumeric(m_sFax)
-                m_sTTY = StringFormatting.MakeNumeric(m_sTTY)
+                TakePhonesAsLoaded()
                 m_OriginalHashCode = Me.ToString.GetHashCode()
 
                 ' Record is no longer new.
@@ -878,6 +875,17 @@ Public Class cOrganization
 
         Return bReturnValue
     End Function
+
+    ''' <summary>
+    ''' Holds the phones in the digits-only form that Load gives them, so a baseline taken after
+    ''' a save matches the row as a reload reads it.
+    ''' </summary>
+    Private Sub TakePhonesAsLoaded()
+        m_sPhone = StringFormatting.MakeNumeric(m_sPhone)
+        m_sExtension = StringFormatting.MakeNumeric(m_sExtension)
+        m_sFax = StringFormatting.MakeNumeric(m_sFax)
+        m_sTTY = StringFormatting.MakeNumeric(m_sTTY)
+    End Sub
 
     ''' <summary>
     ''' Replace-all: every keyword link for this organisation is deleted, then one row is
@@ -1203,10 +1211,7 @@ Public Class cOrganization
             m_UpdateHash.Clear()
 
             ' Rebuild the OriginalHashCode, with the phones in the digits-only form that Load gives them
-            m_sPhone = StringFormatting.MakeNumeric(m_sPhone)
-            m_sExtension = StringFormatting.MakeNumeric(m_sExtension)
-            m_sFax = StringFormatting.MakeNumeric(m_sFax)
-            m_sTTY = StringFormatting.MakeNumeric(m_sTTY)
+            TakePhonesAsLoaded()
             m_OriginalHashCode = Me.ToString.GetHashCode()
 
             ' Update keywords after the record is created.

@@ -124,13 +124,7 @@ Partial Public Class cPerson
             ' digits-only form that Load gives them, so the baseline below matches the row.
             If ContactID = 0 Then ContactID = Constants.ContactTypes.IandR
             If CommFormatID = 0 Then CommFormatID = 1
-            m_sWorkPhone = StringFormatting.MakeNumeric(m_sWorkPhone)
-            m_sExtension = StringFormatting.MakeNumeric(m_sExtension)
-            m_sTTY = StringFormatting.MakeNumeric(m_sTTY)
-            m_sFax = StringFormatting.MakeNumeric(m_sFax)
-            m_sCellPhone = StringFormatting.MakeNumeric(m_sCellPhone)
-            m_sHomePhone = StringFormatting.MakeNumeric(m_sHomePhone)
-            m_sSSN = StringFormatting.MakeNumeric(m_sSSN)
+            TakePhonesAsLoaded()
             m_UpdateHash.Clear()
 
             ' This is the baseline for spotting later edits. It is taken from the text form after

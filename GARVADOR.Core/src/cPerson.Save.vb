@@ -206,13 +206,7 @@ Partial Public Class cPerson
 			m_UpdateHash.Clear()
 			' From now on the baseline is the state just written, so the next Update compares
 			' against it, with the phones and SSN in the digits-only form that Load gives them.
-			m_sWorkPhone = StringFormatting.MakeNumeric(m_sWorkPhone)
-			m_sExtension = StringFormatting.MakeNumeric(m_sExtension)
-			m_sTTY = StringFormatting.MakeNumeric(m_sTTY)
-			m_sFax = StringFormatting.MakeNumeric(m_sFax)
-			m_sCellPhone = StringFormatting.MakeNumeric(m_sCellPhone)
-			m_sHomePhone = StringFormatting.MakeNumeric(m_sHomePhone)
-			m_sSSN = StringFormatting.MakeNumeric(m_sSSN)
+			TakePhonesAsLoaded()
 			m_OriginalHashCode = ToString.GetHashCode
 
 			' Each sync commits in its own transaction, apart from the People update above.
@@ -226,6 +220,20 @@ Partial Public Class cPerson
 
 		Return bReturn
 	End Function
+
+	''' <summary>
+	''' Holds the phones and SSN in the digits-only form that Load gives them, so a baseline
+	''' taken after a save matches the row as a reload reads it.
+	''' </summary>
+	Private Sub TakePhonesAsLoaded()
+		m_sWorkPhone = StringFormatting.MakeNumeric(m_sWorkPhone)
+		m_sExtension = StringFormatting.MakeNumeric(m_sExtension)
+		m_sTTY = StringFormatting.MakeNumeric(m_sTTY)
+		m_sFax = StringFormatting.MakeNumeric(m_sFax)
+		m_sCellPhone = StringFormatting.MakeNumeric(m_sCellPhone)
+		m_sHomePhone = StringFormatting.MakeNumeric(m_sHomePhone)
+		m_sSSN = StringFormatting.MakeNumeric(m_sSSN)
+	End Sub
 
 	Private Sub UpdateKeywords()
 		' Needs a stored person. With PersonID 0 or less nothing is synced.
