@@ -51,14 +51,7 @@ Public Class txtSocialInput
             If IsValid Then
                 SelectAll()
             Else
-                SelectionStart = Text.Length
-                If SelectionStart > 4 Then
-                    SelectionStart += 1
-                End If
-                If SelectionStart > 2 Then
-                    SelectionStart += 1
-                End If
-                SelectionLength = 0
+                PutCaretAfterLastDigit()
             End If
         End If
     End Sub
@@ -157,6 +150,24 @@ Public Class txtSocialInput
     End Property
 
     ''' <summary>
+    ''' Puts the caret after the last digit, with nothing selected.
+    ''' </summary>
+    Private Sub PutCaretAfterLastDigit()
+        ' Text counts digits only, but SelectionStart counts display positions, which
+        ' include dashes after the 3rd and 5th digits. The order of the two steps matters.
+        ' For example, 5 digits become 6 and then 7, and 3 digits become 4. With the steps
+        ' swapped, 4 digits would become 6 instead of 5.
+        SelectionStart = Text.Length
+        If SelectionStart > 4 Then
+            SelectionStart += 1
+        End If
+        If SelectionStart > 2 Then
+            SelectionStart += 1
+        End If
+        SelectionLength = 0
+    End Sub
+
+    ''' <summary>
     ''' Sets the error or normal colour. When showMessage is True, it also refocuses the box, places
     ''' the caret after the last digit and shows the message.
     ''' </summary>
@@ -167,18 +178,7 @@ Public Class txtSocialInput
             ForeColor = cErrColor
             If (showMessage) Then
                 Focus()
-                ' Text counts digits only, but SelectionStart counts display positions, which
-                ' include dashes after the 3rd and 5th digits. The order of the two steps matters.
-                ' For example, 5 digits become 6 and then 7, and 3 digits become 4. With the steps
-                ' swapped, 4 digits would become 6 instead of 5.
-                SelectionStart = Text.Length
-                If SelectionStart > 4 Then
-                    SelectionStart += 1
-                End If
-                If SelectionStart > 2 Then
-                    SelectionStart += 1
-                End If
-                SelectionLength = 0
+                PutCaretAfterLastDigit()
 
                 ' The message is shown only when ToolTipText is set.
                 If (Not String.IsNullOrEmpty(ToolTipText)) Then
