@@ -268,32 +268,13 @@ Partial Public Class frmMain
         ' CountyIDs is an empty string when All Counties is checked or nothing is selected.
         ' Otherwise it holds the selected IDs joined by commas, e.g. "3,7" for IDs 3 and 7.
         Dim sCounties As String = ""
-        Dim sValues As String = ""
-        If Not Me.chkAllCounties.Checked Then
-            For Each row As DataRowView In Me.lstCounty.SelectedItems
-                sValues &= row("CountyID") & ","
-            Next
-
-            If sValues.Length > 0 Then
-                ' This drops the trailing comma left by the loop above.
-                sCounties = sValues.Remove(sValues.Length - 1, 1)
-            End If
-        End If
+        If Not Me.chkAllCounties.Checked Then sCounties = getSelectedCounties()
         args.Add("CountyIDs", sCounties)
 
         ' GrantIDs follows the same rule: empty for all grants or no selection, otherwise
         ' comma-joined IDs.
         Dim sGrants As String = ""
-        Dim sGrantValues As String = ""
-        If Not Me.chkAllGrants.Checked Then
-            For Each row As DataRowView In Me.lstGrants.SelectedItems
-                sGrantValues &= row("GrantID") & ","
-            Next
-
-            If sGrantValues.Length > 0 Then
-                sGrants = sGrantValues.Remove(sGrantValues.Length - 1, 1)
-            End If
-        End If
+        If Not Me.chkAllGrants.Checked Then sGrants = getSelectedGrants()
         args.Add("GrantIDs", sGrants)
 
         'Only use this for certain grant ids (Exclude CARES)
