@@ -85,15 +85,10 @@ Partial Public Class cPerson
                     IIf(m_bEstimatedDOB <> 0, m_bEstimatedDOB, 0) & ", " & _
                     IIf(m_bcHomeless <> 0, m_bcHomeless, 0) & ")"
 
-            m_oDataClient.ExecuteNonQuery(sSQL)
-
-            sSQL = "SELECT MAX(PersonID) FROM People"
-
-
-            ' The new row's key is read back as the highest PersonID in the table. The event, the
-            ' initial history entry and the follow-up updates below all depend on this value, so
-            ' it must be read before any of them.
-            m_iPersonID = CInt(m_oDataClient.ExecuteScalar(sSQL))
+            ' The new row's key is read back with the insert, so another user's new person is never
+            ' taken for it. The event, the initial history entry and the follow-up updates below all
+            ' depend on this value, so it must be read before any of them.
+            m_iPersonID = CInt(m_oDataClient.ExecuteInsert(sSQL))
 
             RaiseEvent UniqueIdentifierChanged(Me, New EventArgs)
 

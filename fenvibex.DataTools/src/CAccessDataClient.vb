@@ -290,6 +290,13 @@ Partial Public Class CAccessDataClient
         Return objReturnVal
     End Function
 
+    ' Jet runs one statement per command. @@IDENTITY is kept per connection, and this client
+    ' keeps its one connection open, so the key read is this insert's.
+    Public Overrides Function ExecuteInsert(ByVal _sSQL As String) As Object
+        Me.ExecuteNonQuery(_sSQL)
+        Return Me.ExecuteScalar("SELECT @@IDENTITY")
+    End Function
+
     Public Overrides Function ExecuteNonQuery(ByVal _sSQL As String) As Integer
         Dim oCommand As New OleDbCommand(_sSQL)
         oCommand.CommandType = CommandType.Text

@@ -927,6 +927,14 @@ Public MustInherit Class CDataClientBase
 #Region " Public Function ExecuteNonQuery(string) "
     Public MustOverride Function ExecuteScalar(ByVal _sSQL As String) As Object
 
+    ''' <summary>
+    ''' Runs an INSERT into a table with an identity key and returns the key it gave. The key is
+    ''' read in the same batch, so another client's insert is never taken for it.
+    ''' </summary>
+    Public Overridable Function ExecuteInsert(ByVal _sSQL As String) As Object
+        Return ExecuteScalar(_sSQL & "; SELECT SCOPE_IDENTITY()")
+    End Function
+
     Public MustOverride Function ExecuteNonQuery(ByVal _sSQL As String) As Integer
     Public MustOverride Function ExecuteNonQuery(ByVal _oCommand As System.Data.IDbCommand) As Integer
 

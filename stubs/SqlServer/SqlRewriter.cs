@@ -1,6 +1,6 @@
 // A stand-in for SQL Server, for running and testing the suite here (not part of the product).
 // SqlRewriter turns the SQL that the suite sends (T-SQL and Jet forms) into SQL that SQLite takes,
-// changing only what SQLite cannot read: TOP n, IsNull, + and & joining text, #date# and
+// changing only what SQLite cannot read: TOP n, IsNull, SCOPE_IDENTITY(), + and & joining text, #date# and
 // culture-formatted dates, True/False, Yes/No comparisons with 1, DELETE *, UPDATE ... JOIN ... SET,
 // parenthesised UNION members, N'...' strings. Work is done on tokens outside string literals.
 using System;
@@ -190,6 +190,10 @@ namespace SqlServerStandIn
                     if (p < 0 || !l[p].IsOp(".")) l[i] = new Node(K.Num, x.IsWord("true") ? "-1" : "0");
                 }
             }
+
+            // SCOPE_IDENTITY() -> last_insert_rowid(), which SQLite keeps per connection and restores after a trigger
+            for (int i = 0; i < l.Count; i++)
+                if (l[i].IsWord("scope_identity")) l[i] = new Node(K.Word, "last_insert_rowid");
 
             // IsNull(x) -> (x IS NULL); IsNull(a, b) -> ifnull(a, b)
             for (int i = 0; i < l.Count; i++)
