@@ -461,11 +461,11 @@ Public Class ClassBuilder
 
 		txtWriter.WriteLine(vbTab & vbTab & vbTab & """)""")
 		txtWriter.WriteLine("")
-		txtWriter.WriteLine(vbTab & vbTab & vbTab & "If m_oDataClient.ExecuteNonQuery(mySql) = 1 Then")
-		' The new row's key is read back as the largest key value in the table, so this relies
-		' on keys growing with each insert and on no other insert landing between the two
-		' statements.
-		txtWriter.WriteLine(vbTab & vbTab & vbTab & vbTab & "m_i" & sId & " = Convert.ToInt32(m_oDataClient.ExecuteScalar(""SELECT MAX(" & sId & ") FROM [" & tableName & "]""))")
+		' The new row's key is read back with the insert, so another client's insert is never
+		' taken for it.
+		txtWriter.WriteLine(vbTab & vbTab & vbTab & "Dim oKey As Object = m_oDataClient.ExecuteInsert(mySql)")
+		txtWriter.WriteLine(vbTab & vbTab & vbTab & "If Not IsDBNull(oKey) Then")
+		txtWriter.WriteLine(vbTab & vbTab & vbTab & vbTab & "m_i" & sId & " = Convert.ToInt32(oKey)")
 		txtWriter.WriteLine("")
 		txtWriter.WriteLine(vbTab & vbTab & vbTab & vbTab & "m_bIsNew = False")
 		txtWriter.WriteLine(vbTab & vbTab & vbTab & vbTab & "m_UpdateHash.Clear()")
