@@ -767,12 +767,9 @@ Public Class cMICommunityOutcomes
             sSQL = sSQL.Remove(sSQL.Length - 2, 2)
             sSQL &= ")"
 
-            m_oDataClient.ExecuteNonQuery(sSQL)
-
-            ' After the insert, m_iID is set to the largest ID in the table.
-            sSQL = "SELECT MAX(ID) FROM [CommunityOutcomes]"
-
-            m_iID = CInt(m_oDataClient.ExecuteScalar(sSQL))
+            ' The new row's ID is read back with the insert, so another session's new row is
+            ' never taken for it.
+            m_iID = CInt(m_oDataClient.ExecuteInsert(sSQL))
             m_bIsNew = False
             m_UpdateHash.Clear()
             ' The hash is taken after m_iID is set, because ToString includes the ID. Taking

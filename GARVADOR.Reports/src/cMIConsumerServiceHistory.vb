@@ -357,10 +357,9 @@ Public Class cMIConsumerServiceHistory
             ' Removes the trailing ", " after the last value.
             sSQL = sSQL.Remove(sSQL.Length - 2, 2)
             sSQL &= ")"
-            m_oDataClient.ExecuteNonQuery(sSQL)
-            ' The new ID is read as the largest ID in the table after the insert.
-            sSQL = "SELECT MAX(ID) FROM [ConsumerServiceHistory]"
-            m_iID = m_oDataClient.ExecuteScalar(sSQL)
+            ' The new ID is read back with the insert, so another client's new row is never
+            ' taken for it.
+            m_iID = m_oDataClient.ExecuteInsert(sSQL)
 
             m_bIsNew = False
 

@@ -304,11 +304,9 @@ Public Class cMICommunityActivityHistory
 			' Strips the trailing ", " after the last value.
 			SQL = SQL.Remove(SQL.Length - 2, 2) 'remove the last comma, otherwise we'ed have a syntax error in our update statement
 			SQL &= ")"
-			m_oDataClient.ExecuteNonQuery(SQL)
-
-			' The new record's ID is taken as the highest ID in the table after the insert.
-			SQL = "SELECT MAX(ID) FROM [CommunityActivityHistory]"
-			m_iID = CInt(m_oDataClient.ExecuteScalar(SQL))
+			' The new record's ID is read back with the insert, so another client's new row is
+			' never taken for it.
+			m_iID = CInt(m_oDataClient.ExecuteInsert(SQL))
 
 			m_bIsNew = False
 			m_UpdateHash.Clear()

@@ -1668,11 +1668,9 @@ Public Class clsMIConsumerOutcomes
                ' characters drops that separator before the closing parenthesis.
                SQLStatement = SQLStatement.Remove(SQLStatement.Length - 2, 2)
                SQLStatement &= ")"
-			m_oDataClient.ExecuteNonQuery(SQLStatement)
-			SQLStatement = "SELECT MAX(ID) FROM [ConsumerOutcomes]"
-			' Takes the highest ID in the table as the ID of the row just inserted. CInt
-			' converts the scalar that is returned.
-			m_iID = CInt(m_oDataClient.ExecuteScalar(SQLStatement))
+			' Reads the ID of the row just inserted back with the insert, so another client's
+			' new row is never taken for it. CInt converts the scalar that is returned.
+			m_iID = CInt(m_oDataClient.ExecuteInsert(SQLStatement))
 
 			m_bIsNew = False
 			' The insert wrote every field, so any entries recorded before Add are already in

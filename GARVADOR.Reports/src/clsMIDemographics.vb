@@ -988,12 +988,9 @@ Public Class clsMIDemographics
             strSQL = strSQL.Remove(strSQL.Length - 2, 2)
             strSQL = strSQL & ")"
 
-            m_oDataClient.ExecuteNonQuery(strSQL)
-
-            strSQL = "SELECT MAX(ID) FROM [ConsumerDemographics]"
-            ' The new row's ID is taken as the largest ID in the table, so the row just
-            ' inserted is expected to hold it. Update and Delete then use this ID.
-            m_iID = m_oDataClient.ExecuteScalar(strSQL)
+            ' The new row's ID is read back with the insert, so another client's new row is
+            ' never taken for it. Update and Delete then use this ID.
+            m_iID = m_oDataClient.ExecuteInsert(strSQL)
 
             'Clear the changes register
             m_bIsNew = False
