@@ -125,7 +125,7 @@ Imports fenvibex.DataTools
 
                 ' Apostrophes are doubled so that a ZIP containing a quote still makes a valid
                 ' filter literal.
-                dr("NumberServed") = dTempTable.Compute("Count(Zip)", "Zip = ('" & row("Zip").ToString().Replace("'", "''") & "')")
+                dr("NumberServed") = dTempTable.Compute("Count(Zip)", "Zip = ('" & row("Zip").ToString().Replace("'", "''") & "') AND State = '" & row("State") & "' AND County = '" & row("County") & "'")
                 dr("Zip") = row("Zip")
                 Me.dsGeoProfile.Tables("GeographicClientProfile").Rows.Add(dr)
                 RaiseEventStatusBarIncreaseProgress()

@@ -3,7 +3,8 @@ Imports ClosedXML.Excel
 ' Figures the reports print: the age a person has at the report date, the band of the NY
 ' ACCES-VR form that age falls in, a walk-in counted once, people counted under a shared service
 ' line, referrals still open at the period's end, each case note of the period, a code that has
-' no row, and the goals of an intake that runs past the period.
+' no row, the goals of an intake that runs past the period, and the people of a ZIP counted under
+' each state they live in.
 Public Class FigureTests
 
     Private Shared Function Period(month As Date) As NameValueCollection
@@ -116,5 +117,25 @@ Public Class FigureTests
 
         Dim row = Workbook(report).Worksheet("New Support Parents").RowsUsed().Single(Function(r) r.Cell(3).GetString() = "9")
         Assert.Equal("", row.Cell(1).GetString())
+    End Sub
+
+    <SqlFact>
+    Public Sub GeographicClientProfileCountsAZipUnderEachStateItsPeopleLiveIn()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim zip As String = Unique("Z")
+        For Each state As Integer In {22, 23}
+            Dim p As cPerson = Seed.Person(Unique("Geo"), details:=Sub(x)
+                                                                       x.ZipCode = zip
+                                                                       x.StateID = state
+                                                                   End Sub)
+            Seed.History(p, month.AddDays(2), svc.ServiceID)
+        Next
+
+        Dim report As New cGeographicClientProfile(App.Value, Period(month))
+        Run(report)
+
+        Dim rows = Workbook(report).Worksheet("GeoData").RowsUsed().Where(Function(r) r.Cell(3).GetString() = zip)
+        Assert.Equal({"1", "1"}, rows.Select(Function(r) r.Cell(4).GetString()))
     End Sub
 End Class
