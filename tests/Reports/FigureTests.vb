@@ -3,8 +3,8 @@ Imports ClosedXML.Excel
 ' Figures the reports print: the age a person has at the report date, the band of the NY
 ' ACCES-VR form that age falls in, a walk-in counted once, people counted under a shared service
 ' line, referrals still open at the period's end, each case note of the period, a code that has
-' no row, the goals of an intake that runs past the period, and the people of a ZIP counted under
-' each state they live in.
+' no row, the goals of an intake that runs past the period, the people of a ZIP counted under each
+' state they live in, and the MI compilation's other total read back from the central database.
 Public Class FigureTests
 
     Private Shared Function Period(month As Date) As NameValueCollection
@@ -137,5 +137,23 @@ Public Class FigureTests
 
         Dim rows = Workbook(report).Worksheet("GeoData").RowsUsed().Where(Function(r) r.Cell(3).GetString() = zip)
         Assert.Equal({"1", "1"}, rows.Select(Function(r) r.Cell(4).GetString()))
+    End Sub
+
+    <SqlFact>
+    Public Sub MiDataCompilationReadsTheOtherTotalOfCommunityOutcomesBack()
+        Dim month As Date = FreshMonth()
+        Dim last As Date = month.AddMonths(1).AddDays(-1)
+        Seed.Execute("INSERT INTO [ReportHistory] (ReportStartDate, ReportEndDate) VALUES (@p0, @p1)", month, last)
+        Dim dc As fenvibex.DataTools.CDataClient = StandIn.NewClient()
+        Dim outcomes As New cMICommunityOutcomes(dc)
+        outcomes.ReportID = CInt(dc.ExecuteScalar("SELECT ReportID FROM [ReportHistory] WHERE ReportStartDate = " & dc.FormatDate(month, False)))
+        outcomes.Transportation_Other = 2
+        outcomes.Other_Total = 5
+        Assert.True(outcomes.Add())
+
+        Dim compilation As New cMIDataCompilation(month, last)
+        compilation.FillDSfromSQL(dc, month, last)
+
+        Assert.Equal(5, CInt(compilation.DataSet.Tables("CommunityOutcomes").Rows.Cast(Of DataRow)().Single()("Other_Total")))
     End Sub
 End Class
