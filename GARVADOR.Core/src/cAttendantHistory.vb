@@ -728,13 +728,9 @@ Public Class cAttendantHistory
             sSql = sSql.Remove(sSql.Length - 2, 2)
             sSql &= ")"
 
-            m_oDataClient.ExecuteNonQuery(sSql)
-
-            ' The new key is read back as the largest HID, so this relies on HID growing with each
-            ' insert.
-            sSql = "SELECT MAX(HID) FROM [Attendant History]"
-
-            m_iHID = m_oDataClient.ExecuteScalar(sSql)
+            ' The new key is read back with the insert, so another user's new row is never taken
+            ' for it.
+            m_iHID = m_oDataClient.ExecuteInsert(sSql)
 
             ' People is always updated here, even when nothing changed. Empty joined fields set
             ' that person's hours to Null.

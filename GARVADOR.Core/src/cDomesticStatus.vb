@@ -519,12 +519,9 @@ Public Class cDomesticStatus
 			sSQL = sSQL.Remove(sSQL.Length - 2, 2)
 			sSQL &= ")"
 
-			m_oDataClient.ExecuteNonQuery(sSQL)
-
-			' The record's key is taken as the highest HID in the table once the insert has
-			' run.
-			sSQL = "SELECT MAX(HID) FROM [Domestic Status History]"
-			m_iHID = m_oDataClient.ExecuteScalar(sSQL)
+			' The record's key is read back with the insert, so another user's new row is never
+			' taken for it.
+			m_iHID = m_oDataClient.ExecuteInsert(sSQL)
                m_bIsNew = False
 			' Fields written by the INSERT count as saved, so pending changes are dropped and
 			' a new snapshot taken.

@@ -1036,7 +1036,7 @@ Public Class cEmploymentHistory
 
             Dim sSQL As String
             ' HID is left out of the column list. The database supplies it, and it is read back
-            ' after the insert.
+            ' with the insert.
             sSQL = "INSERT INTO [Employment History] (" & _
                 "PersonID, " & _
                 "EmploymentID, " & _
@@ -1118,12 +1118,8 @@ Public Class cEmploymentHistory
                 ""
             sSQL = sSQL.Remove(sSQL.Length - 2, 2)
             sSQL = sSQL & ")"
-            m_oDataClient.ExecuteNonQuery(sSQL)
-
-            ' m_iHID is taken as the largest HID in the table after the insert, so the new row is
-            ' assumed to hold the highest key.
-            sSQL = "SELECT MAX(HID) FROM [Employment History]"
-            m_iHID = CInt(m_oDataClient.ExecuteScalar(sSQL))
+            ' m_iHID is read back with the insert, so another user's new row is never taken for it.
+            m_iHID = CInt(m_oDataClient.ExecuteInsert(sSQL))
 
             m_bIsNew = False
 
