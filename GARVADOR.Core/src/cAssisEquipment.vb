@@ -622,14 +622,11 @@ Public Class cAssisEquipment
             ' Remove last " ,"
             sCommand = sCommand.Remove(sCommand.Length - 2, 2)
             sCommand &= ")"
-            m_oDataClient.ExecuteNonQuery(sCommand)
-
-            ' Get the HID of the inserted object so that the *next* save will
+            ' Get the HID of the inserted object with the insert so that the *next* save will
             ' update and not insert
-            sCommand = "SELECT MAX(HID) FROM [People-Assistance Junction]"
             ' HID must be set here, because Update and Delete use it in their WHERE clauses.
             ' Without it they would target HID 0.
-            m_iHID = CInt(m_oDataClient.ExecuteScalar(sCommand))
+            m_iHID = CInt(m_oDataClient.ExecuteInsert(sCommand))
             m_bIsNew = False
             m_UpdateHash.Clear()
             ' Snapshot of the saved state, which Update later compares against.

@@ -858,11 +858,8 @@ Implements fenvibex.DataTools.IDatabaseObject
             ' Strips the trailing ", " after the last value.
             sSQL = sSQL.Remove(sSQL.Length - 2, 2)
             sSQL &= ")"
-            m_oDataClient.ExecuteNonQuery(sSQL)
-
-            ' The new HID is taken as the highest HID in the table.
-            sSQL = "SELECT MAX(HID) FROM [Community Goal History]"
-            m_iHID = CType(m_oDataClient.ExecuteScalar(sSQL), Integer)
+            ' The new HID is read back with the insert, so another user's new row is never taken for it.
+            m_iHID = CType(m_oDataClient.ExecuteInsert(sSQL), Integer)
             m_bIsNew = False
 
             ' The insert wrote every field, so nothing is pending and the current values become

@@ -823,12 +823,8 @@ Public Class cConsumerGoalHistory
 
 			sSQL &= ")"
 
-			m_oDataClient.ExecuteNonQuery(sSQL)
-
-			sSQL = "SELECT MAX(HID) FROM [Consumer Goal History]"
-
-			' The highest HID in the table is taken as the id of the row just inserted.
-			m_iHID = CInt(m_oDataClient.ExecuteScalar(sSQL))
+			' The id of the row just inserted is read back with the insert.
+			m_iHID = CInt(m_oDataClient.ExecuteInsert(sSQL))
 			' Raised after m_iHID holds the new id so listeners can read it.
 			RaiseEvent UniqueIdentifierChanged(Me, New System.EventArgs())
 			m_UpdateHash.Clear()

@@ -343,13 +343,8 @@ Public Class cConsumerGoalStandards
 			' The value list ends with ", " as well, which is taken off before the bracket closes.
 			SQL &= ")"
 
-			' Perform the Insert
-			m_oDataClient.ExecuteNonQuery(SQL)
-
-			' Get the Id for the Insert
-			SQL = "SELECT MAX(StandardGoalID) FROM [Consumer Goal Standards]"
-			' The new ID is taken as the largest StandardGoalID in the table after the insert.
-			m_iStandardGoalID = m_oDataClient.ExecuteScalar(SQL)
+			' Perform the Insert and get the Id it gave
+			m_iStandardGoalID = m_oDataClient.ExecuteInsert(SQL)
 			m_bIsNew = False
 			'Reset the Hash Table and get the new Hash Code
 			m_UpdateHash.Clear()

@@ -760,13 +760,8 @@ Public Class cConsumerHistory
             sSQL = sSQL.Remove(sSQL.Length - 2, 2)
             sSQL &= ")"
 
-            m_oDataClient.ExecuteNonQuery(sSQL)
-
-            'Get Newly created HID
-            sSQL = "SELECT MAX(HID) FROM [Consumer History]"
-            ' The new key is taken as the largest HID in the table, so HIDs must increase with
-            ' each insert for this to find the row just added.
-            m_iHID = CInt(m_oDataClient.ExecuteScalar(sSQL))
+            'Get Newly created HID with the insert
+            m_iHID = CInt(m_oDataClient.ExecuteInsert(sSQL))
 
             m_bIsNew = False
 

@@ -891,11 +891,8 @@ Public Class cDatabaseUser
 												IIf(m_sOfficePhone <> Nothing, CDataClientBase.Quote(m_sOfficePhone), "Null") & ", " & _
 												IIf(m_iGrantID <> Nothing, m_iGrantID, "Null") & ", " & _
 												m_bScreenReaderUser & ")"
-			m_oDataClient.ExecuteNonQuery(sSQL)
-
-			' The new row's ID is taken as the table's highest UserID.
-			sSQL = "SELECT MAX(UserID) FROM [Database Users]"
-			m_iUserID = m_oDataClient.ExecuteScalar(sSQL)
+			' The new row's ID is read back with the insert.
+			m_iUserID = m_oDataClient.ExecuteInsert(sSQL)
 
 			' The object takes what the insert stored (Active 1 when never set, the names formatted),
 			' so the baseline below matches the row.

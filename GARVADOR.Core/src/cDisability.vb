@@ -547,10 +547,8 @@ Public Class cDisability
                     ""
             sSQL = sSQL.Remove(sSQL.Length - 2, 2)
             sSQL &= ")"
-            m_oDataClient.ExecuteNonQuery(sSQL)
-            sSQL = "SELECT MAX(HID) FROM [Disabilities]"
-            ' The new row's HID is taken as the highest HID in the table after the insert.
-            m_iHID = CInt(m_oDataClient.ExecuteScalar(sSQL))
+            ' The new row's HID is read back with the insert.
+            m_iHID = CInt(m_oDataClient.ExecuteInsert(sSQL))
             m_bIsNew = False
             m_UpdateHash.Clear()
             m_OriginalHashCode = ToString.GetHashCode()

@@ -400,10 +400,8 @@ Public Class cEducationHistory
             sSQL = sSQL & ") VALUES (" & iif(m_iPersonID <> 0,m_iPersonID,"Null") & ", " & iif(m_iEducationLevelID <> 0,m_iEducationLevelID,"Null") & ", " & iif(m_dDate <> Date.MinValue,m_oDataClient.FormatDate(m_dDate), "Null") & ", " & iif(m_sNotes <> Nothing,CDataClientBase.Quote(m_sNotes),"Null") & ", " & iif(m_iUserID <> 0,m_iUserID,"Null") & ", " & iif(m_iSiteID <> 0,m_iSiteID,"Null") & ", " & iif(m_iGrantID <> 0,m_iGrantID,"Null") & ", " & iif(m_brNew = true, m_brNew,"0") & ", " & iif(m_brChange = true, m_brChange,"0") & ", " & ""
             sSQL = sSQL.Remove(sSQL.Length - 2, 2)
             sSQL = sSQL & ")"
-            m_oDataClient.ExecuteNonQuery(sSQL)
-            ' The new HID is taken as the highest HID in the table after the insert.
-            sSQL = "SELECT MAX(HID) FROM [Education History]"
-            m_iHID = m_oDataClient.ExecuteScalar(sSQL)
+            ' The new HID is read back with the insert.
+            m_iHID = m_oDataClient.ExecuteInsert(sSQL)
             m_bIsNew = False
             ' Setting rNew above recorded a pending change, so the list is cleared so that the new
             ' object starts unchanged.

@@ -521,12 +521,8 @@ Public Class cEvent
 
             strSQL = strSQL.Remove(strSQL.Length - 2, 2)
             strSQL = strSQL & ")"
-            m_oDataClient.ExecuteNonQuery(strSQL)
-
-            ' The new row's ID is taken as the highest EventID in the table once the insert is
-            ' done.
-            strSQL = "SELECT MAX(EventID) FROM [Events]"
-            m_iEventID = m_oDataClient.ExecuteScalar(strSQL)
+            ' The new row's ID is read back with the insert.
+            m_iEventID = m_oDataClient.ExecuteInsert(strSQL)
 
             m_bIsNew = False
             m_UpdateHash.Clear()

@@ -682,13 +682,10 @@ Public Class cHousingHistory
             DataString = DataString & ""
             DataString = DataString.Remove(DataString.Length - 2, 2)
             DataString = DataString & ")"
-            m_oDataClient.ExecuteNonQuery(DataString)
-
-            'Now get the next auto increment ID.
-            DataString = "SELECT MAX(HID) FROM [Housing History]"
+            'Get the auto increment ID with the insert.
             ' HID must be set before the snapshot and before UpdatePeopleTable, which compares it
             ' with the newest row for the person.
-            m_iHID = CType(m_oDataClient.ExecuteScalar(DataString), Integer)
+            m_iHID = CType(m_oDataClient.ExecuteInsert(DataString), Integer)
             m_bIsNew = False
             m_UpdateHash.Clear()
             m_OriginalHashCode = Me.ToString.GetHashCode

@@ -583,13 +583,8 @@ Public Class cIncomeHistory
 			' Add the final VALUES bracket
 			sSQL = sSQL & ")"
 
-			' Execute the query
-			m_oDataClient.ExecuteNonQuery(sSQL)
-
-			' Grab the newly created HID
-			sSQL = "SELECT MAX(HID) FROM [Income History]"
-			' The new HID is read back as the largest HID in the table after the insert.
-			m_iHID = CInt(m_oDataClient.ExecuteScalar(sSQL))
+			' Execute the query and grab the newly created HID
+			m_iHID = CInt(m_oDataClient.ExecuteInsert(sSQL))
 
 			m_bIsNew = False
 			Me.m_UpdateHash.Clear()
