@@ -498,11 +498,9 @@ Public Class cInventory
       ' Drops the trailing ", " after the last value.
       sSQL = sSQL.Remove(sSQL.Length - 2, 2)
       sSQL &= ")"
-      m_oDataClient.ExecuteNonQuery(sSQL)
 
-      ' The new key is read as the highest InventoryNumber in the table once the insert has run.
-      sSQL = "SELECT MAX(InventoryNumber) FROM [Inventory]"
-      oInventoryNumber = m_oDataClient.ExecuteScalar(sSQL)
+      ' The new key is read back with the insert, so another client's new row is never taken for it.
+      oInventoryNumber = m_oDataClient.ExecuteInsert(sSQL)
       m_iInventoryNumber = CInt(oInventoryNumber)
       m_bIsNew = False
       m_UpdateHash.Clear()
