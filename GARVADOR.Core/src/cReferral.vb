@@ -727,11 +727,9 @@ Public Class cReferral
 			sSQL = sSQL.Remove(sSQL.Length - 2, 2)
 			sSQL &= ")"
 
-			m_oDataClient.ExecuteNonQuery(sSQL)
-			' The new row's key is read back as the highest HID in the table. Without it,
-			' Update and Delete on this object would target HID 0.
-			sSQL = "SELECT MAX(HID) FROM [People-Services-Referrals Junction]"
-			Me.m_iHID = m_oDataClient.ExecuteScalar(sSQL)
+			' The new row's key is read back with the insert. Without it, Update and Delete on
+			' this object would target HID 0.
+			Me.m_iHID = m_oDataClient.ExecuteInsert(sSQL)
 
 			m_bIsNew = False
 			m_UpdateHash.Clear()
