@@ -421,11 +421,8 @@ Public Class cReferralOrg
             SQL = SQL.Remove(SQL.Length - 2, 2)
             SQL = SQL & ")"
 
-            m_oDataClient.ExecuteNonQuery(SQL)
-
-            ' The new row's PKID is taken to be the highest PKID in the table.
-            SQL = "SELECT MAX(PKID) FROM [People-Referrals-Orgs Junction]"
-            m_iPKID = m_oDataClient.ExecuteScalar(SQL)
+            ' The new row's PKID is read back with the insert.
+            m_iPKID = m_oDataClient.ExecuteInsert(SQL)
 
             m_bIsNew = False
             ' Pending values set before Add, such as rNew, are cleared so a later Update does
