@@ -434,11 +434,8 @@ Public Class cReferralStaff
 			sSQL = sSQL.Remove(sSQL.Length - 2, 2)
 			sSQL = sSQL & ")"
 
-			m_oDataClient.ExecuteNonQuery(sSQL)
-
-			sSQL = "SELECT MAX(PKID) FROM [People-Referrals-Orgs Junction]"
-			' The new key is read back as the largest PKID in the table.
-			m_iPKID = m_oDataClient.ExecuteScalar(sSQL)
+			' The new key is read back with the insert.
+			m_iPKID = m_oDataClient.ExecuteInsert(sSQL)
 
 			m_bIsNew = False
 			m_UpdateHash.Clear()
