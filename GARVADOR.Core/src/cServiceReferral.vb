@@ -1124,11 +1124,9 @@ Public Class cServiceReferral
             ", " & IIf(m_iAccessCode <> 0, m_iAccessCode, "Null") & _
             ", " & IIf(m_dHours <> 0, m_dHours.ToString(System.Globalization.CultureInfo.InvariantCulture), "Null") & _
             ")"
-            m_oDataClient.ExecuteNonQuery(sql)
-            ' The new record's HID is taken as the largest HID in the table after the insert. The
-            ' junction lists read later use this HID.
-            sql = "SELECT MAX(HID) FROM [People-Services-Referrals Junction]"
-            m_iHID = m_oDataClient.ExecuteScalar(sql)
+            ' The new record's HID is read back with the insert. The junction lists read later use
+            ' this HID.
+            m_iHID = m_oDataClient.ExecuteInsert(sql)
             ' Everything just written is now stored. Only the junction lists, which Add does not
             ' save, can still hold changes.
             Me.m_UpdateHash.Clear()
