@@ -772,12 +772,8 @@ Public Class cInsuranceHistory
 
             sSQL = sSQL & ")"
 
-            m_oDataClient.ExecuteNonQuery(sSQL)
-
-            ' The new row's key is read back as the highest HID in the table.
-            sSQL = "SELECT MAX(HID) FROM [Insurance History]"
-
-            m_iHID = m_oDataClient.ExecuteScalar(sSQL)
+            ' The new row's key is read back with the insert.
+            m_iHID = m_oDataClient.ExecuteInsert(sSQL)
 
             m_bIsNew = False
 

@@ -483,11 +483,8 @@ Public Class cIntakeHistory
             sSQL = sSQL.Remove(sSQL.Length - 2, 2)
             sSQL = sSQL & ")"
 
-            m_oDataClient.ExecuteNonQuery(sSQL)
-
-            sSQL = "SELECT MAX(HID) FROM [Intake History]"
-            ' Takes the highest HID in the table as the key of the row just inserted.
-            m_iHID = CType(m_oDataClient.ExecuteScalar(sSQL), Int32)
+            ' The key of the row just inserted is read back with the insert.
+            m_iHID = CType(m_oDataClient.ExecuteInsert(sSQL), Int32)
 
             m_bIsNew = False
             m_UpdateHash.Clear()

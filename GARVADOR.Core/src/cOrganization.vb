@@ -1196,10 +1196,8 @@ Public Class cOrganization
             ' Same trim for the trailing ", " after the last value.
             sInsert = sInsert.Remove(sInsert.Length - 2, 2)
             sInsert &= ")"
-            m_oDataClient.ExecuteNonQuery(sInsert)
-
-            sInsert = "SELECT MAX(OrganizationID) FROM [Organizations]"
-            m_iOrganizationID = m_oDataClient.ExecuteScalar(sInsert)
+            ' The new row's key is read back with the insert.
+            m_iOrganizationID = m_oDataClient.ExecuteInsert(sInsert)
 
             ' IsNew and OrganizationID must be set before the junction writes below.
             ' UpdateKeywords, UpdatePeople and UpdateMailingLists do nothing while

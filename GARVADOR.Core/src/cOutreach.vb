@@ -1673,12 +1673,8 @@ Public Class cOutreach
             ' Removes the trailing ", " after the last value before closing the list.
             strSQL = strSQL.Remove(strSQL.Length - 2, 2)
             strSQL &= ")"
-            m_oDataClient.ExecuteNonQuery(strSQL)
-
-            ' HID is assigned by the database. It is read back as the largest HID in the
-            ' table.
-            strSQL = "SELECT MAX(HID) FROM [Outreach]"
-            m_iHID = m_oDataClient.ExecuteScalar(strSQL)
+            ' HID is assigned by the database. It is read back with the insert.
+            m_iHID = m_oDataClient.ExecuteInsert(strSQL)
 
             ' This must be cleared before UpdateStaff and UpdateOrganizations below. Their
             ' refresh calls GetStaff and GetOrganizations, which load by HID only when IsNew

@@ -2083,13 +2083,8 @@ Public Class cSiteProfile
 
             sSQL &= ")"
 
-            m_oDataClient.ExecuteNonQuery(sSQL)
-
-            sSQL = "SELECT MAX(ID) FROM [Site Profile]"
-
-            ' The new ID is taken as the largest ID in the table after the insert. The SELECT has
-            ' to run after ExecuteNonQuery for the new row to be counted.
-            m_iID = CInt(m_oDataClient.ExecuteScalar(sSQL))
+            ' The new ID is read back with the insert.
+            m_iID = CInt(m_oDataClient.ExecuteInsert(sSQL))
 
             m_bIsNew = False
             m_UpdateHash.Clear()

@@ -521,10 +521,8 @@ Private m_oDataClient As fenvibex.DataTools.CDataClientBase
             strSql &= IIf(m_brchange <> Nothing, m_brchange, "0") & ", "
             strSql = strSql.Remove(strSql.Length() - 2, 2)
             strSql &= ")"
-            m_oDataClient.ExecuteNonQuery(strSql)
-            ' The new HID is taken as the largest HID in the table after the insert.
-            strSql = "SELECT MAX(HID) FROM [Transportation History]"
-            m_iHID = CInt(m_oDataClient.ExecuteScalar(strSql))
+            ' The new HID is read back with the insert.
+            m_iHID = CInt(m_oDataClient.ExecuteInsert(strSql))
             m_bIsNew = False
             ' Add writes every field regardless of m_UpdateHash. Clearing the hash and taking a
             ' snapshot here lets a later Update save only further edits and pass the concurrency

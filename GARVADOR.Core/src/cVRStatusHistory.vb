@@ -544,12 +544,8 @@ Public Class cVRStatusHistory
                SQL = SQL.Remove(SQL.Length - 2, 2)
                SQL &= ")"
 
-               m_oDataClient.ExecuteNonQuery(SQL)
-
-               SQL = "SELECT MAX(HID) FROM [VR Status History]"
-
-               ' HID is taken as the largest HID in the table once the insert has run.
-               m_iHID = m_oDataClient.ExecuteScalar(SQL)
+               ' HID is read back with the insert.
+               m_iHID = m_oDataClient.ExecuteInsert(SQL)
 
                m_bIsNew = False
                m_UpdateHash.Clear()

@@ -177,12 +177,8 @@ Partial Public Class cVolunteer
             ' Drops the trailing ", " left by the last value, the same way as for the column list.
             sSql = sSql.Remove(sSql.Length - 2, 2)
             sSql &= ")"
-            m_oDataClient.ExecuteNonQuery(sSql)
-
-            ' The highest HID is taken as the number of the row just inserted, which relies on HID
-            ' growing with each insert.
-            sSql = "SELECT MAX(HID) FROM [Volunteer]"
-            m_iHID = CInt(m_oDataClient.ExecuteScalar(sSql))
+            ' The number of the row just inserted is read back with the insert.
+            m_iHID = CInt(m_oDataClient.ExecuteInsert(sSql))
 
             ' From here on the object counts as saved. Pending updates are discarded, and the
             ' ToString hash becomes the baseline for spotting later edits.

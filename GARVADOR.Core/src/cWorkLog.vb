@@ -1359,15 +1359,14 @@ Public Class cWorkLog
             ' This removes the ", " left after the last value.
             sSQL = sSQL.Remove(sSQL.Length - 2, 2)
             sSQL &= ")"
-            m_oDataClient.ExecuteNonQuery(sSQL)
 
             '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
             'Set the HID to the new record's
             'HID value.
             '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
-            sSQL = "SELECT MAX(HID) FROM [Work Log]"
-            ' HID is read-only from outside, so the new id is stored straight into the field.
-            m_iHID = CType(m_oDataClient.ExecuteScalar(sSQL), Integer)
+            ' HID is read-only from outside, so the new id, read back with the insert, is stored
+            ' straight into the field.
+            m_iHID = CType(m_oDataClient.ExecuteInsert(sSQL), Integer)
 
             '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
             'I just got added to the database,
