@@ -217,8 +217,9 @@ Partial Public Class cPerson
             If IsNumeric(oResults) AndAlso CType(oResults, Integer) > 0 Then
                 nATCount = CType(oResults, Integer)
             End If
-            ' True only when every AT referral has ISServiceCode 8. Zero of zero does not count;
-            ' it only sets bHasNonIRATService.
+            ' True when every AT referral has ISServiceCode 8, for now: the history counts are
+            ' added to both counts below and the answer is taken again over both tables. Zero of
+            ' zero does not count; it only sets bHasNonIRATService.
             If nATCount > 0 And nATCount = nATIRIRCount Then
                 bResults = True
             Else
@@ -227,20 +228,19 @@ Partial Public Class cPerson
                 If nATCount = 0 Then bHasNonIRATService = True
             End If
             sSQL = "SELECT COUNT([Consumer History].PersonID) FROM [Consumer History] LEFT JOIN [Services] ON [Consumer History].ServiceID = Services.ServiceID WHERE [Consumer History].Date>=" & m_oDataClient.FormatDate(_dBegDate, False) & " AND [Consumer History].Date<" & m_oDataClient.FormatDate(_dEndDate, False) & " AND [Services].StateServiceCode=1 AND [Services].ISServiceCode = 8 AND [Consumer History].PersonID=" & m_iPersonID
-            nATIRIRCount = 0
             oResults = m_oDataClient.ExecuteScalar(sSQL)
             If IsNumeric(oResults) AndAlso CType(oResults, Integer) > 0 Then
-                nATIRIRCount = CType(oResults, Integer)
+                nATIRIRCount += CType(oResults, Integer)
             End If
             sSQL = "SELECT COUNT([Consumer History].PersonID) FROM [Consumer History] LEFT JOIN [Services] ON [Consumer History].ServiceID = Services.ServiceID WHERE [Consumer History].Date>=" & m_oDataClient.FormatDate(_dBegDate, False) & " AND [Consumer History].Date<" & m_oDataClient.FormatDate(_dEndDate, False) & " AND [Services].StateServiceCode=1 AND [Consumer History].PersonID=" & m_iPersonID
             oResults = m_oDataClient.ExecuteScalar(sSQL)
             If IsNumeric(oResults) AndAlso CType(oResults, Integer) > 0 Then
-                nATCount = CType(oResults, Integer)
+                nATCount += CType(oResults, Integer)
             End If
-            ' A True from the junction counts is never set back to False. The history pair can
-            ' only add a True. Example: 2 of 2 junction rows with code 8 give True even if history
-            ' has 1 of 3.
-            If nATCount > 0 And nATCount = nATIRIRCount Then bResults = True
+            ' Both counts now hold the referrals and the history together, so any AT service
+            ' without code 8 in either table makes this False. Example: 2 of 2 junction rows with
+            ' code 8 and 1 of 3 history rows give 3 of 5, so False.
+            bResults = nATCount > 0 And nATCount = nATIRIRCount
             ' The flag is cleared once history shows AT rows, so the person is no longer treated
             ' as having none.
             If bHasNonIRATService AndAlso nATCount > 0 Then bHasNonIRATService = False

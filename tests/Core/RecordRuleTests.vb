@@ -90,30 +90,38 @@ Public Class RecordRuleTests
     End Sub
 
     <SqlFact>
-    Public Sub PersonWithOtherATServicesInHistoryIsNotATIROnly()
-        ' The I&R log holds one AT I&R referral and one other AT referral; the consumer history
-        ' holds one other AT service and no AT I&R.
+    Public Sub ATIROnlyTakesTheATServicesOfBothTables()
+        ' An AT I&R service and another AT service, each in the I&R log or the consumer history:
+        ' a person is AT I&R only when no AT service in either table is another one.
+        Dim iIR As Integer = AddService(8), iOther As Integer = AddService(1)
+        Assert.False(IsATIROnly({iIR, iOther}, {iOther}))
+        Assert.False(IsATIROnly({iIR}, {iOther}))
+        Assert.False(IsATIROnly({iOther}, {iIR}))
+        Assert.True(IsATIROnly({iIR}, {iIR}))
+    End Sub
+
+    Private Function IsATIROnly(referralServices As Integer(), historyServices As Integer()) As Boolean
         Dim person As New cPerson(m_oDc, False)
         person.LastName = Database.Unique("Consumer")
         person.ContactID = Constants.ContactTypes.Consumer
         person.UserID = 1
         person.Add()
-        Dim iIR As Integer = AddService(8), iOther As Integer = AddService(1)
         Dim day As New Date(2024, 5, 2)
-        For Each iService As Integer In {iIR, iOther}
+        For Each iService As Integer In referralServices
             Dim ir As New cServiceReferral(m_oDc, False, 1)
             ir.PersonID = person.PersonID
             ir.ServiceID = iService
             ir.RequestDate = day
             ir.Add()
         Next
-        Dim history As New cConsumerHistory(m_oDc, False, person.PersonID, 1)
-        history.Date = day
-        history.ServiceID = iOther
-        history.Add()
-
-        Assert.False(person.IsATIROnly(New Date(2024, 1, 1), New Date(2025, 1, 1)))
-    End Sub
+        For Each iService As Integer In historyServices
+            Dim history As New cConsumerHistory(m_oDc, False, person.PersonID, 1)
+            history.Date = day
+            history.ServiceID = iService
+            history.Add()
+        Next
+        Return person.IsATIROnly(New Date(2024, 1, 1), New Date(2025, 1, 1))
+    End Function
 
     Private Function AddService(isCode As Integer) As Integer
         Dim service As New cService(m_oDc)
