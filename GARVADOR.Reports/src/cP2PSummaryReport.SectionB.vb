@@ -106,9 +106,9 @@ Partial Public Class cP2PSummaryReport
             Dim drQueryResults As IDataReader
 
             ' Lists only referrals with a positive personID2. Age, disability and gender come from
-            ' the referral row, and county comes from People. There is no OutcomeScore filter, so
-            ' referrals scored -1 are listed too.
-            sFilter = "Select psr.DisabilityID, psr.age, people.CountyID, psr.gender from [People-Services-Referrals Junction] psr inner join [People] on psr.personid = people.personid Where personID2 is not null and personID2 > 0 and serviceid = 1 AND psr.enddate >= " & m_oApp.DataClient.FormatDate(m_dThisStartDate, False) & " And psr.enddate < " & m_oApp.DataClient.FormatDate(m_dThisStopDate, False)
+            ' the referral row, and county comes from People. As in the Completed count, referrals
+            ' scored -1 (dropped) are left out.
+            sFilter = "Select psr.DisabilityID, psr.age, people.CountyID, psr.gender from [People-Services-Referrals Junction] psr inner join [People] on psr.personid = people.personid Where personID2 is not null and personID2 > 0 and serviceid = 1 AND psr.enddate >= " & m_oApp.DataClient.FormatDate(m_dThisStartDate, False) & " And psr.enddate < " & m_oApp.DataClient.FormatDate(m_dThisStopDate, False) & " and (psr.OutcomeScore <> -1 or psr.OutcomeScore is Null)"
             drQueryResults = m_oApp.DataClient.ExecuteReader(sFilter)
             Try
 

@@ -147,6 +147,24 @@ Public Class RuleTests
         Assert.True(result.Cancelled)
     End Sub
 
+    <SqlFact>
+    Public Sub P2PSummaryListsADroppedMatchNeitherAsCompletedNorInTheCompletedCount()
+        Dim month As Date = FreshMonth()
+        Dim partner As cPerson = Seed.Person(Unique("P2p"))
+        ' Two matches end in the period: one dropped (OutcomeScore -1, age 91), one completed (age 92).
+        For Each match In {Tuple.Create(-1, 91), Tuple.Create(1, 92)}
+            Seed.Referral(Seed.Person(Unique("P2p")), 1, month.AddDays(5), New Dictionary(Of String, Object) From {{"PersonID2", partner.PersonID}, {"OutcomeScore", match.Item1}, {"Age", match.Item2}})
+        Next
+
+        Dim report As New cP2PSummaryReport(App.Value, "P2P Summary.docx", Period(month))
+        Run(report)
+
+        Dim completed As DataTable = report.dsP2PSummary.Tables("SectionBCompletedMatches")
+        Assert.Empty(completed.Select("Age = 91"))
+        Assert.Single(completed.Select("Age = 92"))
+        Assert.Equal(1, CInt(report.dsP2PSummary.Tables("SectionB").Rows(0)("Completed")))
+    End Sub
+
     <Fact>
     Public Sub ATableIsExportedToAWorkbookWithItsColumnNamesOnTop()
         ' As the I&R log's Export to Excel hands over its grid.
