@@ -12,7 +12,7 @@ Imports System.IO
     ''' These are fixed sheet letters on the Demographics sheet. They are removed when State is not
     ''' 5, so they must be kept in line with the Detail column order.
     ''' </summary>
-    Const CONST_ATColumns As String = "O:P"
+    Const CONST_ATColumns As String = "Q:R"
 
     Protected m_dThisStartDate, m_dThisStopDate As Date
     Protected m_dLastStartDate, m_dLastStopDate As Date

@@ -165,6 +165,24 @@ Public Class RuleTests
         Assert.Equal(1, CInt(report.dsP2PSummary.Tables("SectionB").Rows(0)("Completed")))
     End Sub
 
+    <SqlFact>
+    Public Sub PeopleReportOutsideCaliforniaDropsTheATColumnsAndKeepsTheDisabilities()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim p As cPerson = Seed.Person(Unique("Ppl"))
+        Seed.History(p, month.AddDays(1), svc.ServiceID)
+
+        Dim report As New cPeopleReport(New TestApp(Constants.States.Washington), Period(month))
+        Run(report)
+
+        Dim detail As DataTable = report.DataSet.Tables("Detail")
+        Dim row As IXLRow = RowWith(Workbook(report).Worksheet("Demographics"), CStr(p.PersonID))
+        Assert.Equal("Disability Not Entered", row.Cell(detail.Columns("Disability").Ordinal + 1).GetString())
+        Assert.Equal("Disability Not Entered", row.Cell(detail.Columns("RSADisability").Ordinal + 1).GetString())
+        ' IsAT and ATGoals are gone, so the columns after them sit two to the left.
+        Assert.Equal("1", row.Cell(detail.Columns("TotalContacts").Ordinal - 1).GetString())
+    End Sub
+
     <Fact>
     Public Sub ATableIsExportedToAWorkbookWithItsColumnNamesOnTop()
         ' As the I&R log's Export to Excel hands over its grid.
