@@ -632,7 +632,7 @@ Public Sub ExcelDump()
         ' Nothing and DBNull both become 0, so the later > 0 test does not compare a null.
         If IsDBNull(_oPersonID) Or IsNothing(_oPersonID) Then _oPersonID = 0
         If _oPersonID > 0 Then
-            _sSQL = "insert into [Disabilities] (personid,DisabilityID,DisOrder,UserID,[Date]) select personid, DisabilityID,1,1,#" & DateTime.Now & "# from people where DisabilityID is not Null And personID not In (select distinct PersonID from Disabilities where personid is not null)"
+            _sSQL = "insert into [Disabilities] (personid,DisabilityID,DisOrder,UserID,[Date]) select personid, DisabilityID,1,1," & m_oApp.DataClient.FormatDate(DateTime.Now) & " from people where DisabilityID is not Null And personID not In (select distinct PersonID from Disabilities where personid is not null)"
             m_oApp.DataClient.ExecuteNonQuery(_sSQL)
         End If
     End Sub

@@ -183,6 +183,23 @@ Public Class RuleTests
         Assert.Equal("1", row.Cell(detail.Columns("TotalContacts").Ordinal - 1).GetString())
     End Sub
 
+    <SqlFact>
+    Public Sub QCReportDatesAnAddedDisabilityTodayOnADayFirstMachine()
+        Dim p As cPerson = Seed.Person(Unique("Qc"))
+        Seed.Execute("UPDATE People SET DisabilityID = 1 WHERE PersonID = @p0", p.PersonID)
+        Dim report As New cQCReport(App.Value, Period(FreshMonth()))
+        ' The report's thread runs under a German regional format (day first, dots).
+        AddHandler report.ReportStarted, Sub() System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("de-DE")
+
+        Using AnswerMessageBoxes()
+            Run(report)
+        End Using
+
+        Dim added As New cColDisabilities(App.Value.DataClient, False)
+        added.CollectByPersonID(p.PersonID)
+        Assert.Equal(Date.Today, Assert.Single(added).Date.Date)
+    End Sub
+
     <Fact>
     Public Sub ATableIsExportedToAWorkbookWithItsColumnNamesOnTop()
         ' As the I&R log's Export to Excel hands over its grid.
