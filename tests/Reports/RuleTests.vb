@@ -147,6 +147,59 @@ Public Class RuleTests
         Assert.True(result.Cancelled)
     End Sub
 
+    <SqlFact>
+    Public Sub P2PSummaryListsADroppedMatchNeitherAsCompletedNorInTheCompletedCount()
+        Dim month As Date = FreshMonth()
+        Dim partner As cPerson = Seed.Person(Unique("P2p"))
+        ' Two matches end in the period: one dropped (OutcomeScore -1, age 91), one completed (age 92).
+        For Each match In {Tuple.Create(-1, 91), Tuple.Create(1, 92)}
+            Seed.Referral(Seed.Person(Unique("P2p")), 1, month.AddDays(5), New Dictionary(Of String, Object) From {{"PersonID2", partner.PersonID}, {"OutcomeScore", match.Item1}, {"Age", match.Item2}})
+        Next
+
+        Dim report As New cP2PSummaryReport(App.Value, "P2P Summary.docx", Period(month))
+        Run(report)
+
+        Dim completed As DataTable = report.dsP2PSummary.Tables("SectionBCompletedMatches")
+        Assert.Empty(completed.Select("Age = 91"))
+        Assert.Single(completed.Select("Age = 92"))
+        Assert.Equal(1, CInt(report.dsP2PSummary.Tables("SectionB").Rows(0)("Completed")))
+    End Sub
+
+    <SqlFact>
+    Public Sub PeopleReportOutsideCaliforniaDropsTheATColumnsAndKeepsTheDisabilities()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim p As cPerson = Seed.Person(Unique("Ppl"))
+        Seed.History(p, month.AddDays(1), svc.ServiceID)
+
+        Dim report As New cPeopleReport(New TestApp(Constants.States.Washington), Period(month))
+        Run(report)
+
+        Dim detail As DataTable = report.DataSet.Tables("Detail")
+        Dim row As IXLRow = RowWith(Workbook(report).Worksheet("Demographics"), CStr(p.PersonID))
+        Assert.Equal("Disability Not Entered", row.Cell(detail.Columns("Disability").Ordinal + 1).GetString())
+        Assert.Equal("Disability Not Entered", row.Cell(detail.Columns("RSADisability").Ordinal + 1).GetString())
+        ' IsAT and ATGoals are gone, so the columns after them sit two to the left.
+        Assert.Equal("1", row.Cell(detail.Columns("TotalContacts").Ordinal - 1).GetString())
+    End Sub
+
+    <SqlFact>
+    Public Sub QCReportDatesAnAddedDisabilityTodayOnADayFirstMachine()
+        Dim p As cPerson = Seed.Person(Unique("Qc"))
+        Seed.Execute("UPDATE People SET DisabilityID = 1 WHERE PersonID = @p0", p.PersonID)
+        Dim report As New cQCReport(App.Value, Period(FreshMonth()))
+        ' The report's thread runs under a German regional format (day first, dots).
+        AddHandler report.ReportStarted, Sub() System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("de-DE")
+
+        Using AnswerMessageBoxes()
+            Run(report)
+        End Using
+
+        Dim added As New cColDisabilities(App.Value.DataClient, False)
+        added.CollectByPersonID(p.PersonID)
+        Assert.Equal(Date.Today, Assert.Single(added).Date.Date)
+    End Sub
+
     <Fact>
     Public Sub ATableIsExportedToAWorkbookWithItsColumnNamesOnTop()
         ' As the I&R log's Export to Excel hands over its grid.
