@@ -287,7 +287,7 @@ Public Module StringFormatting
 
                 'capitalize letters after a comma
                 If _sFormattedString.Substring(i, 1) = "," Then
-                    _sFormattedString = _sFormattedString.Substring(0, i) & " " & _sFormattedString.Substring(i + 1, 1).ToUpper() & _sFormattedString.Substring((i + 2), _iLen - i - 2)
+                    _sFormattedString = _sFormattedString.Substring(0, i + 1) & _sFormattedString.Substring(i + 1, 1).ToUpper() & _sFormattedString.Substring((i + 2), _iLen - i - 2)
                 End If
 
                 'capitalize letters after a number

@@ -166,3 +166,17 @@ Public Class ZipLookupTests
     End Sub
 
 End Class
+
+Public Class AddressFormatTests
+
+    <SqlFact>
+    Public Sub LeavingTheAddressTitleCasesItAndKeepsItsComma()
+        Using answers As New DialogAnswers(), frm As New frmIRDetail(App, -1, -1)
+            frm.Show()
+            Type(frm.txtAddress1, "12 oak st, apt 4")
+            frm.txtNotes.Focus()
+            Assert.Equal("12 Oak St, Apt 4", frm.txtAddress1.Text)
+        End Using
+    End Sub
+
+End Class
