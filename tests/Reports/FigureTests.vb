@@ -140,7 +140,7 @@ Public Class FigureTests
     End Sub
 
     <SqlFact>
-    Public Sub MiDataCompilationReadsTheOtherTotalOfCommunityOutcomesBack()
+    Public Sub MiDataCompilationReadsTheOtherTotalAndTheILSkillsOfTheOutcomesBack()
         Dim month As Date = FreshMonth()
         Dim last As Date = month.AddMonths(1).AddDays(-1)
         Seed.Execute("INSERT INTO [ReportHistory] (ReportStartDate, ReportEndDate) VALUES (@p0, @p1)", month, last)
@@ -150,10 +150,16 @@ Public Class FigureTests
         outcomes.Transportation_Other = 2
         outcomes.Other_Total = 5
         Assert.True(outcomes.Add())
+        Dim consumers As New clsMIConsumerOutcomes(dc)
+        consumers.ReportID = outcomes.ReportID
+        consumers.Education_IncreasedILSkills = 3
+        consumers.Education_Other = 4
+        Assert.True(consumers.Add())
 
         Dim compilation As New cMIDataCompilation(month, last)
         compilation.FillDSfromSQL(dc, month, last)
 
         Assert.Equal(5, CInt(compilation.DataSet.Tables("CommunityOutcomes").Rows.Cast(Of DataRow)().Single()("Other_Total")))
+        Assert.Equal(3, CInt(compilation.DataSet.Tables("ConsumerOutcomes").Rows.Cast(Of DataRow)().Single()("Education_IncreasedILSkills")))
     End Sub
 End Class
