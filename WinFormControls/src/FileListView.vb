@@ -51,7 +51,7 @@ Public Class FileListView
 
 #Region "HideSelection"
     <System.ComponentModel.Browsable(True), _
-       System.ComponentModel.DefaultValue(True), _
+       System.ComponentModel.DefaultValue(False), _
        System.ComponentModel.Category("Appearance"), _
        System.ComponentModel.Description("Specifies whether or not the selected item(s) are shown as being selected when the control loses focus.")> _
     Public Property HideSelection() As Boolean
@@ -198,7 +198,7 @@ Public Property ToolTip() As String
 
 #Region "ShowItemToolTips"
     <System.ComponentModel.Browsable(True), _
-      System.ComponentModel.DefaultValue(False), _
+      System.ComponentModel.DefaultValue(True), _
       System.ComponentModel.Category("Behavior"), _
       System.ComponentModel.Description("Specifies whether or not to show ToolTips for the items.")> _
     Public Property ShowItemToolTips() As Boolean

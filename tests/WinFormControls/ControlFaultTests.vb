@@ -62,4 +62,16 @@ Public Class ControlFaultTests
             Assert.Equal(2000000000L, bar.Value)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub FileListView_declares_as_default_each_value_it_starts_with()
+        ' The designer saves only values that differ from the declared default, so a default
+        ' that differs from the start value is lost on reload.
+        Using lv As New FileListView
+            For Each p In GetType(FileListView).GetProperties(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.DeclaredOnly)
+                Dim d = CType(Attribute.GetCustomAttribute(p, GetType(DefaultValueAttribute)), DefaultValueAttribute)
+                If d IsNot Nothing Then Assert.True(Equals(d.Value, p.GetValue(lv, Nothing)), p.Name)
+            Next
+        End Using
+    End Sub
 End Class
