@@ -131,6 +131,9 @@ Public Class frmConnect
                 'Access version
                 da = New CAccessDataClient
                 da.DataSource = Me.txtAccessFilePath.Text
+                ' GetConnection opens the file, so a wrong or missing path fails here also when no
+                ' minimum version is checked.
+                da.GetConnection()
 
                 If CDbl(m_dMinFileServerVersion) <> 0.0 Then
                     oVersion = da.ExecuteScalar(sSQL)
