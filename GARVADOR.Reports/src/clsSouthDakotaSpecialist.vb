@@ -132,7 +132,10 @@ Public Class clsSouthDakotaSpecialist
 				' in reverse order.
 				ExcelApp.ActiveSheet.Copy(Before:=ExcelApp.Sheets(2))
 
-				If Not IsDBNull(row("Initials")) Then
+				' Sheet names must differ, so staff who share initials add their UserID to them.
+				If Not IsDBNull(row("Initials")) AndAlso tblStaff.Select("Initials = '" & Replace(row("Initials"), "'", "''") & "'").Length > 1 Then
+					ExcelApp.ActiveSheet.Name = row("Initials") & row("UserID")
+				ElseIf Not IsDBNull(row("Initials")) Then
 					ExcelApp.ActiveSheet.Name = row("Initials")
 				ElseIf Not IsDBNull(row("UserID")) Then
 					ExcelApp.ActiveSheet.Name = "No Staff" & row("UserID")
