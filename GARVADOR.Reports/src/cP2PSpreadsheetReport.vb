@@ -725,6 +725,8 @@ Public Class cP2PSpreadsheetReport
                                         If Not (IsDBNull(rsTemp.Item("Hours"))) Then dHours = CDec(rsTemp.Item("Hours"))
                                         dTotalHours += (lTemp * dHours)
                                     End While
+                                    rsTemp.Close()
+                                    rsTemp.Dispose()
                                 End If
                                 drNewRow("TrainingUnitsMSC") = dTotalHours
 
@@ -747,6 +749,8 @@ Public Class cP2PSpreadsheetReport
                                         If Not (IsDBNull(rsTemp.Item("Hours"))) Then dHours = CDec(rsTemp.Item("Hours"))
                                         dTotalHours += (lTemp * dHours)
                                     End While
+                                    rsTemp.Close()
+                                    rsTemp.Dispose()
                                 End If
                                 drNewRow("TrainingUnitsMSCPartnership") = dTotalHours
 
@@ -769,6 +773,8 @@ Public Class cP2PSpreadsheetReport
                                         If Not (IsDBNull(rsTemp.Item("Hours"))) Then dHours = CDec(rsTemp.Item("Hours"))
                                         dTotalHours += (lTemp * dHours)
                                     End While
+                                    rsTemp.Close()
+                                    rsTemp.Dispose()
                                 End If
 
                                 drNewRow("NavigatingUnits") = dTotalHours

@@ -219,6 +219,24 @@ Public Class RuleTests
         Assert.Equal(2, Workbook(report).Worksheets.Where(Function(ws) ws.Name.StartsWith(initials)).Count())
     End Sub
 
+    <SqlFact>
+    Public Sub P2PSpreadsheetGivesBackTheConnectionsOfItsWorkLogReads()
+        Dim month As Date = FreshMonth()
+        ' Training entries (ATOutreachID 2) under the project codes that grant pass 2 reads.
+        Dim ids As New Random()
+        For Each code In {7, 11, 9}
+            Dim projectID As Integer = ids.Next(1000, Integer.MaxValue)
+            Seed.Execute("INSERT INTO Projects (ProjectID, ProjectCodeID, ProjectName) VALUES (@p0, @p1, @p2)", projectID, code, Unique("Prj"))
+            Seed.Execute("INSERT INTO [Work Log] ([Date], Hours, Attendees, ATOutreachID, ProjectID, UserID) VALUES (@p0, 2, 3, 2, @p1, 1)", month.AddDays(code), projectID)
+        Next
+        Dim open = Function() System.Net.NetworkInformation.IPGlobalProperties.GetIPGlobalProperties().GetActiveTcpConnections().Count(Function(c) c.RemoteEndPoint.Port = StandIn.Port AndAlso c.State = System.Net.NetworkInformation.TcpState.Established)
+        Dim before As Integer = open()
+
+        Run(New cP2PSpreadsheetReport(App.Value, Period(month)))
+
+        Assert.Equal(before, open())
+    End Sub
+
     <Fact>
     Public Sub ATableIsExportedToAWorkbookWithItsColumnNamesOnTop()
         ' As the I&R log's Export to Excel hands over its grid.
