@@ -564,7 +564,7 @@ Imports System.IO
 
 
                 'Missing DOB
-                If IsDBNull(operson.DOB) Then
+                If operson.DOB = Nothing Then
                     sMissing = "Missing DOB; "
                 End If
 

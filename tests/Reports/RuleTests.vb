@@ -237,6 +237,20 @@ Public Class RuleTests
         Assert.Equal(before, open())
     End Sub
 
+    <SqlFact>
+    Public Sub PeopleReportFlagsAConsumerWithoutABirthDate()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim p As cPerson = Seed.Person(Unique("Ppl"))
+        Seed.History(p, month.AddDays(1), svc.ServiceID)
+
+        Dim report As New cPeopleReport(App.Value, Period(month))
+        Run(report)
+
+        Dim row As DataRow = report.DataSet.Tables("Detail").Select("DBID = '" & p.PersonID & "'").Single()
+        Assert.StartsWith("Missing DOB; ", CStr(row("QCStatus")))
+    End Sub
+
     <Fact>
     Public Sub ATableIsExportedToAWorkbookWithItsColumnNamesOnTop()
         ' As the I&R log's Export to Excel hands over its grid.
