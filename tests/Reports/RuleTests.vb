@@ -200,6 +200,57 @@ Public Class RuleTests
         Assert.Equal(Date.Today, Assert.Single(added).Date.Date)
     End Sub
 
+    <SqlFact>
+    Public Sub SouthDakotaSpecialistGivesTwoStaffWithTheSameInitialsASheetEach()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"), stateCode:=1)
+        Dim p As cPerson = Seed.Person(Unique("Sd"))
+        Dim initials As String = Unique("I")
+        For Each offset As Integer In {2, 4}
+            Dim user As String = Unique("sd")
+            Seed.Execute("INSERT INTO [Database Users] (UserName, FirstName, LastName, Initials, Active) VALUES (@p0, 'Ada', @p0, @p1, 1)", user, initials)
+            Dim h As cConsumerHistory = Seed.History(p, month.AddDays(offset), svc.ServiceID)
+            Seed.Execute("UPDATE [Consumer History] SET UserID = (SELECT UserID FROM [Database Users] WHERE UserName = @p0) WHERE HID = @p1", user, h.HID)
+        Next
+
+        Dim report As New clsSouthDakotaSpecialist(App.Value, Period(month), False)
+        Run(report)
+
+        Assert.Equal(2, Workbook(report).Worksheets.Where(Function(ws) ws.Name.StartsWith(initials)).Count())
+    End Sub
+
+    <SqlFact>
+    Public Sub P2PSpreadsheetGivesBackTheConnectionsOfItsWorkLogReads()
+        Dim month As Date = FreshMonth()
+        ' Training entries (ATOutreachID 2) under the project codes that grant pass 2 reads.
+        Dim ids As New Random()
+        For Each code In {7, 11, 9}
+            Dim projectID As Integer = ids.Next(1000, Integer.MaxValue)
+            Seed.Execute("INSERT INTO Projects (ProjectID, ProjectCodeID, ProjectName) VALUES (@p0, @p1, @p2)", projectID, code, Unique("Prj"))
+            Seed.Execute("INSERT INTO [Work Log] ([Date], Hours, Attendees, ATOutreachID, ProjectID, UserID) VALUES (@p0, 2, 3, 2, @p1, 1)", month.AddDays(code), projectID)
+        Next
+        Dim open = Function() System.Net.NetworkInformation.IPGlobalProperties.GetIPGlobalProperties().GetActiveTcpConnections().Count(Function(c) c.RemoteEndPoint.Port = StandIn.Port AndAlso c.State = System.Net.NetworkInformation.TcpState.Established)
+        Dim before As Integer = open()
+
+        Run(New cP2PSpreadsheetReport(App.Value, Period(month)))
+
+        Assert.Equal(before, open())
+    End Sub
+
+    <SqlFact>
+    Public Sub PeopleReportFlagsAConsumerWithoutABirthDate()
+        Dim month As Date = FreshMonth()
+        Dim svc As cService = Seed.Service(Unique("Svc"))
+        Dim p As cPerson = Seed.Person(Unique("Ppl"))
+        Seed.History(p, month.AddDays(1), svc.ServiceID)
+
+        Dim report As New cPeopleReport(App.Value, Period(month))
+        Run(report)
+
+        Dim row As DataRow = report.DataSet.Tables("Detail").Select("DBID = '" & p.PersonID & "'").Single()
+        Assert.StartsWith("Missing DOB; ", CStr(row("QCStatus")))
+    End Sub
+
     <Fact>
     Public Sub ATableIsExportedToAWorkbookWithItsColumnNamesOnTop()
         ' As the I&R log's Export to Excel hands over its grid.
