@@ -229,9 +229,12 @@ Imports GARVADOR.Core
 
                 'new sheets have the Staff ID as title
                 'rename Staff sheets here, based on column values
-                If Not IsDBNull(drStaff("Initials")) Then
-                    ' Sheet names must be unique in the workbook. Staff without initials get
-                    ' "No Staff" plus their UserID so their sheets do not collide.
+                If Not IsDBNull(drStaff("Initials")) AndAlso dtStaffInitials.Select("Initials = '" & Replace(drStaff("Initials"), "'", "''") & "'").Length > 1 Then
+                    ' Sheet names must be unique in the workbook. Staff who share initials add
+                    ' their UserID to them; staff without initials get "No Staff" plus their
+                    ' UserID so their sheets do not collide.
+                    ExcelApp.ActiveSheet.Name = drStaff("Initials") & drStaff("UserID")
+                ElseIf Not IsDBNull(drStaff("Initials")) Then
                     ExcelApp.ActiveSheet.Name = drStaff("Initials")
                 Else
                     'make sure name is unique...add id to it
@@ -353,7 +356,9 @@ Imports GARVADOR.Core
                                 ' This switches back to the staff sheet using the same naming
                                 ' rules as the rename above. The two must stay in step, or the
                                 ' lookup fails.
-                                If Not IsDBNull(drStaff("Initials")) Then
+                                If Not IsDBNull(drStaff("Initials")) AndAlso dtStaffInitials.Select("Initials = '" & Replace(drStaff("Initials"), "'", "''") & "'").Length > 1 Then
+                                    ExcelApp.Sheets(drStaff("Initials") & drStaff("UserID")).Select()
+                                ElseIf Not IsDBNull(drStaff("Initials")) Then
                                     ExcelApp.Sheets(drStaff("Initials")).Select()
                                 Else
                                     If Not IsDBNull(drStaff("UserID")) Then
