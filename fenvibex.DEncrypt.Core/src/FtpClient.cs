@@ -417,33 +417,43 @@ namespace fenvibex.DEncrypt.Core
                 this.Connect();
 
                 // The download runs on a thread pool thread, so this returns at once and every
-                // event for it fires off the caller's thread; exceptions inside the work item are
-                // not caught by the surrounding try.
+                // event for it fires off the caller's thread; a failure inside the work item is
+                // reported through DownloadComplete with false, not thrown.
                 System.Threading.ThreadPool.QueueUserWorkItem(delegate
                 {
                     _transferFileLength = remoteFile.Size;
+                    bool downloaded = true;
 
-                    if (Client != null)
+                    try
                     {
-                        // An existing local file is resumed over FTP, whereas the SFTP branch
-                        // always truncates it with FileMode.Create.
-                        Client.DownloadFile(localFileName, remoteFile.FullName, FtpLocalExists.Append, FtpVerify.None, m_ftpProgress);
-                    }
-                    else if (SshClient != null)
-                    {
-                        using (FileStream stream = new FileStream(localFileName, FileMode.Create))
+                        if (Client != null)
                         {
-                            _sshTransferFileName = localFileName;
-                            _sshTransferFileStart = DateTime.Now;
-                            SshClient.DownloadFile(remoteFile.FullName, stream, m_sshProgress);
+                            // An existing local file is resumed over FTP, whereas the SFTP branch
+                            // always truncates it with FileMode.Create.
+                            downloaded = Client.DownloadFile(localFileName, remoteFile.FullName, FtpLocalExists.Append, FtpVerify.None, m_ftpProgress) != FtpStatus.Failed;
                         }
+                        else if (SshClient != null)
+                        {
+                            using (FileStream stream = new FileStream(localFileName, FileMode.Create))
+                            {
+                                _sshTransferFileName = localFileName;
+                                _sshTransferFileStart = DateTime.Now;
+                                SshClient.DownloadFile(remoteFile.FullName, stream, m_sshProgress);
+                            }
+                        }
+                    }
+                    catch
+                    {
+                        // A missing remote file, a dropped connection or a local path that cannot
+                        // be written fails the download.
+                        downloaded = false;
                     }
 
                     // We need to make sure that we set the downloaded file's
                     // timestamp to be the same as that of the FTP file
                     // in order to allow things like Thunderbird LiveView to
                     // detect new files
-                    if (File.Exists(localFileName))
+                    if (downloaded && File.Exists(localFileName))
                     {
                         // Creation, access and write times are all set from the remote Modified
                         // value; failures are ignored so a download is not reported as failed just

@@ -33,6 +33,7 @@ namespace DEncrypt.Tests
         }
     }
 
+    [Collection("FTP port")]
     public partial class ProcessEntryTests
     {
         private static readonly Random Rnd = new Random();
