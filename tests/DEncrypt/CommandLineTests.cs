@@ -1,6 +1,9 @@
 using System.Collections.Generic;
 using System.IO;
+using System.Reflection;
+using System.Windows.Forms;
 using fenvibex.DEncrypt.Core;
+using fenvibex.DEncrypt.Core.Forms;
 using Xunit;
 
 namespace DEncrypt.Tests
@@ -52,6 +55,17 @@ namespace DEncrypt.Tests
                 Assert.False(keyed.Silent);
 
                 Assert.Null(EncryptionApp.ParseCommandLine(new string[0], Switches));
+            }
+        }
+
+        [Fact]
+        public void CancelClosesTheProcessWindowMadeWithoutArguments()
+        {
+            using (frmCryptProcess form = new frmCryptProcess())
+            {
+                form.Show();
+                ((Button)typeof(frmCryptProcess).GetField("btnCancel", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form)).PerformClick();
+                Assert.True(form.IsDisposed);
             }
         }
     }

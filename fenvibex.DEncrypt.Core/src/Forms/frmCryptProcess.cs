@@ -396,7 +396,7 @@ namespace fenvibex.DEncrypt.Core.Forms
 				m_cryptThread.Abort();
 			}
 
-			if (m_processArgs.CommandLine)
+			if (m_processArgs != null && m_processArgs.CommandLine)
 				Application.Exit();
 			else
 				this.Close();
