@@ -201,26 +201,7 @@ Public Class RuleTests
     End Sub
 
     <SqlFact>
-    Public Sub SouthDakotaSpecialistGivesTwoStaffWithTheSameInitialsASheetEach()
-        Dim month As Date = FreshMonth()
-        Dim svc As cService = Seed.Service(Unique("Svc"), stateCode:=1)
-        Dim p As cPerson = Seed.Person(Unique("Sd"))
-        Dim initials As String = Unique("I")
-        For Each offset As Integer In {2, 4}
-            Dim user As String = Unique("sd")
-            Seed.Execute("INSERT INTO [Database Users] (UserName, FirstName, LastName, Initials, Active) VALUES (@p0, 'Ada', @p0, @p1, 1)", user, initials)
-            Dim h As cConsumerHistory = Seed.History(p, month.AddDays(offset), svc.ServiceID)
-            Seed.Execute("UPDATE [Consumer History] SET UserID = (SELECT UserID FROM [Database Users] WHERE UserName = @p0) WHERE HID = @p1", user, h.HID)
-        Next
-
-        Dim report As New clsSouthDakotaSpecialist(App.Value, Period(month), False)
-        Run(report)
-
-        Assert.Equal(2, Workbook(report).Worksheets.Where(Function(ws) ws.Name.StartsWith(initials)).Count())
-    End Sub
-
-    <SqlFact>
-    Public Sub SouthDakotaBillingGivesTwoStaffWithTheSameInitialsASheetEach()
+    Public Sub SouthDakotaReportsGiveTwoStaffWithTheSameInitialsASheetEach()
         Dim month As Date = FreshMonth()
         Dim svc As cService = Seed.Service(Unique("Svc"), stateCode:=3)
         Dim p As cPerson = Seed.Person(Unique("Sd"))
@@ -233,10 +214,10 @@ Public Class RuleTests
             Seed.Execute("UPDATE [Consumer History] SET UserID = (SELECT UserID FROM [Database Users] WHERE UserName = @p0) WHERE HID = @p1", user, h.HID)
         Next
 
-        Dim report As New clsSouthDakotaBilling(App.Value, Period(month), False)
-        Run(report)
-
-        Assert.Equal(2, Workbook(report).Worksheets.Where(Function(ws) ws.Name.StartsWith(initials)).Count())
+        For Each report As cReportBase In {New clsSouthDakotaSpecialist(App.Value, Period(month), False), New clsSouthDakotaBilling(App.Value, Period(month), False)}
+            Run(report)
+            Assert.Equal(2, Workbook(report).Worksheets.Where(Function(ws) ws.Name.StartsWith(initials)).Count())
+        Next
     End Sub
 
     <SqlFact>
