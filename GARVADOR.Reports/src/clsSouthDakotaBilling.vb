@@ -122,6 +122,7 @@ Imports GARVADOR.Core
 
         Dim dtcurrent As Date
         Dim drStaff As DataRow
+        Dim bSharedInitials As Boolean
         Dim drMatch() As DataRow
         Dim sService As String
         Dim vState As Object
@@ -229,7 +230,8 @@ Imports GARVADOR.Core
 
                 'new sheets have the Staff ID as title
                 'rename Staff sheets here, based on column values
-                If Not IsDBNull(drStaff("Initials")) AndAlso dtStaffInitials.Select("Initials = '" & Replace(drStaff("Initials"), "'", "''") & "'").Length > 1 Then
+                bSharedInitials = Not IsDBNull(drStaff("Initials")) AndAlso dtStaffInitials.Select("Initials = '" & Replace(drStaff("Initials"), "'", "''") & "'").Length > 1
+                If bSharedInitials Then
                     ' Sheet names must be unique in the workbook. Staff who share initials add
                     ' their UserID to them; staff without initials get "No Staff" plus their
                     ' UserID so their sheets do not collide.
@@ -356,7 +358,7 @@ Imports GARVADOR.Core
                                 ' This switches back to the staff sheet using the same naming
                                 ' rules as the rename above. The two must stay in step, or the
                                 ' lookup fails.
-                                If Not IsDBNull(drStaff("Initials")) AndAlso dtStaffInitials.Select("Initials = '" & Replace(drStaff("Initials"), "'", "''") & "'").Length > 1 Then
+                                If bSharedInitials Then
                                     ExcelApp.Sheets(drStaff("Initials") & drStaff("UserID")).Select()
                                 ElseIf Not IsDBNull(drStaff("Initials")) Then
                                     ExcelApp.Sheets(drStaff("Initials")).Select()
