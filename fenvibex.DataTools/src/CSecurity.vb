@@ -300,7 +300,7 @@ Public Class CSecurity
                 _outStream.Write(Alg.IV, 0, Alg.IV.Length)
                 Cryptor = Alg.CreateEncryptor()
             End If
-            CryptStream = New CryptoStream(_outStream, Cryptor, CryptoStreamMode.Write)
+            CryptStream = New CryptoStream(_outStream, Cryptor, CryptoStreamMode.Write, True)
 
             Dim nextNotify As Long = 0
             Dim notifyTick As Long = 300

@@ -30,6 +30,10 @@ Public Class SecurityTests
             Assert.NotEqual(File.ReadAllBytes(plain), File.ReadAllBytes(plain & ".enc"))
             Assert.True(New CSecurity().DecryptFile(plain & ".enc", plain & ".out", "backup key"))
             Assert.Equal(File.ReadAllBytes(plain), File.ReadAllBytes(plain & ".out"))
+            Dim inMemory As MemoryStream = Nothing
+            Assert.True(New CSecurity().DecryptFileToMemory(plain & ".enc", inMemory, "backup key"))
+            inMemory.Position = 0
+            Assert.Equal(File.ReadAllBytes(plain), New BinaryReader(inMemory).ReadBytes(CInt(inMemory.Length)))
 
             Dim hash As String = CSecurity.FileHashSHA512(plain)
             Assert.Matches("^([0-9a-f]{2}-){63}[0-9a-f]{2}$", hash)
