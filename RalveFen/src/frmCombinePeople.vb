@@ -22,6 +22,8 @@ Public Class frmCombinePeople
             If acPersonToKeep.SelectedValue <> acPersonToRemove.SelectedValue AndAlso acPersonToKeep.SelectedValue <> 0 Then
 
                 Try
+                    ' The statements share one transaction, so a failure part-way leaves both people as they were.
+                    GarvadorApp.DataClient.BeginTransaction()
 
                     'find earliest date
                     Sql = "Select top 1 Date from [Consumer History] where historycodeid = 1 and personid in (" & acPersonToKeep.SelectedValue & "," & acPersonToRemove.SelectedValue & ") " & "Order by date asc"
@@ -72,12 +74,19 @@ Public Class frmCombinePeople
                     Sql = "Update [Consumer History] set [date] = " & GarvadorApp.DataClient.FormatDate(EarliestHistoryDate, False) & " where personid = " & acPersonToKeep.SelectedValue & " and HistoryCodeID = 1"
                     GarvadorApp.DataClient.ExecuteNonQuery(Sql)
 
+                    If GarvadorApp.DataClient.TransactionIsOpen Then
+                        GarvadorApp.DataClient.CommitTransaction()
+                    End If
+
                     ' Refills both lists so the deleted person can no longer be picked.
                     FillDropDowns()
 
                     MsgBox("The person has been successfully removed from the system.", MsgBoxStyle.Information, "ZenviNix Message")
 
                 Catch ex As Exception
+                    If GarvadorApp.DataClient.TransactionIsOpen Then
+                        GarvadorApp.DataClient.RollBackTransaction()
+                    End If
                     Throw ex
                 End Try
             Else
