@@ -49,6 +49,7 @@ Public Class ConfigScreenTests
         Dim app As GARVADOR.WindowsForms.cApp = NewApp()
         Dim dc As fenvibex.DataTools.CDataClient = StandIn.NewClient()
         Dim ids As New List(Of Integer)
+        Dim service As Integer = New Random().Next(1000, Integer.MaxValue)
         For Each name As String In {"Keep", "Remove"}
             Dim p As New cPerson(dc, False)
             p.FirstName = name
@@ -56,16 +57,28 @@ Public Class ConfigScreenTests
             Assert.True(p.Add())
             ids.Add(p.PersonID)
             dc.ExecuteNonQuery("INSERT INTO [Consumer History] (PersonID, HistoryCodeID, [Date]) VALUES (" & p.PersonID & ", 2, " & dc.FormatDate(Date.Today, False) & ")")
+            dc.ExecuteNonQuery("INSERT INTO [People-Services-Referrals Junction] (PersonID, ServiceID) VALUES (" & p.PersonID & ", " & service & ")")
         Next
-        WithWindows(Sub()
-                        Using frm As New RalveFen.frmCombinePeople(app)
-                            frm.Show()
-                            Application.DoEvents()
-                            Find(Of ComboBox)(frm, "acPersonToKeep").SelectedValue = ids(0)
-                            Find(Of ComboBox)(frm, "acPersonToRemove").SelectedValue = ids(1)
-                            Find(Of Button)(frm, "btnCombineData").PerformClick()
-                        End Using
-                    End Sub, AddressOf SayYes)
+        Dim combine = Sub() WithWindows(Sub()
+                                            Using frm As New RalveFen.frmCombinePeople(app)
+                                                frm.Show()
+                                                Application.DoEvents()
+                                                Find(Of ComboBox)(frm, "acPersonToKeep").SelectedValue = ids(0)
+                                                Find(Of ComboBox)(frm, "acPersonToRemove").SelectedValue = ids(1)
+                                                Find(Of Button)(frm, "btnCombineData").PerformClick()
+                                            End Using
+                                        End Sub, AddressOf SayYes)
+        ' A statement that fails part-way (a referral that a unique index refuses) leaves both people as they were.
+        dc.ExecuteNonQuery("CREATE UNIQUE INDEX [IX" & service & "] ON [People-Services-Referrals Junction] (PersonID) WHERE ServiceID = " & service)
+        Try
+            Assert.ThrowsAny(Of Exception)(combine)
+        Finally
+            dc.ExecuteNonQuery("DROP INDEX [IX" & service & "]")
+        End Try
+        Assert.Equal(1, CInt(dc.ExecuteScalar("SELECT COUNT(*) FROM People WHERE PersonID = " & ids(1))))
+        Assert.Equal(1, CInt(dc.ExecuteScalar("SELECT COUNT(*) FROM [Consumer History] WHERE HistoryCodeID = 2 AND PersonID = " & ids(0))))
+
+        combine()
         Assert.Equal(0, CInt(dc.ExecuteScalar("SELECT COUNT(*) FROM People WHERE PersonID = " & ids(1))))
         Assert.Equal(2, CInt(dc.ExecuteScalar("SELECT COUNT(*) FROM [Consumer History] WHERE HistoryCodeID = 2 AND PersonID = " & ids(0))))
     End Sub
