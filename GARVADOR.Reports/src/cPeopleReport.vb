@@ -584,7 +584,7 @@ Imports System.IO
                 End If
 
                 'Missing disability 
-                If IsDBNull(operson.DisabilityID) Then
+                If operson.DisabilityID = Integer.MinValue Then
                     sMissing = sMissing & "Missing Disability; "
                 ElseIf IsDBNull(operson.PrimaryDisabilityDOLCode()) Then
                     sMissing = sMissing & "Invalid RSA Disability; "
