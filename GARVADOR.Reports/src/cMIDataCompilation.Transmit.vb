@@ -68,7 +68,8 @@ Partial Public Class cMIDataCompilation
                                           "' And ReportTypeID=" & 8 & _
                                           " And SiteID=" & _SiteID
                     ' Only the ReportHistory row matching period, type and site is deleted here. A
-                    ' new one is inserted below.
+                    ' new one is inserted below, in the same transaction.
+                    _Client.BeginTransaction()
                     _Client.ExecuteNonQuery(_strSql)
                 Else
                     ' Declining leaves the earlier upload as it was, and nothing is sent.
@@ -77,6 +78,8 @@ Partial Public Class cMIDataCompilation
                 End If
             End If
 
+            ' The history row and its details are sent in one transaction, undone if any fails.
+            If Not _Client.TransactionIsOpen Then _Client.BeginTransaction()
             ' Add to ReportHistory
             _strSql = "Insert into ReportHistory " & _
                             "(SiteID,ReportTypeID,ReportVersionID,UserName,ReportStartDate,ReportEndDate,UploadDate) Values " & _
@@ -298,14 +301,16 @@ Partial Public Class cMIDataCompilation
             Next
 
             ' Reached only when every Add call above has completed.
+            _Client.CommitTransaction()
             RaiseEventReportStatusMessage("Data Transmission Successful!....")
         Catch _e As Exception
+            If _Client.TransactionIsOpen Then _Client.RollBackTransaction()
             RaiseEventReportStatusMessage("Data Transmission Failed....")
-            MsgBox("There was an error connecting to the server." & vbCrLf & _
+            MsgBox("There was an error sending the data to the server: " & _e.Message & vbCrLf & _
                    "Please verify that your VPN connection is valid and try again." & vbCrLf & vbCrLf & _
                    "If the problem persists, please contact your Network Administrator.", _
                    MsgBoxStyle.OkOnly Or MsgBoxStyle.Information, _
-                   "Server Connection Error")
+                   "Data Not Transmitted")
         End Try
     End Sub
 
