@@ -17,6 +17,12 @@ Public Class RuleTests
         Seed.Execute("UPDATE [People-Services-Referrals Junction] SET RequestDate = @p0 WHERE PersonID = @p1", month.AddMonths(-1), open.PersonID)
         Dim ended As cPerson = Seed.Person(Unique("Ended"))
         Seed.Referral(ended, svc.ServiceID, month.AddDays(10), New Dictionary(Of String, Object))
+        ' Services the open referral's person got under two goals of their own, for another service.
+        Dim other As cService = Seed.Service(Unique("Other"), Constants.ISServiceCodes.Advocacy)
+        For Each goalHID As Integer In {1, 2}
+            Dim h As cConsumerHistory = Seed.History(open, month.AddDays(goalHID), other.ServiceID)
+            Seed.Execute("UPDATE [Consumer History] SET GoalHID = @p0 WHERE HID = @p1", goalHID, h.HID)
+        Next
 
         Dim dc As CDataClientBase = App.Value.DataClient
         Dim count = Function(opt As ReportingFunctions.GetPeopleByServiceOptions) ReportingFunctions.GetDistinctPeopleByServiceCount(dc, month, month.AddMonths(1), Constants.ISServiceCodes.Housing, opt)
@@ -148,6 +154,24 @@ Public Class RuleTests
     End Sub
 
     <SqlFact>
+    Public Sub AnMITransmissionThatFailsHalfwayLeavesNoUploadOnTheCentralDatabase()
+        Dim month As Date = FreshMonth()
+        Dim report As New cMIDataCompilation(App.Value, Period(month))
+        For Each name As String In {"Demographics", "CommunityOutcomes", "ConsumerOutcomes"}
+            report.DataSet.Tables(name).Rows.Add(report.DataSet.Tables(name).NewRow())
+        Next
+        ' A figure the consumer outcomes cannot send, after the history row and two detail rows.
+        report.DataSet.Tables("ConsumerOutcomes").Rows(0)("Other_Total") = DBNull.Value
+
+        Using AnswerMessageBoxes()
+            report.TransmitData()
+        End Using
+
+        Dim sent As Object = App.Value.DataClient.ExecuteScalar("SELECT COUNT(*) FROM ReportHistory WHERE ReportTypeID = 8 AND ReportStartDate = " & App.Value.DataClient.FormatDate(month, False))
+        Assert.Equal(0, CInt(sent))
+    End Sub
+
+    <SqlFact>
     Public Sub P2PSummaryListsADroppedMatchNeitherAsCompletedNorInTheCompletedCount()
         Dim month As Date = FreshMonth()
         Dim partner As cPerson = Seed.Person(Unique("P2p"))
@@ -239,7 +263,7 @@ Public Class RuleTests
     End Sub
 
     <SqlFact>
-    Public Sub PeopleReportFlagsAConsumerWithoutABirthDate()
+    Public Sub PeopleReportFlagsAConsumerWithoutABirthDateOrADisability()
         Dim month As Date = FreshMonth()
         Dim svc As cService = Seed.Service(Unique("Svc"))
         Dim p As cPerson = Seed.Person(Unique("Ppl"))
@@ -250,6 +274,7 @@ Public Class RuleTests
 
         Dim row As DataRow = report.DataSet.Tables("Detail").Select("DBID = '" & p.PersonID & "'").Single()
         Assert.StartsWith("Missing DOB; ", CStr(row("QCStatus")))
+        Assert.Contains("Missing Disability; ", CStr(row("QCStatus")))
     End Sub
 
     <Fact>
