@@ -154,21 +154,25 @@ Public Class RuleTests
     End Sub
 
     <SqlFact>
-    Public Sub AnMITransmissionThatFailsHalfwayLeavesNoUploadOnTheCentralDatabase()
+    Public Sub AnMITransmissionThatFailsHalfwayLeavesTheEarlierUploadAsItWas()
         Dim month As Date = FreshMonth()
-        Dim report As New cMIDataCompilation(App.Value, Period(month))
-        For Each name As String In {"Demographics", "CommunityOutcomes", "ConsumerOutcomes"}
-            report.DataSet.Tables(name).Rows.Add(report.DataSet.Tables(name).NewRow())
+        ' The second upload overwrites the first (answered Yes) and fails on a figure the consumer
+        ' outcomes cannot send, after its history row and two detail rows.
+        For Each otherTotal As Object In {5, DBNull.Value}
+            Dim report As New cMIDataCompilation(App.Value, Period(month))
+            For Each name As String In {"Demographics", "CommunityOutcomes", "ConsumerOutcomes"}
+                report.DataSet.Tables(name).Rows.Add(report.DataSet.Tables(name).NewRow())
+            Next
+            report.DataSet.Tables("ConsumerOutcomes").Rows(0)("Other_Total") = otherTotal
+            Using AnswerMessageBoxes()
+                report.TransmitData()
+            End Using
         Next
-        ' A figure the consumer outcomes cannot send, after the history row and two detail rows.
-        report.DataSet.Tables("ConsumerOutcomes").Rows(0)("Other_Total") = DBNull.Value
 
-        Using AnswerMessageBoxes()
-            report.TransmitData()
-        End Using
-
-        Dim sent As Object = App.Value.DataClient.ExecuteScalar("SELECT COUNT(*) FROM ReportHistory WHERE ReportTypeID = 8 AND ReportStartDate = " & App.Value.DataClient.FormatDate(month, False))
-        Assert.Equal(0, CInt(sent))
+        Dim dc As CDataClientBase = App.Value.DataClient
+        Dim sent As DataTable = dc.FillTable("SELECT ReportID FROM ReportHistory WHERE ReportTypeID = 8 AND ReportStartDate = " & dc.FormatDate(month, False))
+        Dim reportID As Integer = CInt(Assert.Single(sent.Rows.Cast(Of DataRow)())("ReportID"))
+        Assert.Equal(5, CInt(dc.ExecuteScalar("SELECT Other_Total FROM ConsumerOutcomes WHERE ReportID = " & reportID)))
     End Sub
 
     <SqlFact>
