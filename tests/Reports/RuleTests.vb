@@ -17,6 +17,12 @@ Public Class RuleTests
         Seed.Execute("UPDATE [People-Services-Referrals Junction] SET RequestDate = @p0 WHERE PersonID = @p1", month.AddMonths(-1), open.PersonID)
         Dim ended As cPerson = Seed.Person(Unique("Ended"))
         Seed.Referral(ended, svc.ServiceID, month.AddDays(10), New Dictionary(Of String, Object))
+        ' Services the open referral's person got under two goals of their own, for another service.
+        Dim other As cService = Seed.Service(Unique("Other"), Constants.ISServiceCodes.Advocacy)
+        For Each goalHID As Integer In {1, 2}
+            Dim h As cConsumerHistory = Seed.History(open, month.AddDays(goalHID), other.ServiceID)
+            Seed.Execute("UPDATE [Consumer History] SET GoalHID = @p0 WHERE HID = @p1", goalHID, h.HID)
+        Next
 
         Dim dc As CDataClientBase = App.Value.DataClient
         Dim count = Function(opt As ReportingFunctions.GetPeopleByServiceOptions) ReportingFunctions.GetDistinctPeopleByServiceCount(dc, month, month.AddMonths(1), Constants.ISServiceCodes.Housing, opt)
@@ -148,6 +154,28 @@ Public Class RuleTests
     End Sub
 
     <SqlFact>
+    Public Sub AnMITransmissionThatFailsHalfwayLeavesTheEarlierUploadAsItWas()
+        Dim month As Date = FreshMonth()
+        ' The second upload overwrites the first (answered Yes) and fails on a figure the consumer
+        ' outcomes cannot send, after its history row and two detail rows.
+        For Each otherTotal As Object In {5, DBNull.Value}
+            Dim report As New cMIDataCompilation(App.Value, Period(month))
+            For Each name As String In {"Demographics", "CommunityOutcomes", "ConsumerOutcomes"}
+                report.DataSet.Tables(name).Rows.Add(report.DataSet.Tables(name).NewRow())
+            Next
+            report.DataSet.Tables("ConsumerOutcomes").Rows(0)("Other_Total") = otherTotal
+            Using AnswerMessageBoxes()
+                report.TransmitData()
+            End Using
+        Next
+
+        Dim dc As CDataClientBase = App.Value.DataClient
+        Dim sent As DataTable = dc.FillTable("SELECT ReportID FROM ReportHistory WHERE ReportTypeID = 8 AND ReportStartDate = " & dc.FormatDate(month, False))
+        Dim reportID As Integer = CInt(Assert.Single(sent.Rows.Cast(Of DataRow)())("ReportID"))
+        Assert.Equal(5, CInt(dc.ExecuteScalar("SELECT Other_Total FROM ConsumerOutcomes WHERE ReportID = " & reportID)))
+    End Sub
+
+    <SqlFact>
     Public Sub P2PSummaryListsADroppedMatchNeitherAsCompletedNorInTheCompletedCount()
         Dim month As Date = FreshMonth()
         Dim partner As cPerson = Seed.Person(Unique("P2p"))
@@ -239,7 +267,7 @@ Public Class RuleTests
     End Sub
 
     <SqlFact>
-    Public Sub PeopleReportFlagsAConsumerWithoutABirthDate()
+    Public Sub PeopleReportFlagsAConsumerWithoutABirthDateOrADisability()
         Dim month As Date = FreshMonth()
         Dim svc As cService = Seed.Service(Unique("Svc"))
         Dim p As cPerson = Seed.Person(Unique("Ppl"))
@@ -250,6 +278,7 @@ Public Class RuleTests
 
         Dim row As DataRow = report.DataSet.Tables("Detail").Select("DBID = '" & p.PersonID & "'").Single()
         Assert.StartsWith("Missing DOB; ", CStr(row("QCStatus")))
+        Assert.Contains("Missing Disability; ", CStr(row("QCStatus")))
     End Sub
 
     <Fact>
