@@ -219,8 +219,8 @@ Public Property ToolTip() As String
 
         Me.ListView1.UseCompatibleStateImageBehavior = False
 
-        ' This runs once the control is created, so that the icon indexes set later in DoLoadLv
-        ' refer to image lists already attached to ListView1.
+        ' This runs once the control is created. The icon indexes that DoLoadLv sets, before the
+        ' handle exists or after, refer to the image lists attached here.
         SystemImageListManager.SetListViewImageList(Me.ListView1, True, False)
         SystemImageListManager.SetListViewImageList(Me.ListView1, False, False)
     End Sub
@@ -278,6 +278,12 @@ Public Property ToolTip() As String
     Private Delegate Sub DoLoadLv_delegate() 'again for invoke
 
     Private Sub LoadLV1Images()
+        ' Without a handle InvokeRequired is False, so a loader thread would walk the items while
+        ' this thread still adds them. The pass runs here instead.
+        If Not Me.IsHandleCreated Then
+            DoLoadLv()
+            Exit Sub
+        End If
         Dim tStart As New Threading.ThreadStart(AddressOf DoLoadLv)
         Dim loader As New Threading.Thread(tStart)
         ' The apartment state can only be set before Start is called.
@@ -290,9 +296,9 @@ Public Property ToolTip() As String
     End Sub
 
     ''' <summary>
-    ''' Runs first on the loader thread. Once the control's handle exists, it posts itself back with
-    ''' BeginInvoke, so the loop reads and changes ListView1 only on the UI thread, and the loader
-    ''' thread ends straight away.
+    ''' Runs first on the loader thread, which LoadLV1Images starts only once the control's handle
+    ''' exists. It posts itself back with BeginInvoke, so the loop reads and changes ListView1 only
+    ''' on the UI thread, and the loader thread ends straight away.
     ''' </summary>
     Private Sub DoLoadLv()
         If Me.InvokeRequired Then

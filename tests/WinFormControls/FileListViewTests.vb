@@ -38,4 +38,26 @@ Public Class FileListViewTests
             Directory.Delete(dir, True)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub Files_added_before_the_handle_exists_get_their_icons_on_the_adding_thread()
+        ' A form that fills the list in its constructor, before any handle exists.
+        Dim dir As DirectoryInfo = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "filelistview-" & Guid.NewGuid().ToString("N")))
+        For i As Integer = 1 To 20
+            File.WriteAllText(Path.Combine(dir.FullName, i & ".txt"), "")
+        Next
+        Try
+            Using f As New Form, lv As New FileListView
+                f.Controls.Add(lv)
+                For Each fi As FileInfo In dir.GetFiles()
+                    lv.AddFile(fi)
+                    Assert.True(lv.Items(lv.Items.Count - 1).ImageIndex > -1, fi.Name)
+                Next
+                f.Show()
+                Assert.Equal(20, lv.Items.Count)
+            End Using
+        Finally
+            dir.Delete(True)
+        End Try
+    End Sub
 End Class
