@@ -297,8 +297,8 @@ Public Property ToolTip() As String
 
     ''' <summary>
     ''' Runs first on the loader thread, which LoadLV1Images starts only once the control's handle
-    ''' exists. It posts itself back with BeginInvoke, so the loop reads and changes ListView1 only
-    ''' on the UI thread, and the loader thread ends straight away.
+    ''' exists (before that, LoadLV1Images runs it itself). It posts itself back with BeginInvoke, so
+    ''' the loop reads and changes ListView1 only on the UI thread, and the loader thread ends straight away.
     ''' </summary>
     Private Sub DoLoadLv()
         If Me.InvokeRequired Then
